@@ -1,0 +1,3 @@
+Partial Public Class editor_logs_logs
+    Inherits System.Web.UI.Page
+End Class

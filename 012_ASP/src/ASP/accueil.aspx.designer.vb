@@ -1,0 +1,6 @@
+Option Strict On
+Option Explicit On
+
+
+Namespace ASP
+End Namespace

@@ -1,0 +1,3 @@
+Partial Public Class Queries2
+
+End Class

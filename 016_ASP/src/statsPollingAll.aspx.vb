@@ -1,0 +1,4 @@
+Partial Public Class editor_stats_statsPollingAll
+    Inherits System.Web.UI.Page
+
+End Class

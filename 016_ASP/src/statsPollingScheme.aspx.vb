@@ -1,0 +1,4 @@
+Partial Public Class editor_stats_statsPollingScheme
+    Inherits System.Web.UI.Page
+
+End Class
