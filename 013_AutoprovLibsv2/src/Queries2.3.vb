@@ -205,7 +205,7 @@ Partial Public Class Queries2
         Public Shared Function GetSetupTemplates(ByVal licenseBrands As List(Of XLicense.LicBrand)) As List(Of Structures.SetupTemplate)
             Dim setupTemplates As New List(Of Structures.SetupTemplate)
 
-            Dim di As New IO.DirectoryInfo("C:\NinjaAutoprovAppData\Templates\")
+            Dim di As New IO.DirectoryInfo(Consts.ConfigManager.APP_DATA_FOLDER & "Templates\")
             ' The folder is created when missing, so GetFiles below does not fail on a new
             ' install.
             If Not IO.Directory.Exists(di.FullName) Then

@@ -36,7 +36,7 @@ Partial Public Class Queries2
                         End If
                     Next
                     If arrToDelete.Count > 0 Then
-                        Dim sqlDelete As String = String.Format("DELETE FROM {0} WHERE GUID IN ({1})", tableNameParams, Common.ArrayToString(arrToDelete, ",", "'", "'"))
+                        Dim sqlDelete As String = String.Format("DELETE FROM {0} WHERE GUID IN ({1})", tableNameParams, HelpersObnorelPublic.Common.ArrayToString(arrToDelete, ",", "'", "'"))
                         SQL2.ExecuteCommand(sqlDelete)
                     End If
             End Select
@@ -127,7 +127,7 @@ Partial Public Class Queries2
                     ' Only rows with Deleted=0 were loaded, so a shipped message that is marked
                     ' deleted counts as missing and is inserted again under a new GUID.
                     If dt.Select(whereFind).Length = 0 Then
-                        Save(Common.NewGUID(32), 1, msgType, LCID, row("messageId"), row("messageXML"), row("Deleted"), True)
+                        Save(HelpersObnorelPublic.Common.NewGUID(32), 1, msgType, LCID, row("messageId"), row("messageXML"), row("Deleted"), True)
                         wasAdded = True
                     End If
                 Next
@@ -234,7 +234,7 @@ Partial Public Class Queries2
             If schemeGUID > "" Then '<:::.....gets the logs ONLY for this scheme...
                 sql_WHERE = String.Format("SchemeGUID='{0}'", Replace(schemeGUID, "'", "''"))
             ElseIf Not agentIsSuperAdmin And Not agentSchemes Is Nothing Then
-                sql_WHERE = String.Format("SchemeGUID IN ({0})", Common.ArrayToString(agentSchemes, ",", "'", "'"))
+                sql_WHERE = String.Format("SchemeGUID IN ({0})", HelpersObnorelPublic.Common.ArrayToString(agentSchemes, ",", "'", "'"))
             End If
 
             Dim dt As DataTable = SQL2.SELECT_FROM_TABLE(tableName, sql_SELECT, "CreatedDate", SQL2.OrderBY.DESC, sql_WHERE, 0) '<--...this query can get heavy after 1Mil records...
@@ -281,9 +281,9 @@ Partial Public Class Queries2
             Select Case dbType
                 Case SQL2.dbTypes.MySQL
                     ' Only polls from the last 60 minutes by the web server's clock.
-                    sqlMain.AppendFormat(" WHERE PollDate>'{0}'", Common.MySqlDate(Now.AddMinutes(-60), True))
+                    sqlMain.AppendFormat(" WHERE PollDate>'{0}'", HelpersObnorelPublic.Common.MySqlDate(Now.AddMinutes(-60), True))
                 Case SQL2.dbTypes.MSAccess
-                    sqlMain.AppendFormat(" WHERE PollDate>#{0}#", Common.OleDbDate(Now.AddMinutes(-60), True))
+                    sqlMain.AppendFormat(" WHERE PollDate>#{0}#", HelpersObnorelPublic.Common.OleDbDate(Now.AddMinutes(-60), True))
                 Case SQL2.dbTypes.MSSQL
             End Select
             ' The scheme filter is joined with AND, so it relies on the WHERE written by the
@@ -453,9 +453,9 @@ Partial Public Class Queries2
             'OLD:
             Public Shared Function GetStats(schemeGUID As String, dateStart As Date, interval As Integer) As List(Of AutoprovLibs.v2.Structures.DB.poll_counter)
                 Dim filters As New ArrayList
-                filters.Add(String.Format("CreatedDate BETWEEN '{0}' AND CURDATE()", Common.MySqlDate(dateStart, True)))
+                filters.Add(String.Format("CreatedDate BETWEEN '{0}' AND CURDATE()", HelpersObnorelPublic.Common.MySqlDate(dateStart, True)))
                 If schemeGUID > "" Then filters.Add(String.Format("SchemeGUID='{0}'", schemeGUID))
-                Dim sqlW As String = Common.ArrayToString(filters, " AND ")
+                Dim sqlW As String = HelpersObnorelPublic.Common.ArrayToString(filters, " AND ")
 
 
                 Dim sqlStatsAllTime As New Text.StringBuilder

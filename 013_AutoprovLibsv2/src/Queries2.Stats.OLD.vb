@@ -202,7 +202,7 @@ Partial Public Class Queries2
             Dim schemes As List(Of Structures.LicenseCalculationScheme) = HelpersObnorelPublic.Data.DataTableToList(Of Structures.LicenseCalculationScheme)(schemesTable)
 
             Dim fileName As String = "extern_scheme_definitions.xml"
-            Dim filePath As String = Path.Combine("C:\NinjaAutoprovAppData\", fileName)
+            Dim filePath As String = Path.Combine(Consts.ConfigManager.APP_DATA_FOLDER, fileName)
             Dim xmlData As String = HelpersObnorelPublic.InOut.ReadTextData(filePath, ex)
 
             ' Only schemes whose customer and scheme both appear in the XML definitions are

@@ -51,7 +51,7 @@ Partial Public Class Queries2
                 End If
             End If
 
-            Dim _dtContacts As DataTable = HelpersTerziusPublic.SQL2.SELECT_FROM_TABLE(db_contacts, "*", "Lastname", 1, whereContacts.ToString)
+            Dim _dtContacts As DataTable = HelpersObnorelPublic.SQL2.SELECT_FROM_TABLE(db_contacts, "*", "Lastname", 1, whereContacts.ToString)
             ' A Boolean copy of IsPresenceRelevant. CBool throws on a NULL, or on text that is
             ' neither a number nor True/False.
             _dtContacts.Columns.Add(New DataColumn("bool_IsPresenceRelevant", GetType(Boolean)))
@@ -81,7 +81,7 @@ Partial Public Class Queries2
         Shared Function GetContact(ByVal contactGUID As String) As DataRow
             ' Returns the row whose GUID equals contactGUID.
             Dim _db_Contacts As String = HelpersAutoprov.DB.GetTableName(AutoprovConsts.dbTables.db_Contacts)
-            Return HelpersTerziusPublic.SQL2.SELECT_ROW_FROM_TABLE(_db_Contacts, contactGUID, "GUID")
+            Return HelpersObnorelPublic.SQL2.SELECT_ROW_FROM_TABLE(_db_Contacts, contactGUID, "GUID")
         End Function
 
 
@@ -92,15 +92,15 @@ Partial Public Class Queries2
             Dim fieldValues As New ArrayList
             ' A Nothing or empty externGUID gets a fresh registry GUID, so every saved group has
             ' an ExternGUID.
-            If externGUID = "" Then externGUID = HelpersTerziusPublic.Common.NewGUID_Registry
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("ExternGUID", externGUID))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("SchemeGUID", schemeGUID))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Persistent", persistent))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("ReadOnly", [readOnly]))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Expanded", expanded))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Designation", designation))
+            If externGUID = "" Then externGUID = HelpersObnorelPublic.Common.NewGUID_Registry
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("ExternGUID", externGUID))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("SchemeGUID", schemeGUID))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Persistent", persistent))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("ReadOnly", [readOnly]))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Expanded", expanded))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Designation", designation))
             ' The row is keyed by GUID = groupGUID, and GUID is not part of the field list.
-            Return HelpersTerziusPublic.SQL2.SaveRow(HelpersAutoprov.DB.GetTableName(AutoprovConsts.dbTables.db_ContactGroups), fieldValues, "GUID", groupGUID)
+            Return HelpersObnorelPublic.SQL2.SaveRow(HelpersAutoprov.DB.GetTableName(AutoprovConsts.dbTables.db_ContactGroups), fieldValues, "GUID", groupGUID)
         End Function
 
         ''' <summary>
@@ -115,38 +115,38 @@ Partial Public Class Queries2
 
             Dim fieldValues As New ArrayList
             ' Same rule as SaveGroup: an empty externGUID is replaced by a fresh registry GUID.
-            If externGUID = "" Then externGUID = HelpersTerziusPublic.Common.NewGUID_Registry
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("ExternGUID", externGUID))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("SchemeGUID", schemeGUID))
+            If externGUID = "" Then externGUID = HelpersObnorelPublic.Common.NewGUID_Registry
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("ExternGUID", externGUID))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("SchemeGUID", schemeGUID))
             ' GroupGUID is stored as given and is not checked against the group table.
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("GroupGUID", groupGUID))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Persistent", persistent))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("ReadOnly", [readOnly]))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("GroupGUID", groupGUID))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Persistent", persistent))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("ReadOnly", [readOnly]))
 
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Firstname", firstname))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Lastname", lastname))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Company", company))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Position", position))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("SDI", SDI))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Firstname", firstname))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Lastname", lastname))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Company", company))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Position", position))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("SDI", SDI))
 
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Street", street))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Zip", zip))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("City", city))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Country", country))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Street", street))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Zip", zip))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("City", city))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Country", country))
 
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Phone1", phone1))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Phone2", phone2))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Phone3", phone3))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Phone4", phone4))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Phone1", phone1))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Phone2", phone2))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Phone3", phone3))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Phone4", phone4))
 
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Entity", entity))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("AccountSlot", accountSlot))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Entity", entity))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("AccountSlot", accountSlot))
             ' This is stored from a string, and GetContacts reads it back with CBool. Only values
             ' such as "0", "1", "True" or "False" load without error.
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("IsPresenceRelevant", isPresenceRelevant))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Remark", remark))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("IsPresenceRelevant", isPresenceRelevant))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Remark", remark))
 
-            Return HelpersTerziusPublic.SQL2.SaveRow(_db_Contacts, fieldValues, "GUID", contactGUID)
+            Return HelpersObnorelPublic.SQL2.SaveRow(_db_Contacts, fieldValues, "GUID", contactGUID)
         End Function
 
         ''' <summary>
@@ -159,12 +159,12 @@ Partial Public Class Queries2
             ' The lookup is scoped to the scheme, so the same ExternGUID in two schemes maps to
             ' two groups.
             Dim _where As String = String.Format("SchemeGUID='{0}' AND ExternGUID='{1}'", Replace(schemeGUID, "'", "''"), Replace(externGUID, "'", "''"))
-            Dim groupGUID As String = HelpersTerziusPublic.SQL2.SELECT_SCALAR_FROM_TABLE(db_contact_groups, "GUID", _where, GetType(String))
+            Dim groupGUID As String = HelpersObnorelPublic.SQL2.SELECT_SCALAR_FROM_TABLE(db_contact_groups, "GUID", _where, GetType(String))
 
             ' Nothing or empty both mean no match. A new group gets a fresh GUID, all flags 0 and
             ' the designation "New group". The result of SaveGroup is not checked.
             If groupGUID = "" Then
-                groupGUID = HelpersTerziusPublic.Common.NewGUID
+                groupGUID = HelpersObnorelPublic.Common.NewGUID
                 SaveGroup(groupGUID, externGUID, schemeGUID, 0, 0, 0, "New group")
             End If
 
@@ -177,39 +177,39 @@ Partial Public Class Queries2
         Shared Function ImportContacts(ByVal contacts As List(Of DB.Contact)) As Boolean
             ' One field list is built per contact, in input order, and no GUID is set in any of
             ' them.
-            Dim multiRows As New List(Of List(Of HelpersTerziusPublic.SQL2.FieldValue))
+            Dim multiRows As New List(Of List(Of HelpersObnorelPublic.SQL2.FieldValue))
             For Each x As DB.Contact In contacts
-                Dim fieldValues As New List(Of HelpersTerziusPublic.SQL2.FieldValue)
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("SchemeGUID", x.SchemeGUID))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("GroupGUID", x.GroupGUID))
+                Dim fieldValues As New List(Of HelpersObnorelPublic.SQL2.FieldValue)
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("SchemeGUID", x.SchemeGUID))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("GroupGUID", x.GroupGUID))
                 ' ExternGUID is taken as given. Unlike in SaveContact, an empty value is not
                 ' replaced here.
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("ExternGUID", x.ExternGUID))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Persistent", x.Persistent))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("ReadOnly", x.ReadOnly))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Firstname", x.Firstname))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Lastname", x.Lastname))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Company", x.Company))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Position", x.Position))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("SDI", x.SDI))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Street", x.Street))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Zip", x.Zip))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("City", x.City))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Country", x.Country))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Phone1", x.Phone1))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Phone2", x.Phone2))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Phone3", x.Phone3))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Phone4", x.Phone4))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Entity", x.Entity))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("AccountSlot", x.AccountSlot))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("IsPresenceRelevant", x.IsPresenceRelevant))
-                fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Remark", x.Remark))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("ExternGUID", x.ExternGUID))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Persistent", x.Persistent))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("ReadOnly", x.ReadOnly))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Firstname", x.Firstname))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Lastname", x.Lastname))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Company", x.Company))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Position", x.Position))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("SDI", x.SDI))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Street", x.Street))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Zip", x.Zip))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("City", x.City))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Country", x.Country))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Phone1", x.Phone1))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Phone2", x.Phone2))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Phone3", x.Phone3))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Phone4", x.Phone4))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Entity", x.Entity))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("AccountSlot", x.AccountSlot))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("IsPresenceRelevant", x.IsPresenceRelevant))
+                fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Remark", x.Remark))
 
                 multiRows.Add(fieldValues)
             Next
 
             ' This uses the shared db_contacts field, not a local lookup as in GetContacts.
-            Return HelpersTerziusPublic.SQL2.SaveMultiRows(db_contacts, multiRows, "GUID", GetType(String), 0)
+            Return HelpersObnorelPublic.SQL2.SaveMultiRows(db_contacts, multiRows, "GUID", GetType(String), 0)
         End Function
 
 

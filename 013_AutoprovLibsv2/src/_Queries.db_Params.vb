@@ -14,22 +14,22 @@ Partial Public Class Queries2
             ' active. Doing this after the save would deactivate the new row too.
             If paramsType = AutoprovConsts.ParamsTypes.gpo And active = 1 Then
                 sql = String.Format("UPDATE {0} SET active=0 WHERE SchemeGUID='{1}' AND ParamsType={2}", HelpersAutoprov.DB.GetTableName(AutoprovConsts.dbTables.db_Params), Replace(schemeGUID, "'", "''"), CInt(paramsType))
-                HelpersTerziusPublic.SQL2.ExecuteCommand(sql)
+                HelpersObnorelPublic.SQL2.ExecuteCommand(sql)
             End If
 
             Dim fieldValues As New ArrayList
             ' GUID is written both as a field and as the key.
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("GUID", paramsGUID))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("SchemeGUID", schemeGUID))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("active", active))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("paramsType", CInt(paramsType)))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("lcid", lcid))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("params", params))
-            fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("messageType", messageType))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("GUID", paramsGUID))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("SchemeGUID", schemeGUID))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("active", active))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("paramsType", CInt(paramsType)))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("lcid", lcid))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("params", params))
+            fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("messageType", messageType))
             ' Deleted is written only when saveDeleted is True; otherwise it is left out of the
             ' field list.
-            If saveDeleted Then fieldValues.Add(New HelpersTerziusPublic.SQL2.FieldValue("Deleted", deleted))
-            Return HelpersTerziusPublic.SQL2.SaveRow(HelpersAutoprov.DB.GetTableName(AutoprovConsts.dbTables.db_Params), fieldValues, "GUID", paramsGUID)
+            If saveDeleted Then fieldValues.Add(New HelpersObnorelPublic.SQL2.FieldValue("Deleted", deleted))
+            Return HelpersObnorelPublic.SQL2.SaveRow(HelpersAutoprov.DB.GetTableName(AutoprovConsts.dbTables.db_Params), fieldValues, "GUID", paramsGUID)
         End Function
 
         Public Shared Function getParams_DT(ByVal schemeGUID As String, ByVal paramsType As AutoprovConsts.ParamsTypes, ByVal deletedParams As Boolean) As System.Data.DataTable
@@ -41,7 +41,7 @@ Partial Public Class Queries2
             If schemeGUID > "" Then sql &= " AND SchemeGUID='" & Replace(schemeGUID, "'", "''") & "'"
             If Not deletedParams Then sql &= " AND Deleted=0"
 
-            Dim dtParams As System.Data.DataTable = HelpersTerziusPublic.SQL2.GetDataTable(sql)
+            Dim dtParams As System.Data.DataTable = HelpersObnorelPublic.SQL2.GetDataTable(sql)
 
             dtParams.Columns.Add(New DataColumn("boolActive", GetType(Boolean)))
 
@@ -56,7 +56,7 @@ Partial Public Class Queries2
         Public Shared Function getParams_DS(ByVal schemeGUID As String, ByVal paramsType As AutoprovConsts.ParamsTypes, ByVal deletedParams As Boolean) As System.Data.DataSet
             Dim ds As New System.Data.DataSet
             ds.Tables.Add(getParams_DT(schemeGUID, paramsType, deletedParams))
-            ds.Tables.Add(HelpersTerziusPublic.Converts.EnumToDataTable(GetType(AutoprovConsts.MessageTypes), True))
+            ds.Tables.Add(HelpersObnorelPublic.Converts.EnumToDataTable(GetType(AutoprovConsts.MessageTypes), True))
             ' Columns are renamed by position. "messageType" matches the Params column, so each
             ' set can be paired with its message name.
             ds.Tables(1).Columns(0).ColumnName = "messageType"

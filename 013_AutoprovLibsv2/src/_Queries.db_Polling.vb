@@ -15,7 +15,7 @@ Partial Public Class Queries2
 
             ' The date literal syntax differs per database. MySQL dates are quoted, Access dates
             ' sit between # signs, and SQLite dates go in bare.
-            Dim _dbTypeSQL2 As HelpersTerziusPublic.SQL2.dbTypes = HelpersTerziusPublic.SQL2.GetDbType
+            Dim _dbTypeSQL2 As HelpersObnorelPublic.SQL2.dbTypes = HelpersObnorelPublic.SQL2.GetDbType
 
             Dim db_Schemes As String = HelpersAutoprov.DB.GetTableName(AutoprovConsts.dbTables.db_Schemes)
             Dim fields As String = "GUID, pollTimer"
@@ -23,18 +23,18 @@ Partial Public Class Queries2
             Dim _where As New System.Text.StringBuilder()
             _where.Append("Active=1 AND Deleted=0")
             _where.Append(" AND (")
-            If _dbTypeSQL2 = HelpersTerziusPublic.SQL2.dbTypes.mySQL Then
+            If _dbTypeSQL2 = HelpersObnorelPublic.SQL2.dbTypes.mySQL Then
                 ' A scheme counts as valid when ValidUntil is exactly 1899-12-31, or when it is
                 ' today or later.
-                _where.AppendFormat(" ValidUntil='{0}' OR ValidUntil>='{1}'", HelpersTerziusPublic.Common.MySqlDate(New Date(1899, 12, 31)), HelpersTerziusPublic.Common.MySqlDate(Today))
-            ElseIf _dbTypeSQL2 = HelpersTerziusPublic.SQL2.dbTypes.Access Then
-                _where.AppendFormat(" ValidUntil=#{0}# OR ValidUntil>=#{1}#", HelpersTerziusPublic.Common.OleDbDate(New Date(1899, 12, 31)), HelpersTerziusPublic.Common.OleDbDate(Today))
-            ElseIf _dbTypeSQL2 = HelpersTerziusPublic.SQL2.dbTypes.sqlite Then
-                _where.AppendFormat(" ValidUntil={0} OR ValidUntil>={1}", HelpersTerziusPublic.Common.SQLiteDate(New Date(1899, 12, 31)), HelpersTerziusPublic.Common.SQLiteDate(Today))
+                _where.AppendFormat(" ValidUntil='{0}' OR ValidUntil>='{1}'", HelpersObnorelPublic.Common.MySqlDate(New Date(1899, 12, 31)), HelpersObnorelPublic.Common.MySqlDate(Today))
+            ElseIf _dbTypeSQL2 = HelpersObnorelPublic.SQL2.dbTypes.Access Then
+                _where.AppendFormat(" ValidUntil=#{0}# OR ValidUntil>=#{1}#", HelpersObnorelPublic.Common.OleDbDate(New Date(1899, 12, 31)), HelpersObnorelPublic.Common.OleDbDate(Today))
+            ElseIf _dbTypeSQL2 = HelpersObnorelPublic.SQL2.dbTypes.sqlite Then
+                _where.AppendFormat(" ValidUntil={0} OR ValidUntil>={1}", HelpersObnorelPublic.Common.SQLiteDate(New Date(1899, 12, 31)), HelpersObnorelPublic.Common.SQLiteDate(Today))
             End If
             _where.Append(")")
 
-            Dim _dtActiveSchemeTimer As System.Data.DataTable = HelpersTerziusPublic.SQL2.SELECT_FROM_TABLE(db_Schemes, fields, , , _where.ToString)
+            Dim _dtActiveSchemeTimer As System.Data.DataTable = HelpersObnorelPublic.SQL2.SELECT_FROM_TABLE(db_Schemes, fields, , , _where.ToString)
 
             ' Starts at -1 so the first scheme opens with "(" and later ones with " OR (". Two
             ' schemes give "WHERE ((SchemeGUID='a' AND PollDate>…) OR (SchemeGUID='b' AND
@@ -63,12 +63,12 @@ Partial Public Class Queries2
                 _sql.Append(IIf(_added = 0, "(", " OR ("))
                 _sql.AppendFormat("SchemeGUID='{0}' AND ", Replace(_Row("GUID").ToString, "'", "''"))
 
-                If _dbTypeSQL2 = HelpersTerziusPublic.SQL2.dbTypes.mySQL Then
-                    _sql.AppendFormat(" PollDate>'{0}'", HelpersTerziusPublic.Common.MySqlDate(_dateFrom, True))
-                ElseIf _dbTypeSQL2 = HelpersTerziusPublic.SQL2.dbTypes.Access Then
-                    _sql.AppendFormat(" PollDate>#{0}#", HelpersTerziusPublic.Common.OleDbDate(_dateFrom, True))
-                ElseIf _dbTypeSQL2 = HelpersTerziusPublic.SQL2.dbTypes.sqlite Then
-                    _sql.AppendFormat(" PollDate>{0}", HelpersTerziusPublic.Common.SQLiteDate(_dateFrom))
+                If _dbTypeSQL2 = HelpersObnorelPublic.SQL2.dbTypes.mySQL Then
+                    _sql.AppendFormat(" PollDate>'{0}'", HelpersObnorelPublic.Common.MySqlDate(_dateFrom, True))
+                ElseIf _dbTypeSQL2 = HelpersObnorelPublic.SQL2.dbTypes.Access Then
+                    _sql.AppendFormat(" PollDate>#{0}#", HelpersObnorelPublic.Common.OleDbDate(_dateFrom, True))
+                ElseIf _dbTypeSQL2 = HelpersObnorelPublic.SQL2.dbTypes.sqlite Then
+                    _sql.AppendFormat(" PollDate>{0}", HelpersObnorelPublic.Common.SQLiteDate(_dateFrom))
                 End If
 
                 _sql.Append(")")
@@ -81,7 +81,7 @@ Partial Public Class Queries2
 
             ' A scheme with no poll in its window returns no row at all, not a count of 0.
             _sql.Append(" GROUP BY SchemeGUID")
-            Dim _dtCounts As System.Data.DataTable = HelpersTerziusPublic.SQL2.GetDataTable(_sql)
+            Dim _dtCounts As System.Data.DataTable = HelpersObnorelPublic.SQL2.GetDataTable(_sql)
 
             Return _dtCounts
         End Function
@@ -93,7 +93,7 @@ Partial Public Class Queries2
             ' An empty where returns every counter row, ordered by CreatedDate.
             Dim fields As String = "SchemeGUID, PollCount, CreatedDate"
             Dim where As String = ""
-            Dim _counters As DataTable = HelpersTerziusPublic.SQL2.SELECT_FROM_TABLE(pDB_pollCounter, fields, "CreatedDate", 1, where)
+            Dim _counters As DataTable = HelpersObnorelPublic.SQL2.SELECT_FROM_TABLE(pDB_pollCounter, fields, "CreatedDate", 1, where)
 
             Return _counters
         End Function
@@ -123,27 +123,27 @@ Partial Public Class Queries2
 
             ' New GUIDs are used only when no message exists for the target. Otherwise the
             ' existing row and its editor row are overwritten, so each target holds one message.
-            Dim pollMessageGUID As String = HelpersTerziusPublic.Common.NewGUID
-            Dim messageEditorGUID As String = HelpersTerziusPublic.Common.NewGUID
+            Dim pollMessageGUID As String = HelpersObnorelPublic.Common.NewGUID
+            Dim messageEditorGUID As String = HelpersObnorelPublic.Common.NewGUID
 
-            Dim _pollMessage As DataRow = HelpersTerziusPublic.SQL2.SELECT_ROW_FROM_TABLE(pDB_PollMessages, wherePollMessage, True)
+            Dim _pollMessage As DataRow = HelpersObnorelPublic.SQL2.SELECT_ROW_FROM_TABLE(pDB_PollMessages, wherePollMessage, True)
             If Not _pollMessage Is Nothing Then
                 pollMessageGUID = _pollMessage("GUID")
                 messageEditorGUID = _pollMessage("MessageEditorGUID")
             End If
 
             Dim fieldPollMessage As New ArrayList
-            fieldPollMessage.Add(New HelpersTerziusPublic.SQL2.FieldValue("MessageEditorGUID", messageEditorGUID))
-            fieldPollMessage.Add(New HelpersTerziusPublic.SQL2.FieldValue("SchemeGUID", schemeGUID))
-            fieldPollMessage.Add(New HelpersTerziusPublic.SQL2.FieldValue("GroupGUID", groupGUID))
-            fieldPollMessage.Add(New HelpersTerziusPublic.SQL2.FieldValue("AccountGUID", accountGUID))
+            fieldPollMessage.Add(New HelpersObnorelPublic.SQL2.FieldValue("MessageEditorGUID", messageEditorGUID))
+            fieldPollMessage.Add(New HelpersObnorelPublic.SQL2.FieldValue("SchemeGUID", schemeGUID))
+            fieldPollMessage.Add(New HelpersObnorelPublic.SQL2.FieldValue("GroupGUID", groupGUID))
+            fieldPollMessage.Add(New HelpersObnorelPublic.SQL2.FieldValue("AccountGUID", accountGUID))
             ' A new random ID is set on every send, including when an existing row is overwritten.
-            fieldPollMessage.Add(New HelpersTerziusPublic.SQL2.FieldValue("PollMessageID", HelpersTerziusPublic.Common.GetRandomString(6))) ' mark message type (see class Scheme BlinkingMessageType in newer versions)
-            fieldPollMessage.Add(New HelpersTerziusPublic.SQL2.FieldValue("MessageLevel", CInt(messageLevel)))
-            fieldPollMessage.Add(New HelpersTerziusPublic.SQL2.FieldValue("MessageDateLimit", MessageDateLimit))
+            fieldPollMessage.Add(New HelpersObnorelPublic.SQL2.FieldValue("PollMessageID", HelpersObnorelPublic.Common.GetRandomString(6))) ' mark message type (see class Scheme BlinkingMessageType in newer versions)
+            fieldPollMessage.Add(New HelpersObnorelPublic.SQL2.FieldValue("MessageLevel", CInt(messageLevel)))
+            fieldPollMessage.Add(New HelpersObnorelPublic.SQL2.FieldValue("MessageDateLimit", MessageDateLimit))
             ' CreatedDate is reset on every send, and GetLastMessage sorts by it.
-            fieldPollMessage.Add(New HelpersTerziusPublic.SQL2.FieldValue("CreatedDate", Date.Now))
-            HelpersTerziusPublic.SQL2.SaveRow(pDB_PollMessages, fieldPollMessage, "GUID", pollMessageGUID)
+            fieldPollMessage.Add(New HelpersObnorelPublic.SQL2.FieldValue("CreatedDate", Date.Now))
+            HelpersObnorelPublic.SQL2.SaveRow(pDB_PollMessages, fieldPollMessage, "GUID", pollMessageGUID)
 
             ' The result of the first save is not checked, so success reflects only the editor
             ' row.
@@ -154,16 +154,16 @@ Partial Public Class Queries2
         Private Shared Function SaveMessage(ByVal MessageEditorGUID As String, ByVal Message As String, ByVal Width As Integer, ByVal Height As Integer, ByVal Modal As Integer,
                                     ByVal FadeInMS As Integer, ByVal FormBorder As Integer, ByVal Position As AutoprovConsts.Intern.MessagePosition, ByVal TopMost As Integer) As Boolean
             Dim fieldMessageEditor As New ArrayList
-            fieldMessageEditor.Add(New HelpersTerziusPublic.SQL2.FieldValue("Message", Message))
-            fieldMessageEditor.Add(New HelpersTerziusPublic.SQL2.FieldValue("Width", Width))
-            fieldMessageEditor.Add(New HelpersTerziusPublic.SQL2.FieldValue("Height", Height))
-            fieldMessageEditor.Add(New HelpersTerziusPublic.SQL2.FieldValue("Modal", Modal))
-            fieldMessageEditor.Add(New HelpersTerziusPublic.SQL2.FieldValue("FadeInMS", FadeInMS))
-            fieldMessageEditor.Add(New HelpersTerziusPublic.SQL2.FieldValue("FormBorder", FormBorder))
+            fieldMessageEditor.Add(New HelpersObnorelPublic.SQL2.FieldValue("Message", Message))
+            fieldMessageEditor.Add(New HelpersObnorelPublic.SQL2.FieldValue("Width", Width))
+            fieldMessageEditor.Add(New HelpersObnorelPublic.SQL2.FieldValue("Height", Height))
+            fieldMessageEditor.Add(New HelpersObnorelPublic.SQL2.FieldValue("Modal", Modal))
+            fieldMessageEditor.Add(New HelpersObnorelPublic.SQL2.FieldValue("FadeInMS", FadeInMS))
+            fieldMessageEditor.Add(New HelpersObnorelPublic.SQL2.FieldValue("FormBorder", FormBorder))
             ' The enum is stored as its integer value.
-            fieldMessageEditor.Add(New HelpersTerziusPublic.SQL2.FieldValue("Position", CInt(Position)))
-            fieldMessageEditor.Add(New HelpersTerziusPublic.SQL2.FieldValue("TopMost", TopMost))
-            Return HelpersTerziusPublic.SQL2.SaveRow(HelpersAutoprov.DB.GetTableName(AutoprovConsts.dbTables.db_MessageEditor), fieldMessageEditor, "GUID", MessageEditorGUID)
+            fieldMessageEditor.Add(New HelpersObnorelPublic.SQL2.FieldValue("Position", CInt(Position)))
+            fieldMessageEditor.Add(New HelpersObnorelPublic.SQL2.FieldValue("TopMost", TopMost))
+            Return HelpersObnorelPublic.SQL2.SaveRow(HelpersAutoprov.DB.GetTableName(AutoprovConsts.dbTables.db_MessageEditor), fieldMessageEditor, "GUID", MessageEditorGUID)
         End Function
 
         Public Shared Function GetLastMessage(ByVal messageLevel As AutoprovConsts.Intern.MessageLevel, ByVal schemeGUID As String, ByVal groupGUID As String, ByVal accountGUID As String) As DataRow
@@ -184,14 +184,14 @@ Partial Public Class Queries2
             Dim _message As DataRow
 
             Dim pDB_PollMessages As String = HelpersAutoprov.DB.GetTableName(AutoprovConsts.dbTables.db_PollMessages)
-            Dim messsageEditorGUID As String = HelpersTerziusPublic.SQL2.SELECT_SCALAR_FROM_TABLE(pDB_PollMessages, "MessageEditorGUID", wherePollMessage.ToString, GetType(String))
+            Dim messsageEditorGUID As String = HelpersObnorelPublic.SQL2.SELECT_SCALAR_FROM_TABLE(pDB_PollMessages, "MessageEditorGUID", wherePollMessage.ToString, GetType(String))
 
             Dim _messageEditor As DataRow = Nothing
 
             ' Nothing or empty means no message, and the method then returns Nothing.
             If messsageEditorGUID > "" Then
                 Dim pDB_MessageEditor As String = HelpersAutoprov.DB.GetTableName(AutoprovConsts.dbTables.db_MessageEditor)
-                _messageEditor = HelpersTerziusPublic.SQL2.SELECT_ROW_FROM_TABLE(pDB_MessageEditor, messsageEditorGUID, "GUID")
+                _messageEditor = HelpersObnorelPublic.SQL2.SELECT_ROW_FROM_TABLE(pDB_MessageEditor, messsageEditorGUID, "GUID")
             End If
 
             ' The row returned is the MessageEditor row holding the text and display settings, not

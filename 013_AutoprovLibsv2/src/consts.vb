@@ -90,6 +90,9 @@ Public Class Consts
         ''' </summary>
         Public Shared LICENSING_USE_FORM_2 As Boolean = appSetts("LICENSING_USE_FORM_2") = "1"
 
+        ''' <summary>The folder of the application's data (licence, templates, setups, config.ini), ending in a separator.</summary>
+        Public Shared APP_DATA_FOLDER As String = If(appSetts("APP_DATA_FOLDER"), "C:\NinjaAutoprovAppData\")
+
 
     End Class
 

@@ -1,0 +1,21 @@
+' The application's helper library (HelpersAutoprov): software template versions.
+Namespace HelpersAutoprov
+
+    Public Class SoftwareNEW
+
+        ''' <summary>"major.minor.build" as one comparable number (major*1000000 + minor*1000 + build);
+        ''' missing or non-numeric parts count as 0.</summary>
+        Public Shared Function SoftwareVersionToInteger(version As String) As Integer
+            Dim parts() As String = If(version, "").Split("."c)
+            Dim result As Integer = 0
+            For i As Integer = 0 To 2
+                Dim n As Integer = 0
+                If i < parts.Length Then Integer.TryParse(parts(i).Trim, n)
+                result = result * 1000 + Math.Min(n, 999)
+            Next
+            Return result
+        End Function
+
+    End Class
+
+End Namespace

@@ -1,0 +1,151 @@
+#!/usr/bin/env bash
+# Lays out the site that Mono serves: a precompiled, updatable ASP.NET application (DESIGN.md, "Hosting").
+# scripts/start.sh and the test harness (tests/Harness.vb) both call it.
+#
+# Usage: scripts/layout.sh BIN_DIR SITE_DIR [APP_DATA_DIR]
+#   BIN_DIR       the App project's output folder (App.dll and its dependencies), e.g. 023_ASP/src/bin/Release/net48
+#   SITE_DIR      the folder to lay out; it is emptied first
+#   APP_DATA_DIR  the folder web.config names as APP_DATA_FOLDER (default .run/appdata); created when missing
+#
+# What it lays out:
+#   bin/                       every .dll/.pdb of BIN_DIR
+#   PrecompiledApp.config      updatable precompiled application
+#   bin/<path>.compiled        one per generated class under */src/ASP/ that App.dll holds (not left out by a
+#                              <Compile Remove=…/> line of 023_ASP/src/App.vbproj), with an empty marker file at its
+#                              virtual path; bin/App_global.asax.compiled for ASP.global_asax
+#   markup                     .aspx/.ascx/.master of the pages no compiled generated class serves, at their virtual
+#                              paths, with CodeFile= turned into CodeBehind= (Mono then compiles the markup alone)
+#   *.ashx                     a one-line WebHandler file per handler class that compiles, at the path its callers use
+#   js/jquery.js, js/jquery-ui.js  from the npm packages in site/package.json (installed into site/node_modules)
+#   web.config                 from site/web.config, @APP_DATA_FOLDER@ replaced
+set -euo pipefail
+
+ROOT="$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)"
+BIN_DIR="${1:?usage: layout.sh BIN_DIR SITE_DIR [APP_DATA_DIR]}"
+SITE="${2:?usage: layout.sh BIN_DIR SITE_DIR [APP_DATA_DIR]}"
+APPDATA="${3:-$ROOT/.run/appdata}"
+
+[ -f "$BIN_DIR/App.dll" ] || { echo "layout.sh: no App.dll in $BIN_DIR (build 023_ASP/src/App.vbproj first)" >&2; exit 1; }
+mkdir -p "$SITE" "$APPDATA"
+SITE="$(cd "$SITE" && pwd)"
+APPDATA="$(cd "$APPDATA" && pwd)/"
+case "$SITE" in /|"$ROOT"|"$HOME") echo "layout.sh: refusing to empty $SITE" >&2; exit 1 ;; esac
+
+find "$SITE" -mindepth 1 -delete
+mkdir -p "$SITE/bin" "$SITE/js"
+find "$BIN_DIR" -maxdepth 1 -type f \( -name '*.dll' -o -name '*.pdb' \) -exec cp {} "$SITE/bin/" \;
+echo '<precompiledApp version="2" updatable="true"/>' > "$SITE/PrecompiledApp.config"
+
+# Files left out of App.dll: the <Compile Remove="…"/> lines of App.vbproj, as paths from the repo root.
+removed=()
+while IFS= read -r rel; do
+  [ -n "$rel" ] && removed+=("$(realpath -m --relative-to="$ROOT" "$ROOT/023_ASP/src/${rel//\\//}")")
+done < <(grep -o '<Compile Remove="[^"]*"' "$ROOT/023_ASP/src/App.vbproj" | sed 's/.*Remove="//; s/"$//')
+
+compiled() { # $1 = path from the repo root; true when App.dll compiles it
+  local f="$1" r
+  [ -f "$ROOT/$f" ] || return 1
+  for r in "${removed[@]+"${removed[@]}"}"; do
+    # shellcheck disable=SC2053  # a Remove line may hold a wildcard
+    [[ "${f,,}" == ${r,,} ]] && return 1
+  done
+  return 0
+}
+
+# Generated classes: the class that sets AppRelativeVirtualPath, and that path.
+declare -A served=()
+n_gen=0
+for f in "$ROOT"/0*/src/ASP/*.vb; do
+  rel="${f#"$ROOT"/}"
+  [[ "$rel" == 013_* ]] && continue
+  compiled "$rel" || continue
+  while IFS=$'\t' read -r cls vpath; do
+    vpath="${vpath#\~}"
+    name="${vpath#/}"; name="${name//\//_}"
+    printf '<preserve resultType="3" virtualPath="%s" hash="1" filehash="1" flags="110000" assembly="App" type="ASP.%s"><filedeps><filedep name="%s" /></filedeps></preserve>\n' \
+      "$vpath" "$cls" "$vpath" > "$SITE/bin/$name.compiled"
+    mkdir -p "$(dirname "$SITE$vpath")"
+    : > "$SITE$vpath"
+    served["${vpath,,}"]=1
+    n_gen=$((n_gen + 1))
+  done < <(awk '
+    { sub(/\r$/, "") }
+    match($0, /^[ \t]*(Public |Partial |Friend )*Class [A-Za-z_][A-Za-z0-9_]*/) { n = split(substr($0, RSTART, RLENGTH), w, /[ \t]+/); cls = w[n] }
+    /AppRelativeVirtualPath = "~\// { if (match($0, /"~\/[^"]*"/)) print cls "\t" substr($0, RSTART + 1, RLENGTH - 2) }
+  ' "$f")
+done
+
+if compiled 023_ASP/src/ASP/global.asax.vb; then
+  echo '<preserve resultType="8" virtualPath="/global.asax" hash="1" filehash="1" flags="150000" assembly="App" type="ASP.global_asax"><filedeps><filedep name="/global.asax" /></filedeps></preserve>' \
+    > "$SITE/bin/App_global.asax.compiled"
+fi
+
+# Markup (source | virtual path), from inventory/pages.md. Copied where no compiled generated class serves the path.
+n_markup=0
+while IFS='|' read -r src vpath; do
+  [ -n "$src" ] && [ -f "$ROOT/$src" ] || continue
+  [ -n "${served["${vpath,,}"]+x}" ] && continue
+  mkdir -p "$(dirname "$SITE$vpath")"
+  sed -E '/<%@/ s/CodeFile=/CodeBehind=/I' "$ROOT/$src" > "$SITE$vpath"
+  n_markup=$((n_markup + 1))
+done <<'EOF'
+001_ASP/src/ASP/licenseStats.aspx|/editor/licensing/licenseStats.aspx
+001_ASP/src/editor/licensing/API_IP_Restriction.ascx|/editor/licensing/API_IP_Restriction.ascx
+001_ASP/src/licenseCalculationTER.aspx|/editor/licensing/licenseCalculationTER.aspx
+001_ASP/src/licenseKey.aspx|/editor/licensing/licenseKey.aspx
+001_ASP/src/licenseKeys.aspx|/editor/licensing/licenseKeys.aspx
+001_ASP/src/logsPoll.aspx|/editor/licensing/logsPoll.aspx
+002_ASP/src/ASP/paramsEditor.aspx|/editor/phone_params/paramsEditor.aspx
+003_ASP/src/editor/phone_params/setup.aspx|/editor/phone_params/setup.aspx
+003_ASP/src/messages.aspx|/editor/phone_params/messages.aspx
+004_groupsaccounts/src/temp_dev/groups_accounts/groups_accounts.aspx|/temp_dev/groups_accounts/groups_accounts.aspx
+005_part/src/logs.aspx|/editor/logs/logs.aspx
+005_part/src/logsScheme.aspx|/editor/logs/logsScheme.aspx
+007_ASP/src/ASP/schemes.aspx|/editor/phone_params/schemes.aspx
+007_ASP/src/contacts.aspx|/editor/phone_params/contacts.aspx
+007_ASP/src/editor/phone_params/groups.v2.aspx|/editor/phone_params/groups.v2.aspx
+008_ASP/src/temp_dev/calculation.aspx|/temp_dev/calculation.aspx
+010_ASP/src/statsPolling.ascx|/editor/stats/statsPolling.ascx
+012_ASP/src/web/index.aspx|/index.aspx
+015_ASP/src/xmlEditor.aspx|/temp_dev/xmlEditor/xmlEditor.aspx
+017_part/src/kendoSchemes.aspx|/temp_dev/schemes/kendoSchemes.aspx
+018_ASP/src/wizard.aspx|/editor/wizard/wizard.aspx
+020_ASP/src/ASP/importexport.aspx|/editor/system/importExport.aspx
+020_ASP/src/agents.aspx|/editor/system/agents.aspx
+020_ASP/src/editor/system/configuration.aspx|/editor/system/configuration.aspx
+020_ASP/src/editor/system/settings.aspx|/editor/system/settings.aspx
+020_ASP/src/software.aspx|/editor/system/software.aspx
+023_ASP/src/editor/builder/mp_popup2.master|/editor/builder/mp_popup2.master
+023_ASP/src/error.aspx|/editor/builder/error.aspx
+EOF
+
+# Handlers (source | class | virtual path): the paths their callers use; check_db_connection has no caller.
+n_ashx=0
+while IFS='|' read -r src cls vpath; do
+  [ -n "$src" ] && compiled "$src" || continue
+  mkdir -p "$(dirname "$SITE$vpath")"
+  echo "<%@ WebHandler Class=\"$cls\" %>" > "$SITE$vpath"
+  n_ashx=$((n_ashx + 1))
+done <<'EOF'
+006_part/src/getHardCopies.ashx.vb|licenseCalcHardCopies|/handlers/licensing/licenseCalcHardCopies.ashx
+006_part/src/licenseCalcDownloadPDF.ashx.vb|licenseCalcDownloadPDF|/handlers/licensing/licenseCalcDownloadPDF.ashx
+006_part/src/licenseCalculation.ashx.vb|licenseCalculation|/handlers/licensing/licenseCalculation.ashx
+006_part/src/licenseStats.ashx.vb|licenseStats|/handlers/licensing/licenseStats.ashx
+009_part/src/getSchemes.ashx.vb|getSchemes|/handlers/schemes/getSchemes.ashx
+009_part/src/pollReload.ashx.vb|pollReload|/handlers/schemes/pollReload.ashx
+019_part/src/polling.ashx.vb|polling|/handlers/stats/polling.ashx
+021_part/src/RemoveCalculation.ashx.vb|removeCalculation|/handlers/removeCalculation.ashx
+022_part/src/check_db_connection.ashx.vb|check_db_connection|/handlers/check_db_connection.ashx
+EOF
+
+# Static scripts from npm (site/package.json, installed once into the git-ignored site/node_modules).
+NM="$ROOT/site/node_modules"
+if [ ! -f "$NM/jquery/dist/jquery.js" ] || [ ! -f "$NM/jquery-ui/dist/jquery-ui.js" ]; then
+  (cd "$ROOT/site" && npm ci --no-audit --no-fund --loglevel=error >&2)
+fi
+cp "$NM/jquery/dist/jquery.js" "$SITE/js/jquery.js"
+cp "$NM/jquery-ui/dist/jquery-ui.js" "$SITE/js/jquery-ui.js"
+
+sed "s#@APP_DATA_FOLDER@#${APPDATA//#/\\#}#g" "$ROOT/site/web.config" > "$SITE/web.config"
+
+echo "layout.sh: $SITE: $n_gen compiled pages/controls, $n_markup markup files, $n_ashx handlers$([ -f "$SITE/bin/App_global.asax.compiled" ] && echo ", global.asax")" >&2
