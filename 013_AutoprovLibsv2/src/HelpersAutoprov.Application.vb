@@ -33,6 +33,19 @@ Namespace Global.HelpersAutoprov
             HelpersObnorelPublic.SQL2.Connections = list
         End Sub
 
+        Public Class v2
+            ''' <summary>Asks the autoprovisioning service at the licence's autoprovURL to reload its data of the given kind
+            ''' (HelpersAutoprov.Services.BuildServiceURL); True when it answered "OK".</summary>
+            Public Shared Function ReloadAutoprovAppicationData(serviceType As AutoprovSharedLibs.Enums.Services.ServiceType) As Boolean
+                If HttpContext.Current Is Nothing Then Return False
+                Dim lic As XLicense.Lic = TryCast(HttpContext.Current.Application("AppVarName_License"), XLicense.Lic)
+                If lic Is Nothing OrElse String.IsNullOrEmpty(lic.autoprovURL) Then Return False
+                Dim status As Net.HttpStatusCode = 0
+                Dim answer As String = HelpersObnorelPublic.HTTP.ReadFromURL(status, Services.BuildServiceURL(lic.autoprovURL, serviceType, "", "", ""), 3)
+                Return status = Net.HttpStatusCode.OK AndAlso answer.Trim = "OK"
+            End Function
+        End Class
+
         Public Class Service
             ''' <summary>The editor runs as the web GUI of the autoprovisioning system.</summary>
             Public Shared Function GetServiceType() As AutoprovSharedLibs.Enums.Services.ServiceType

@@ -14,12 +14,12 @@ Public Class ImportExport
         ' List all tables to be exported
         If exportableTables IsNot Nothing AndAlso exportableTables.Length > 0 Then
             For Each dbTable As dbTables In exportableTables
-                tables.Add([Enum].GetName(GetType(dbTables), dbTable))
+                If Not tables.Contains(DB.GetTableName(dbTable)) Then tables.Add(DB.GetTableName(dbTable))
             Next
         ElseIf notExportableTables IsNot Nothing AndAlso notExportableTables.Length > 0 Then
             For Each dbTable As dbTables In [Enum].GetValues(GetType(dbTables))
                 If Array.IndexOf(notExportableTables, dbTable) < 0 Then
-                    tables.Add([Enum].GetName(GetType(dbTables), dbTable))
+                    If Not tables.Contains(DB.GetTableName(dbTable)) Then tables.Add(DB.GetTableName(dbTable))
                 End If
             Next
         End If

@@ -15,7 +15,7 @@ Friend Module ClientScripts
         If page Is Nothing Then Return
         page.ClientScript.GetPostBackEventReference(control, "")
         page.ClientScript.RegisterStartupScript(GetType(ClientScripts), LibraryKey, Library, True)
-        page.ClientScript.RegisterStartupScript(GetType(ClientScripts), "TSI_" & control.ClientID, script, True)
+        page.ClientScript.RegisterStartupScript(GetType(ClientScripts), "TSI_" & control.ClientID, script & vbLf, True)
     End Sub
 
     ''' <summary>A value as a JavaScript literal (string, number, boolean, null, arrays and dictionaries).</summary>

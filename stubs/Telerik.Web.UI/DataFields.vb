@@ -82,6 +82,13 @@ Friend Module DataFields
         Return Nothing
     End Function
 
+    ''' <summary>A data value as kept in view state: DBNull as Nothing, values that cannot be serialized as their text.</summary>
+    Friend Function ViewStateValue(value As Object) As Object
+        If value Is Nothing OrElse TypeOf value Is DBNull Then Return Nothing
+        If value.GetType().IsSerializable Then Return value
+        Return Convert.ToString(value)
+    End Function
+
     ''' <summary>Compares two values the way key and list lookups need it (as text).</summary>
     Friend Function SameValue(a As Object, b As Object) As Boolean
         Return String.Equals(ToText(a), ToText(b), StringComparison.Ordinal)

@@ -90,7 +90,7 @@ Public Class GridBoundColumn
     End Function
 
     Friend Overrides Sub InitializeCell(cell As TableCell, item As GridDataItem)
-        If item.ShowsEditors AndAlso IsEditable Then
+        If item.ShowsEditorFor(Me) Then
             Dim editor As GridTextBoxColumnEditor = DirectCast(CreateEditor(), GridTextBoxColumnEditor)
             cell.Controls.Add(editor.TextBoxControl)
             item.RegisterEditor(UniqueName, editor)
@@ -138,7 +138,7 @@ Public Class GridCheckBoxColumn
 
     Friend Overrides Sub InitializeCell(cell As TableCell, item As GridDataItem)
         Dim editor As GridCheckBoxColumnEditor = DirectCast(CreateEditor(), GridCheckBoxColumnEditor)
-        Dim editing As Boolean = item.ShowsEditors AndAlso IsEditable
+        Dim editing As Boolean = item.ShowsEditorFor(Me)
         editor.CheckBoxControl.Enabled = editing
         cell.Controls.Add(editor.CheckBoxControl)
         If editing Then item.RegisterEditor(UniqueName, editor)
@@ -194,7 +194,7 @@ Public Class GridDropDownColumn
     End Function
 
     Friend Overrides Sub InitializeCell(cell As TableCell, item As GridDataItem)
-        If item.ShowsEditors AndAlso IsEditable Then
+        If item.ShowsEditorFor(Me) Then
             Dim editor As GridDropDownListColumnEditor = DirectCast(CreateEditor(), GridDropDownListColumnEditor)
             cell.Controls.Add(editor.DropDownListControl)
             item.RegisterEditor(UniqueName, editor)
@@ -261,7 +261,7 @@ Public Class GridTemplateColumn
     End Property
 
     Friend Overrides Sub InitializeCell(cell As TableCell, item As GridDataItem)
-        If item.ShowsEditors AndAlso EditItemTemplate IsNot Nothing Then
+        If item.ShowsEditorFor(Me) Then
             EditItemTemplate.InstantiateIn(cell)
             item.RegisterEditor(UniqueName, New GridTemplateColumnEditor(Me, cell))
         ElseIf ItemTemplate IsNot Nothing Then
@@ -459,6 +459,12 @@ Public MustInherit Class GridColumnEditorBase
         Me.Column = column
     End Sub
     Public ReadOnly Property Column As GridColumn
+    ''' <summary>The input control of the editor (Nothing for template editors).</summary>
+    Friend Overridable ReadOnly Property EditorControl As Control
+        Get
+            Return Nothing
+        End Get
+    End Property
 End Class
 
 Public MustInherit Class GridTextColumnEditor
@@ -475,6 +481,11 @@ Public Class GridTextBoxColumnEditor
         TextBoxControl = textBox
     End Sub
     Public ReadOnly Property TextBoxControl As TextBox
+    Friend Overrides ReadOnly Property EditorControl As Control
+        Get
+            Return TextBoxControl
+        End Get
+    End Property
 End Class
 
 Public MustInherit Class GridDropDownColumnEditor
@@ -491,6 +502,11 @@ Public Class GridDropDownListColumnEditor
         DropDownListControl = ddl
     End Sub
     Public ReadOnly Property DropDownListControl As DropDownList
+    Friend Overrides ReadOnly Property EditorControl As Control
+        Get
+            Return DropDownListControl
+        End Get
+    End Property
 End Class
 
 Public Class GridCheckBoxColumnEditor
@@ -500,6 +516,11 @@ Public Class GridCheckBoxColumnEditor
         CheckBoxControl = checkBox
     End Sub
     Public ReadOnly Property CheckBoxControl As CheckBox
+    Friend Overrides ReadOnly Property EditorControl As Control
+        Get
+            Return CheckBoxControl
+        End Get
+    End Property
 End Class
 
 Public Class GridTemplateColumnEditor

@@ -1,6 +1,7 @@
 ' Stand-in for Telerik UI for ASP.NET AJAX's RadGrid items: the rows of a table view (header, command row,
 ' pager, data rows with their edit form, insert row, group headers, nested detail tables, "no records").
 ' Buttons in the rows raise their Command event; the item passes it up to the grid as a GridCommandEventArgs.
+Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 
@@ -114,10 +115,14 @@ Public MustInherit Class GridItem
             MergeStyle(_owner.OwnerGrid.SelectedItemStyle)
         End If
         If css > "" Then writer.AddAttribute(HtmlTextWriterAttribute.Class, css)
-        Dim style As String = Me.Style.Value
+        Dim style As String = If(Me.Style.Value, "").Trim()
+        If style > "" AndAlso Not style.EndsWith(";") Then style &= ";"
         If Not ForeColor.IsEmpty Then style &= "color:" & Drawing.ColorTranslator.ToHtml(ForeColor) & ";"
         If Not BackColor.IsEmpty Then style &= "background-color:" & Drawing.ColorTranslator.ToHtml(BackColor) & ";"
-        If Not String.IsNullOrEmpty(style) Then writer.AddAttribute(HtmlTextWriterAttribute.Style, style)
+        If style > "" Then writer.AddAttribute(HtmlTextWriterAttribute.Style, style)
+        For Each key As String In Attributes.Keys
+            If key <> "style" AndAlso key <> "class" Then writer.AddAttribute(key, Attributes(key))
+        Next
         writer.RenderBeginTag(HtmlTextWriterTag.Tr)
         RenderRowContents(writer)
         writer.RenderEndTag()
@@ -291,6 +296,13 @@ Public Class GridPagerItem
             link("Next", "&rsaquo;", current < pages - 1, "rgPageNext")
             link("Last", "&raquo;", current < pages - 1, "rgPageLast")
         End If
+        Dim size As Integer = view.PageSize
+        Dim sizes As New SortedSet(Of Integer) From {10, 20, 50, size}
+        sb.Append("<span class=""rgPageSize"">Page size: <select onchange=""" & HttpUtility.HtmlAttributeEncode(grid.PostBackScript(RadGrid.ChangePageSizeCommandName, view.ViewPath, "' + this.value + '")) & """>")
+        For Each n As Integer In sizes
+            sb.AppendFormat("<option value=""{0}""{1}>{0}</option>", n, If(n = size, " selected=""selected""", ""))
+        Next
+        sb.Append("</select></span> ")
         sb.AppendFormat("<span class=""rgInfoPart"">Page {0} of {1}, items {2}</span>", current + 1, pages, view.TotalItemCount)
         Cells(0).Text = sb.ToString()
         RenderSpanningCell(writer, Cells(0))
@@ -443,6 +455,25 @@ Public MustInherit Class GridEditableItem
         _editors.TryGetValue(uniqueName, e)
         Return e
     End Function
+
+    ''' <summary>True when the page replaced the column's editor (e.g. set the cell's Text) while binding; it is then not made again on postbacks.</summary>
+    Friend Function EditorDropped(uniqueName As String) As Boolean
+        Dim dropped As String = TryCast(ViewState("Dropped"), String)
+        Return dropped IsNot Nothing AndAlso dropped.Contains("|" & uniqueName & "|")
+    End Function
+
+    ''' <summary>After ItemDataBound: remembers the editors the page took out of their cells.</summary>
+    Friend Sub RecordDroppedEditors()
+        Dim dropped As String = ""
+        For Each entry As KeyValuePair(Of String, GridColumnEditorBase) In _editors.ToList()
+            Dim c As Control = entry.Value.EditorControl
+            If c IsNot Nothing AndAlso (c.Parent Is Nothing OrElse c.Parent.Parent IsNot Me) Then
+                dropped &= "|" & entry.Key & "|"
+                _editors.Remove(entry.Key)
+            End If
+        Next
+        If dropped > "" Then ViewState("Dropped") = dropped
+    End Sub
 End Class
 
 Public Class GridDataItem
@@ -466,6 +497,11 @@ Public Class GridDataItem
             Return False
         End Get
     End Property
+
+    ''' <summary>True when the cell of the column gets its editor.</summary>
+    Friend Function ShowsEditorFor(column As GridColumn) As Boolean
+        Return ShowsEditors AndAlso column.IsEditable AndAlso Not EditorDropped(column.UniqueName)
+    End Function
 
     ''' <summary>True when the cells carry the column editors (edited in place or in the form, or batch editing).</summary>
     Friend ReadOnly Property ShowsEditors As Boolean
