@@ -14,7 +14,9 @@
 #                              <Compile Remove=…/> line of 023_ASP/src/App.vbproj), with an empty marker file at its
 #                              virtual path; bin/App_global.asax.compiled for ASP.global_asax
 #   markup                     .aspx/.ascx/.master of the pages no compiled generated class serves, at their virtual
-#                              paths, with CodeFile= turned into CodeBehind= (Mono then compiles the markup alone)
+#                              paths, with CodeFile= turned into CodeBehind= (Mono then compiles the markup alone) and
+#                              ValidateRequestMode= dropped (Mono's System.Web lacks it; web.config turns request
+#                              validation off for the whole site)
 #   *.ashx                     a one-line WebHandler file per handler class that compiles, at the path its callers use
 #   js/jquery.js, js/jquery-ui.js  from the npm packages in site/package.json (installed into site/node_modules)
 #   web.config                 from site/web.config, @APP_DATA_FOLDER@ replaced
@@ -86,7 +88,7 @@ while IFS='|' read -r src vpath; do
   [ -n "$src" ] && [ -f "$ROOT/$src" ] || continue
   [ -n "${served["${vpath,,}"]+x}" ] && continue
   mkdir -p "$(dirname "$SITE$vpath")"
-  sed -E '/<%@/ s/CodeFile=/CodeBehind=/I' "$ROOT/$src" > "$SITE$vpath"
+  sed -E '/<%@/ { s/CodeFile=/CodeBehind=/I; s/[[:space:]]+ValidateRequestMode="[^"]*"//I }' "$ROOT/$src" > "$SITE$vpath"
   n_markup=$((n_markup + 1))
 done <<'EOF'
 001_ASP/src/ASP/licenseStats.aspx|/editor/licensing/licenseStats.aspx
@@ -145,6 +147,9 @@ if [ ! -f "$NM/jquery/dist/jquery.js" ] || [ ! -f "$NM/jquery-ui/dist/jquery-ui.
 fi
 cp "$NM/jquery/dist/jquery.js" "$SITE/js/jquery.js"
 cp "$NM/jquery-ui/dist/jquery-ui.js" "$SITE/js/jquery-ui.js"
+
+# The site's own data (App_Data/base_configuration.xml: the base configuration a new database gets).
+cp -r "$ROOT/site/App_Data" "$SITE/"
 
 sed "s#@APP_DATA_FOLDER@#${APPDATA//#/\\#}#g" "$ROOT/site/web.config" > "$SITE/web.config"
 

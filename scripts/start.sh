@@ -3,7 +3,7 @@
 # with their data, logs and pids under .run/. Prints the URL. Running it again first stops what it started before.
 #   scripts/start.sh          build, lay out, (re)start, print the URL
 #   scripts/start.sh stop     stop what it started
-# Settings (env): AUTOPROV_HTTP_PORT (8080), AUTOPROV_FCGI_PORT (9000), AUTOPROV_DB_PORT (3306),
+# Settings (env): AUTOPROV_HTTP_PORT (8080), AUTOPROV_FCGI_PORT (9000), AUTOPROV_SVC_PORT (9310), AUTOPROV_DB_PORT (3306),
 #   AUTOPROV_DB_NAME (autoprov), AUTOPROV_DB_USER (autoprov), AUTOPROV_DB_PASSWORD (autoprov), CONFIGURATION (Release).
 # When a server already listens on AUTOPROV_DB_PORT it is used as it is (and left running); otherwise a MariaDB of
 # its own runs with its data in .run/mariadb/.
@@ -14,6 +14,7 @@ RUN="$ROOT/.run"
 SITE="$ROOT/.site"
 HTTP_PORT="${AUTOPROV_HTTP_PORT:-8080}"
 FCGI_PORT="${AUTOPROV_FCGI_PORT:-9000}"
+SVC_PORT="${AUTOPROV_SVC_PORT:-9310}"
 export AUTOPROV_DB_HOST=127.0.0.1
 export AUTOPROV_DB_PORT="${AUTOPROV_DB_PORT:-3306}"
 export AUTOPROV_DB_NAME="${AUTOPROV_DB_NAME:-autoprov}"
@@ -39,6 +40,7 @@ stop_pid() { # $1 = pid file, $2 = word its command line holds
 stop() {
   stop_pid "$RUN/nginx/nginx.pid" nginx
   stop_pid "$RUN/fastcgi.pid" fastcgi-mono-server4
+  stop_pid "$RUN/autoprov-service.pid" AutoprovService.exe
   [ -f "$RUN/mariadb/pid" ] && bash "$ROOT/scripts/mariadb.sh" stop "$RUN/mariadb"
   return 0
 }
@@ -54,6 +56,10 @@ if ! dotnet build "$ROOT/023_ASP/src/App.vbproj" -c "$CONFIGURATION" -nologo -v:
   echo "build failed, see $RUN/build.log" >&2
   exit 1
 fi
+if ! dotnet build "$ROOT/stubs/AutoprovService/AutoprovService.vbproj" -c "$CONFIGURATION" -nologo -v:q >> "$RUN/build.log" 2>&1; then
+  echo "service stand-in build failed, see $RUN/build.log" >&2
+  exit 1
+fi
 bash "$ROOT/scripts/layout.sh" "$ROOT/023_ASP/src/bin$SLOT/$CONFIGURATION/net48" "$SITE" "$RUN/appdata"
 
 if listening "$AUTOPROV_DB_PORT"; then
@@ -65,9 +71,15 @@ else
   bash "$ROOT/scripts/mariadb.sh" start "$RUN/mariadb" "$AUTOPROV_DB_PORT" "$AUTOPROV_DB_NAME" "$AUTOPROV_DB_USER" "$AUTOPROV_DB_PASSWORD"
 fi
 
-for p in "$FCGI_PORT" "$HTTP_PORT"; do
+for p in "$FCGI_PORT" "$HTTP_PORT" "$SVC_PORT"; do
   listening "$p" && { echo "port 127.0.0.1:$p is taken; set AUTOPROV_HTTP_PORT / AUTOPROV_FCGI_PORT" >&2; exit 1; }
 done
+
+# The stand-in of the autoprovisioning service, on the application's database.
+setsid mono "$ROOT/stubs/AutoprovService/bin$SLOT/$CONFIGURATION/net48/AutoprovService.exe" \
+  "Provider=MySQL;Data Source=127.0.0.1;Port=$AUTOPROV_DB_PORT;Database=$AUTOPROV_DB_NAME;User Id=$AUTOPROV_DB_USER;Password=$AUTOPROV_DB_PASSWORD" \
+  "$SVC_PORT" < /dev/null > "$RUN/autoprov-service.log" 2>&1 &
+echo $! > "$RUN/autoprov-service.pid"
 
 setsid fastcgi-mono-server4 /applications=/:"$SITE" /socket=tcp:127.0.0.1:"$FCGI_PORT" \
   /logfile="$RUN/fastcgi.log" /loglevels=Standard < /dev/null > "$RUN/fastcgi.out" 2>&1 &

@@ -88,7 +88,6 @@ Namespace ASP
             MyBase.FrameworkInitialize()
             Me.__BuildControlTree(Me)
             Me.AddWrappedFileDependencies(__fileDependencies)
-            Me.ValidateRequestMode = ValidateRequestMode.Disabled
         End Sub
 
         <DebuggerNonUserCode()>

@@ -162,7 +162,6 @@ Namespace ASP
             MyBase.FrameworkInitialize()
             BuildControlTree(Me)
             AddWrappedFileDependencies(fileDependencies)
-            ValidateRequestMode = Global.System.Web.UI.ValidateRequestMode.Disabled
         End Sub
 
         Public Overrides Function GetTypeHashCode() As Integer

@@ -99,7 +99,6 @@ Namespace ASP
             MyBase.FrameworkInitialize()
             Me.__BuildControlTree(Me)
             Me.AddWrappedFileDependencies(__fileDependencies)
-            Me.ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
         End Sub
 
         <System.Diagnostics.DebuggerNonUserCode()>

@@ -570,7 +570,6 @@ Public Class editor_licensing_licensekeys_aspx
         MyBase.FrameworkInitialize()
         __BuildControlTree(Me)
         AddWrappedFileDependencies(__fileDependencies)
-        Me.ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
     End Sub
 
     <DebuggerNonUserCode()>

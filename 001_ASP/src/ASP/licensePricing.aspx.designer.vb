@@ -233,7 +233,6 @@ Namespace ASP
             MyBase.FrameworkInitialize()
             __BuildControlTree(Me)
             AddWrappedFileDependencies(__fileDependencies)
-            ValidateRequestMode = ValidateRequestMode.Disabled
         End Sub
 
         <DebuggerNonUserCode>

@@ -182,7 +182,6 @@ Namespace ASP
       AddWrappedFileDependencies(pFileDependencies)
       ' Posted values reach this page without ASP.NET request validation, matching
       ' ValidateRequestMode="Disabled" in the markup.
-      ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
     End Sub
 
     Public Overrides Function GetTypeHashCode() As Integer

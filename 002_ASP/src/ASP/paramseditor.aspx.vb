@@ -243,7 +243,6 @@ Namespace ASP
             AddWrappedFileDependencies(__fileDependencies)
             ' Matches validaterequest="false": posted values containing markup reach the page
             ' without a request validation error.
-            Me.ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
         End Sub
 
         ''' <summary>

@@ -342,7 +342,6 @@ Public Class editor_phone_params_brandfiles_aspx
         MyBase.FrameworkInitialize()
         __BuildControlTree(Me)
         AddWrappedFileDependencies(__fileDependencies)
-        Me.ValidateRequestMode = Global.System.Web.UI.ValidateRequestMode.Disabled
     End Sub
 
     <DebuggerNonUserCode>

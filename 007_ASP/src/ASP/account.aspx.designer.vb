@@ -568,7 +568,6 @@ Public Class editor_phone_params_account_aspx
         MyBase.FrameworkInitialize()
         Me.__BuildControlTree(Me)
         Me.AddWrappedFileDependencies(__fileDependencies)
-        Me.ValidateRequestMode = Global.System.Web.UI.ValidateRequestMode.Disabled
     End Sub
 
     <Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>

@@ -668,7 +668,6 @@ Public Class editor_phone_params_accounts_aspx
         MyBase.FrameworkInitialize()
         Me.__BuildControlTree(Me)
         Me.AddWrappedFileDependencies(__fileDependencies)
-        Me.ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
     End Sub
 
     <System.Diagnostics.DebuggerNonUserCode()>

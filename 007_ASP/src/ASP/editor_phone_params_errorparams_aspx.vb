@@ -92,7 +92,6 @@ Namespace ASP
             __BuildControlTree(Me)
             ' Adds the dependencies: this page, the master page and both code files.
             AddWrappedFileDependencies(__fileDependencies)
-            Me.ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
         End Sub
 
         <System.Diagnostics.DebuggerNonUserCode>

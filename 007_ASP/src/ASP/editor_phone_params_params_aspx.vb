@@ -122,7 +122,6 @@ Namespace ASP
             AddWrappedFileDependencies(__fileDependencies)
             ' Posted values that look like markup are not rejected by request validation on this
             ' page.
-            Me.ValidateRequestMode = Global.System.Web.UI.ValidateRequestMode.Disabled
         End Sub
 
         <DebuggerNonUserCode()>

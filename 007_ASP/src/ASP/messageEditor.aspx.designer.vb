@@ -793,7 +793,6 @@ Public Class editor_phone_params_messageeditor_aspx
         MyBase.FrameworkInitialize()
         __BuildControlTree(Me)
         AddWrappedFileDependencies(__fileDependencies)
-        Me.ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
     End Sub
 
     <System.Diagnostics.DebuggerNonUserCode()>

@@ -1401,7 +1401,6 @@ Namespace ASP
             Me.AddWrappedFileDependencies(__fileDependencies)
             ' This runs after the tree is built, so the setting applies to the page and is
             ' inherited by every child control that does not override it.
-            Me.ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
         End Sub
 
         <DebuggerNonUserCode()>

@@ -482,7 +482,6 @@ Namespace ASP
             AddWrappedFileDependencies(fileDependencies)
             ' Mirrors ValidateRequest="false" in the page directive. Both settings need to stay in
             ' step.
-            Me.ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
         End Sub
 
         <DebuggerNonUserCode>

@@ -298,7 +298,6 @@ Public Class temp_dev_readbaseparams_aspx
         Me.AddWrappedFileDependencies(__fileDependencies)
         ' Posted values containing markup are not rejected for this page or its child controls, so
         ' any of them written back to the page must be encoded.
-        Me.ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
     End Sub
 
     <System.Diagnostics.DebuggerNonUserCode>

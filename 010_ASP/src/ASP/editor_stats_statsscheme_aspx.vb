@@ -85,7 +85,6 @@ Namespace ASP
             MyBase.FrameworkInitialize()
             BuildControlTree(Me)
             AddWrappedFileDependencies(pFileDependencies)
-            ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
         End Sub
 
         Public Overrides Function GetTypeHashCode() As Integer

@@ -34,7 +34,6 @@ Public Class editor_builder_editor_aspx
     Protected Overrides Sub FrameworkInitialize()
         MyBase.FrameworkInitialize()
         BuildControlTree(Me)
-        ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
     End Sub
 End Class
 End Namespace

@@ -376,7 +376,6 @@ Public Class temp_dev_xmleditor_xmleditor_aspx
         MyBase.FrameworkInitialize()
         Me.BuildControlTree(Me)
         Me.AddWrappedFileDependencies(s_fileDependencies)
-        Me.ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
     End Sub
 
     Public Overrides Function GetTypeHashCode() As Integer

@@ -117,7 +117,6 @@ Namespace ASP
             __BuildControlTree(Me)
             AddWrappedFileDependencies(__fileDependencies)
             ' Posted values that contain markup are not rejected on this page.
-            ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
         End Sub
 
         <System.Diagnostics.DebuggerNonUserCode()>

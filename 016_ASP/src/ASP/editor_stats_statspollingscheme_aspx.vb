@@ -119,7 +119,6 @@ Namespace ASP
             __BuildControlTree(Me)
             AddWrappedFileDependencies(__fileDependencies)
             ' Markup inside posted values is accepted here rather than rejected.
-            ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
         End Sub
 
         <System.Diagnostics.DebuggerNonUserCode()>

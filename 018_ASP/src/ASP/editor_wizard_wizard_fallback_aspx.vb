@@ -86,7 +86,6 @@ Namespace ASP
         Protected Overrides Sub FrameworkInitialize()
             MyBase.FrameworkInitialize()
             BuildControlTree(Me)
-            ValidateRequestMode = ValidateRequestMode.Disabled
         End Sub
 
     End Class

@@ -846,7 +846,6 @@ Namespace ASP
             Me.AddWrappedFileDependencies(__fileDependencies)
             ' Request validation is off for this page. Posted values that contain markup-like text
             ' such as "<b>" reach the code-behind without raising HttpRequestValidationException.
-            Me.ValidateRequestMode = ValidateRequestMode.Disabled
         End Sub
 
         <System.Diagnostics.DebuggerNonUserCode()>

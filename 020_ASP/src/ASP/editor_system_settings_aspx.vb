@@ -272,7 +272,6 @@ Namespace ASP
             ' This matches ValidateRequest="false". Posted values containing markup, such as a
             ' password with angle brackets, reach the page without raising
             ' HttpRequestValidationException.
-            ValidateRequestMode = Global.System.Web.UI.ValidateRequestMode.Disabled
         End Sub
 
         ''' <summary>

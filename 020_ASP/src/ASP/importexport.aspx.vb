@@ -581,7 +581,6 @@ Namespace ASP
             ' Request validation is off for this page, matching validateRequest="false". Posted
             ' text that contains markup reaches the handlers unchanged instead of raising an
             ' error.
-            Me.ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
         End Sub
 
         <DebuggerNonUserCode()>

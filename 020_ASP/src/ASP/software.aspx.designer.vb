@@ -738,7 +738,6 @@ Public Class editor_system_software_aspx
 
         Me.AddWrappedFileDependencies(__fileDependencies)
 
-        Me.ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
 
     End Sub
 

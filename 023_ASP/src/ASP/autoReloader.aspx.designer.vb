@@ -153,7 +153,6 @@ Public Class editor_builder_autoreloader_aspx
         MyBase.FrameworkInitialize()
         Me.__BuildControlTree(Me)
         Me.AddWrappedFileDependencies(__fileDependencies)
-        Me.ValidateRequestMode = Global.System.Web.UI.ValidateRequestMode.Disabled
     End Sub
 
     <System.Diagnostics.DebuggerNonUserCode()>

@@ -21,7 +21,6 @@ Namespace ASP
         Protected Overrides Sub FrameworkInitialize()
             MyBase.FrameworkInitialize()
             InitializeCulture()
-            ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
         End Sub
 
         Public Overrides Function GetTypeHashCode() As Integer

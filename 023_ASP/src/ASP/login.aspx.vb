@@ -613,7 +613,6 @@ Namespace ASP
             ' Request validation is off for this page, and child controls inherit Disabled unless
             ' they set their own mode. Text posted from the boxes therefore reaches the
             ' code-behind without the framework's markup check.
-            Me.ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
         End Sub
 
         <System.Diagnostics.DebuggerNonUserCode()>
