@@ -190,7 +190,15 @@ Public Class Browser
         Return Nothing
     End Function
 
-    Private Function Send(verb As String, url As String, body As Byte()) As HostResponse
+    ''' <summary>Runs the shared method t.methodName(args) inside the host within a request of this browser, so
+    ''' HttpContext.Current.Session is its session (e.g. to place the logged-in agent's SessionVars).</summary>
+    Public Function Invoke(t As Type, methodName As String, ParamArray args As Object()) As Object
+        Dim result = _host.InvokeIn(Build("GET", Host.InvokePath, Nothing), t.FullName, methodName, args)
+        KeepCookies(DirectCast(result(1), HostResponse))
+        Return result(0)
+    End Function
+
+    Private Function Build(verb As String, url As String, body As Byte()) As HostRequest
         Dim q = url.IndexOf("?"c)
         Dim req As New HostRequest With {
             .Verb = verb,
@@ -204,8 +212,18 @@ Public Class Browser
             req.Body = body
             req.Headers.Add(New String() {"Content-Type", "application/x-www-form-urlencoded; charset=utf-8"})
         End If
+        Return req
+    End Function
 
-        Dim r = _host.Process(req)
+    Private Function Send(verb As String, url As String, body As Byte()) As HostResponse
+        Dim r = _host.Process(Build(verb, url, body))
+        KeepCookies(r)
+        Last = r
+        LastUrl = url
+        Return r
+    End Function
+
+    Private Sub KeepCookies(r As HostResponse)
         For Each h In r.Headers
             If Not h(0).Equals("Set-Cookie", StringComparison.OrdinalIgnoreCase) Then Continue For
             Dim pair = h(1).Split(";"c)(0)
@@ -219,10 +237,7 @@ Public Class Browser
                 Cookies(name) = value
             End If
         Next
-        Last = r
-        LastUrl = url
-        Return r
-    End Function
+    End Sub
 
     ''' <summary>An absolute path for url, which may be relative to the last URL ("../../x.aspx", "x.aspx?y=1").</summary>
     Private Function Resolve(url As String) As String

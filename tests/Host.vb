@@ -67,6 +67,11 @@ Public Class Host
     ''' serializable or Nothing.
     ''' </summary>
     Public Function Invoke(typeName As String, methodName As String, args As Object()) As Object
+        Return InvokeIn(New HostRequest With {.Path = InvokePath}, typeName, methodName, args)(0)
+    End Function
+
+    ''' <summary>As Invoke, within the given request (a browser's, so with its session cookie); answers {result, response}.</summary>
+    Public Function InvokeIn(request As HostRequest, typeName As String, methodName As String, args As Object()) As Object()
         Dim t As Type = Type.GetType(typeName)
         If t Is Nothing Then
             For Each a In AppDomain.CurrentDomain.GetAssemblies()
@@ -88,14 +93,15 @@ Public Class Host
                           End Try
                           Return Nothing
                       End Function
+        Dim r As HostResponse
         Try
-            Dim r = Process(New HostRequest With {.Path = InvokePath})
+            r = Process(request)
             If failure IsNot Nothing Then Throw New InvalidOperationException(typeName & "." & methodName & " failed in the host: " & failure.ToString())
             If r.Status <> 200 Then Throw New InvalidOperationException("invoke request answered " & r.Status & ": " & r.Text)
         Finally
             PendingCall = Nothing
         End Try
-        Return result
+        Return New Object() {result, r}
     End Function
 End Class
 
