@@ -3,7 +3,7 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports HelpersObnorelPublic
 Imports HelpersObnorelTelerik
-Imports Queries2
+Imports AutoprovLibs.v2.Queries2
 
 Public Class editor_system_agent
     Inherits System.Web.UI.Page
@@ -393,7 +393,7 @@ Public Class editor_system_agent
 
             'schemes
             hid_Schemes.Value = CStr(_agentRow("Schemes"))
-            Dim arrSchemes As ArrayList = Common.StringToArrayList(CStr(_agentRow("Schemes")), ";", GetType(String))
+            Dim arrSchemes As ArrayList = HelpersObnorelPublic.Common.StringToArrayList(CStr(_agentRow("Schemes")), ";", GetType(String))
             Dim schemeGUID As String
             Dim foundItem As ListItem
             For Each schemeGUID In arrSchemes
@@ -426,7 +426,7 @@ Public Class editor_system_agent
         End If
         Dim agentGUID As String = hid_GUID.Value
         If agentGUID = "" Then
-            agentGUID = Common.NewGUID(32)
+            agentGUID = HelpersObnorelPublic.Common.NewGUID(32)
         End If
 
 
@@ -468,7 +468,7 @@ Public Class editor_system_agent
                 listRights.Add(CInt(rightType))
             End If
         Next
-        rightsValue = Common.ArrayToString(listRights, ";")
+        rightsValue = HelpersObnorelPublic.Common.ArrayToString(listRights, ";")
         agentTypeInt = CInt(IIf(selAgentType = HelpersObnorelPublic.Enums.AgentType.AdminAgency, 0, 1))
 
         If Agents.Save(agentGUID, isCorrente, agentTypeInt, rightsValue, setAllRights, schemesValue, setAllSchemes _

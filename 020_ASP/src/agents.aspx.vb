@@ -1,7 +1,7 @@
 Imports System.Resources
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports Consts
+Imports AutoprovLibs.v2.Consts
 Imports Helpers.Common
 Imports HelpersObnorelPublic
 Imports HelpersObnorelPublic.Enums

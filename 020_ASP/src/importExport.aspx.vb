@@ -10,8 +10,8 @@ Imports HelpersObnorelPublic
 Imports Helpers.Common
 Imports Helpers.Controls
 Imports HelpersAutoprov
-Imports Queries2.Agents
-Imports Queries2.ImportExport
+Imports AutoprovLibs.v2.Queries2.Agents
+Imports AutoprovLibs.v2.Queries2.ImportExport
 
 ''' <summary>
 ''' Admin page that exports selected data to a .bin download, imports such files, and copies the
@@ -320,7 +320,7 @@ Public Class editor_system_importExport
         If expData IsNot Nothing AndAlso expData.Length > 0 Then
             ' The timestamp pattern yyyyMMdd_HHmmss gives 15 characters, so file names sort by
             ' time.
-            Dim file As String = String.Format("export_ninja_autoprov_{0}.bin", Format(Now, "yyyyMMdd_HHmmss"))
+            Dim file As String = String.Format("export_ninja_autoprov_{0}.bin", Strings.Format(Now, "yyyyMMdd_HHmmss"))
 
             HTTP.ResponseBYTE(expData, file, HTTP.ResponseType.Download, Nothing)
         End If
@@ -399,7 +399,7 @@ Public Class editor_system_importExport
         End If
 
         ' The same table list is used in btn_ExportToFallback_Click; keep both in step.
-        Dim tablesArray As AutoprovConsts.dbTables() = {primates, agents, groups, messages, params, profiles, box2i, codec, templates, socials, pictures}
+        Dim tablesArray As AutoprovConsts.dbTables() = {primates, agents, groups, messages, AutoprovConsts.dbTables.params, profiles, box2i, codec, templates, socials, pictures}
         Dim primaryServerInfo As XLicense.LicPrimaryServer
         Dim expData() As Byte
         Dim URL_import As String
@@ -454,7 +454,7 @@ Public Class editor_system_importExport
         If Not _license.enableFallback Then Exit Sub
         If _license.fallbackAutoprovURL = "" Then Exit Sub
 
-        Dim tablesArray As AutoprovConsts.dbTables() = {primates, agents, groups, messages, params, profiles, box2i, codec, templates, socials, pictures}
+        Dim tablesArray As AutoprovConsts.dbTables() = {primates, agents, groups, messages, AutoprovConsts.dbTables.params, profiles, box2i, codec, templates, socials, pictures}
         Dim expData() As Byte
         Dim URL_import, report As String
 
@@ -501,7 +501,7 @@ Public Class editor_system_importExport
             If requireReloadSchemes Then
                 ' requireReloadSchemes is overwritten with the result of UpdateSchemes, so the
                 ' report line below appears only if that update returned True.
-                requireReloadSchemes = Queries2.Agents.UpdateSchemes(vars.agent.GUID, Common.ArrayToString(vars.agent.Schemes, ";"))
+                requireReloadSchemes = Queries2.Agents.UpdateSchemes(vars.agent.GUID, HelpersObnorelPublic.Common.ArrayToString(vars.agent.Schemes, ";"))
             End If
 
             report_b = New StringBuilder
@@ -537,7 +537,7 @@ Public Class editor_system_importExport
 
         If data IsNot Nothing Then
             ' The size is added only when data exists. The empty-upload message has no size line.
-            report &= String.Format("<br>Total: <b>{0}</b> bytes", Common.GetFileSize(data.Length, True))
+            report &= String.Format("<br>Total: <b>{0}</b> bytes", HelpersObnorelPublic.Common.GetFileSize(data.Length, True))
         End If
 
         sb.Append(eol & "$(document).ready(function(){")

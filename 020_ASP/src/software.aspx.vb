@@ -1,8 +1,8 @@
 Imports HelpersAutoprov
-Imports HelpersTerziusPublic
-Imports HelpersTerziusTelerik
+Imports HelpersObnorelPublic
+Imports HelpersObnorelTelerik
 
-Partial Class editor_system_software
+Partial Public Class editor_system_software
     Inherits System.Web.UI.Page
     Implements System.Web.SessionState.IRequiresSessionState
 
@@ -275,7 +275,7 @@ Partial Class editor_system_software
                     Try
                         If (SoftwareNEW.SoftwareVersionToInteger(MyVersion) < SoftwareNEW.SoftwareVersionToInteger(Version) _
                             Or
-                            HelpersTerziusPublic.Common.StringToDouble(Build) < HelpersTerziusPublic.Common.StringToDouble(InfoOnline)) Then
+                            HelpersObnorelPublic.Common.StringToDouble(Build) < HelpersObnorelPublic.Common.StringToDouble(InfoOnline)) Then
                             ShowUpdate = True
                         End If
                     Catch ex As Exception
