@@ -355,6 +355,7 @@ Public Class editor_system_configuration
         If Queries2.Config.Save(guid, AprTemplatePath, DownloadContentType, DownloadFileName, UseCryptedParams) Then
             ' The GUID is kept only after a successful save, so a later save uses the same record.
             hid_configGUID.Value = guid
+            success = True
         End If
 
         '----------------------------------------------------------------------------------------------
@@ -404,7 +405,7 @@ Public Class editor_system_configuration
             sFileExtension = IO.Path.GetExtension(fileName).ToLower
             ' Checked again on the server, independent of the browser script.
             If sFileExtension <> ".jpg" Then
-                HelpersObnorelPublic.Scripts.RegisterBlockHeader(String.Format("alert({0})", _a_uploadFile), "")
+                HelpersObnorelPublic.Scripts.RegisterBlockHeader(String.Format("alert('{0}')", _a_uploadFile), "")
                 Exit Sub
             End If
 
@@ -426,7 +427,7 @@ Public Class editor_system_configuration
                 Catch ex As Exception
                     ' A disk write failure only shows a message; the setting saved in the database
                     ' stays.
-                    HelpersObnorelPublic.Scripts.RegisterBlockHeader(String.Format("alert({0})", _a_cannotUploadFile), "")
+                    HelpersObnorelPublic.Scripts.RegisterBlockHeader(String.Format("alert('{0}')", _a_cannotUploadFile), "")
                 End Try
             End If
         End If

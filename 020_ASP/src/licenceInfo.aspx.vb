@@ -566,7 +566,7 @@ Public Class editor_system_license
     Protected Sub btn_downloadLicense_Click(sender As Object, e As ImageClickEventArgs) Handles btn_downloadLicense.Click
         ' Same path the upload handler writes. On disk the file is named "licence.lic", but the
         ' download is offered as "license.lic".
-        Dim licPath_ As String = Path.Combine("C:\NinjaAutoprovAppData\", "licence.lic")
+        Dim licPath_ As String = Path.Combine(Consts.ConfigManager.APP_DATA_FOLDER, "licence.lic")
         Dim arr_() As Byte = HelpersObnorelPublic.InOut.FileToByteArray("", licPath_)
 
         HelpersObnorelPublic.HTTP.ResponseBYTE(arr_, "license.lic", HelpersObnorelPublic.HTTP.ResponseType.Force, Nothing)
@@ -595,7 +595,7 @@ Public Class editor_system_license
                 End If
 
                 'Save file
-                filez_(0).SaveAs(Path.Combine("C:\NinjaAutoprovAppData\", "licence.lic"))
+                filez_(0).SaveAs(Path.Combine(Consts.ConfigManager.APP_DATA_FOLDER, "licence.lic"))
 
                 'Reload new setup details
                 Application.Lock()

@@ -221,12 +221,12 @@ Partial Public Class editor_system_software
             templateURL = _license.Brands(1).TemplateURL
         End If
 
-        Path = String.Format("{0}{1}.exe", "C:\NinjaAutoprovAppData\Templates\", brandName)
+        Path = String.Format("{0}{1}.exe", Consts.ConfigManager.APP_DATA_FOLDER & "Templates\", brandName)
         If IO.File.Exists(Path) = False Then
             Dim searchPattern As String = String.Format("{0}_*.exe", brandName)
-            If IO.Directory.Exists("C:\NinjaAutoprovAppData\Templates\") = False Then IO.Directory.CreateDirectory("C:\NinjaAutoprovAppData\Templates\")
+            If IO.Directory.Exists(Consts.ConfigManager.APP_DATA_FOLDER & "Templates\") = False Then IO.Directory.CreateDirectory(Consts.ConfigManager.APP_DATA_FOLDER & "Templates\")
 
-            Dim array() As String = IO.Directory.GetFiles("C:\NinjaAutoprovAppData\Templates\", searchPattern, IO.SearchOption.TopDirectoryOnly)
+            Dim array() As String = IO.Directory.GetFiles(Consts.ConfigManager.APP_DATA_FOLDER & "Templates\", searchPattern, IO.SearchOption.TopDirectoryOnly)
 
             If array.Length > 0 Then
                 Path = array(array.Length - 1)
@@ -343,7 +343,7 @@ Partial Public Class editor_system_software
 
     Private Sub UpdateSoftware(ByVal index As Integer, ByVal brandName As String, ByVal templateURL As String, ByVal gridToUpdate As Telerik.Web.UI.RadGrid)
         Dim obtainedFile() As Byte
-        Dim path As String = String.Format("{0}{1}.exe", "C:\NinjaAutoprovAppData\Templates\", brandName)
+        Dim path As String = String.Format("{0}{1}.exe", Consts.ConfigManager.APP_DATA_FOLDER & "Templates\", brandName)
 
         obtainedFile = HTTP.DownloadFromURL(templateURL)
 
@@ -532,7 +532,7 @@ Partial Public Class editor_system_software
         dt.Columns.Add(New DataColumn(_i_version, GetType(String)))
         dt.Columns.Add(New DataColumn(_i_build, GetType(String)))
 
-        Dim d As New IO.DirectoryInfo("C:\NinjaAutoprovAppData\Templates\")
+        Dim d As New IO.DirectoryInfo(Consts.ConfigManager.APP_DATA_FOLDER & "Templates\")
         If brandEnabled Then
             If IO.Directory.Exists(d.FullName) = False Then IO.Directory.CreateDirectory(d.FullName)
 
