@@ -1,7 +1,7 @@
 Imports System.Resources
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports AutoprovLibs.v2.Consts
+Imports URLs = AutoprovLibs.v2.Consts.URLs
 Imports Helpers.Common
 Imports HelpersObnorelPublic
 Imports HelpersObnorelPublic.Enums
