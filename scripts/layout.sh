@@ -111,6 +111,7 @@ done <<'EOF'
 012_ASP/src/web/index.aspx|/index.aspx
 015_ASP/src/xmlEditor.aspx|/temp_dev/xmlEditor/xmlEditor.aspx
 017_part/src/kendoSchemes.aspx|/temp_dev/schemes/kendoSchemes.aspx
+018_ASP/src/editor/builder/mp_wizard.master|/editor/builder/mp_wizard.master
 018_ASP/src/wizard.aspx|/editor/wizard/wizard.aspx
 020_ASP/src/ASP/importexport.aspx|/editor/system/importExport.aspx
 020_ASP/src/agents.aspx|/editor/system/agents.aspx

@@ -23,7 +23,7 @@ Partial Class editor_wizard_wizard
         _license = CType(Application("AppVarName_License"), Lic)
 
         ''' Verifico che lo stato del server vada bene
-        If _license.serverType = Enums.ServerType.Fallback Then
+        If _license.serverType = XLicense.Enums.ServerType.Fallback Then
             ''' Redirect su wizard fallback
             Response.Redirect("../../editor/wizard/wizard_fallback.aspx")
         End If

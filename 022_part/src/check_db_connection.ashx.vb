@@ -9,8 +9,8 @@ Public Class check_db_connection : Implements System.Web.IHttpHandler
 	Public Sub ProcessRequest(ByVal context As System.Web.HttpContext) Implements System.Web.IHttpHandler.ProcessRequest
 		Dim handlerData As String = context.Request.QueryString("data")
 		Dim jss As New System.Web.Script.Serialization.JavaScriptSerializer
-		Dim request As Structures.HandlerRequest.DbConnection = jss.Deserialize(Of Structures.HandlerRequest.DbConnection)(handlerData)
-		Dim response As Structures.HandlerResponse.DbConnection = New Structures.HandlerResponse.DbConnection
+		Dim request As AutoprovLibs.v2.Structures.HandlerRequest.DbConnection = jss.Deserialize(Of AutoprovLibs.v2.Structures.HandlerRequest.DbConnection)(handlerData)
+		Dim response As AutoprovLibs.v2.Structures.HandlerResponse.DbConnection = New AutoprovLibs.v2.Structures.HandlerResponse.DbConnection
 
 		Select Case request.ConnectionType
 			Case SQL2.dbTypes.MYSQL
@@ -18,15 +18,16 @@ Public Class check_db_connection : Implements System.Web.IHttpHandler
 				Dim conn As Devart.Data.Universal.UniConnection = New Devart.Data.Universal.UniConnection(ConnectionString)
 				Try
 					conn.Open()
-					response.CouldOpenConnection = conn.State = Data.ConnectionState.Open
+					response.CouldOpenConnection = conn.State = System.Data.ConnectionState.Open
 					conn.Close()
 				Catch ex As Devart.Data.Universal.UniException
-					response.Errors.Add(New Structures.HandlerResponse.DbConnection.Error(Structures.HandlerResponse.DbConnection.ErrorType.Exception, ex.Message))
+					response.Errors.Add(New AutoprovLibs.v2.Structures.HandlerResponse.DbConnection.Error(AutoprovLibs.v2.Structures.HandlerResponse.DbConnection.ErrorType.Cannot_open_database_connection, ex.Message))
 				End Try
 			Case SQL2.dbTypes.SQLEXPRESS
 			Case SQL2.dbTypes.MSSQL
 			Case SQL2.dbTypes.DB2
 		End Select
+		context.Response.Write(jss.Serialize(response))
 
 	End Sub
 
