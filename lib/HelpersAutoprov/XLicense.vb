@@ -13,8 +13,9 @@ Namespace HelpersAutoprov
                 Client = 3
                 Primary = 4
                 Secondary = 5
-                FallBack = 6
                 Scalable = 7
+                Live = Web2
+                FallBack = Web2_UserHub
             End Enum
 
             Public Enum Modules
