@@ -35,6 +35,7 @@ case "$SITE" in /|"$ROOT"|"$HOME") echo "layout.sh: refusing to empty $SITE" >&2
 
 find "$SITE" -mindepth 1 -delete
 mkdir -p "$SITE/bin" "$SITE/js"
+mkdir -p "$SITE/skins/default/images"   # the image folder the configuration page writes the login logo into
 find "$BIN_DIR" -maxdepth 1 -type f \( -name '*.dll' -o -name '*.pdb' \) -exec cp {} "$SITE/bin/" \;
 echo '<precompiledApp version="2" updatable="true"/>' > "$SITE/PrecompiledApp.config"
 

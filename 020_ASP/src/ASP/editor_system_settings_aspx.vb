@@ -8,6 +8,7 @@ Namespace ASP
     <System.Runtime.CompilerServices.CompilerGlobalScope>
     Public Class editor_system_settings_aspx
         Inherits Global.editor_system_settings
+        Implements System.Web.SessionState.IRequiresSessionState
 
         ''' <summary>
         ''' These fields are shared by every instance, so the dependency list is built once per
