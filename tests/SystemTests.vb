@@ -314,7 +314,7 @@ Public Class SystemTests
         Dim remote As String = OtherDb.Fresh("svc"), local As String = OtherDb.Fresh("site")
         OtherDb.Use(remote, Sub() NewAgent(remoteLogin, False))
         Dim agents As String = TestDb.Table(AutoprovConsts.dbTables.Agents)
-        Using svc As New ServiceStandIn(remote)
+        Using svc As New Service(remote)
             Harness.Invoke(GetType(SystemSteps), "PlaceLicence", serverType, "", If(primary, "", svc.Url), "")
             Harness.Invoke(GetType(SystemSteps), "UseDatabase", local)
             Try
@@ -451,6 +451,144 @@ Public Class SystemTests
     End Sub
 #End Region
 
+    ''' <summary>Other databases on the test server: made fresh with the application's tables, and used by the test process.</summary>
+    Friend NotInheritable Class OtherDb
+
+        Public Shared Function ConnectionString(name As String) As String
+            Return SQL2.BuildConnectionString_MYSQL(Harness.DbHost, Harness.DbPort, name, Harness.DbUser, Harness.DbPassword, 300, False, True)
+        End Function
+
+        ''' <summary>The database "&lt;test database&gt;_&lt;suffix&gt;", made anew with the tables of a Web2 server.</summary>
+        Public Shared Function Fresh(suffix As String) As String
+            TestDb.Ready()
+            Dim name As String = Harness.DbName & "_" & suffix
+            Assert.True(SQL2.ExecuteCommand("DROP DATABASE IF EXISTS `" & name & "`"))
+            Assert.True(SQL2.ExecuteCommand("CREATE DATABASE `" & name & "`"))
+            Use(name, Sub() HelpersAutoprov.Queries.CheckDB.CheckDbTables(HelpersAutoprov.XLicense.Enums.ServerType.Web2, True, True))
+            Return name
+        End Function
+
+        ''' <summary>Runs action with the test process's data layer on the named database.</summary>
+        Public Shared Sub Use(name As String, action As Action)
+            Dim saved = SQL2.Connections
+            SQL2.Connections = New List(Of SQL2.DB_Connection) From {New SQL2.DB_Connection(0, "", SQL2.dbTypes.MySQL, ConnectionString(name))}
+            Try
+                action()
+            Finally
+                SQL2.Connections = saved
+            End Try
+        End Sub
+
+    End Class
+
+    ''' <summary>The autoprovisioning service stand-in (stubs/AutoprovService) on a free 127.0.0.1 port, on a database of its own.</summary>
+    Private NotInheritable Class Service
+        Implements IDisposable
+
+        Private ReadOnly _process As Process
+        Public ReadOnly Url As String
+
+        Public Sub New(database As String)
+            Dim port As Integer = FreePort()
+            Url = String.Format("http://127.0.0.1:{0}/", port)
+            Dim testDir = Path.GetDirectoryName(New Uri(GetType(Service).Assembly.CodeBase).LocalPath)
+            Dim root = Harness.Shared.Root
+            Dim exe = Path.Combine(root, "stubs", "AutoprovService", testDir.Substring(Path.Combine(root, "tests").Length).TrimStart(Path.DirectorySeparatorChar), "AutoprovService.exe")
+            Assert.True(File.Exists(exe), exe)
+            _process = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" {2}", exe, OtherDb.ConnectionString(database), port)) With {
+                                     .UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim started = _process.StandardOutput.ReadLine()
+            Assert.Contains("listening", started)
+        End Sub
+
+        Public Shared Function FreePort() As Integer
+            Dim l As New Sockets.TcpListener(IPAddress.Loopback, 0)
+            l.Start()
+            Dim port As Integer = DirectCast(l.LocalEndpoint, IPEndPoint).Port
+            l.Stop()
+            Return port
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Process.Start("kill", "-TERM " & _process.Id).WaitForExit()
+            If Not _process.WaitForExit(10000) Then _process.Kill()
+            _process.Dispose()
+        End Sub
+
+    End Class
+
+    ''' <summary>The vendor's download site for software.aspx: files the test made, served on 127.0.0.1.</summary>
+    Private NotInheritable Class DownloadSite
+        Implements IDisposable
+
+        Private ReadOnly _listener As New HttpListener
+        Private ReadOnly _files As New Dictionary(Of String, Byte())
+        Public ReadOnly Url As String
+
+        Public Sub New()
+            Url = String.Format("http://127.0.0.1:{0}/download/", Service.FreePort())
+            _listener.Prefixes.Add(Url)
+            _listener.Start()
+            Threading.ThreadPool.QueueUserWorkItem(AddressOf Serve)
+        End Sub
+
+        Public Sub Put(name As String, content As Byte())
+            SyncLock _files
+                _files(name) = content
+            End SyncLock
+        End Sub
+
+        Private Sub Serve(state As Object)
+            Do
+                Dim ctx As HttpListenerContext
+                Try
+                    ctx = _listener.GetContext()
+                Catch ex As Exception
+                    Exit Do
+                End Try
+                Dim content As Byte() = Nothing
+                SyncLock _files
+                    _files.TryGetValue(ctx.Request.Url.AbsolutePath.Substring(New Uri(Url).AbsolutePath.Length), content)
+                End SyncLock
+                ctx.Response.StatusCode = If(content Is Nothing, 404, 200)
+                If content IsNot Nothing Then ctx.Response.OutputStream.Write(content, 0, content.Length)
+                ctx.Response.Close()
+            Loop
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            _listener.Close()
+        End Sub
+
+    End Class
+
+    ''' <summary>A softphone template as the download site holds it: a program with a product and a file version.</summary>
+    Private NotInheritable Class SoftwareTemplate
+
+        Public Shared Function Make(productVersion As String, fileVersion As String) As Byte()
+            Dim dir As String = Path.Combine(Path.GetTempPath(), "tpl" & Common.NewGUID(8))
+            Directory.CreateDirectory(dir)
+            Try
+                Dim name As New Reflection.AssemblyName("Brand1") With {.Version = New Version(fileVersion)}
+                Dim ab = AppDomain.CurrentDomain.DefineDynamicAssembly(name, Reflection.Emit.AssemblyBuilderAccess.Save, dir)
+                ab.SetCustomAttribute(New Reflection.Emit.CustomAttributeBuilder(GetType(Reflection.AssemblyFileVersionAttribute).GetConstructor({GetType(String)}), {fileVersion}))
+                ab.SetCustomAttribute(New Reflection.Emit.CustomAttributeBuilder(GetType(Reflection.AssemblyInformationalVersionAttribute).GetConstructor({GetType(String)}), {productVersion}))
+                Dim mb = ab.DefineDynamicModule("Brand1.exe", "Brand1.exe")
+                Dim tb = mb.DefineType("Template")
+                Dim main = tb.DefineMethod("Main", Reflection.MethodAttributes.Public Or Reflection.MethodAttributes.Static, GetType(Void), Type.EmptyTypes)
+                main.GetILGenerator().Emit(Reflection.Emit.OpCodes.Ret)
+                tb.CreateType()
+                ab.SetEntryPoint(main)
+                ab.DefineVersionInfoResource()
+                ab.Save("Brand1.exe")
+                Return File.ReadAllBytes(Path.Combine(dir, "Brand1.exe"))
+            Finally
+                Directory.Delete(dir, True)
+            End Try
+        End Function
+
+    End Class
+
 End Class
 
 ''' <summary>Steps of the system pages' tests that run inside the host (Harness.Invoke, Browser.Invoke).</summary>
@@ -478,7 +616,7 @@ Public Class SystemSteps
     Public Shared Sub UseDatabase(name As String)
         Dim conf = AutoprovLibs.v2.Config.GetConfig(True, 0)
         conf.dbConnections.Clear()
-        conf.dbConnections.Add(New AutoprovLibs.v2.Structures.Config.dbConnection With {.Index = 0, .ID = "", .Type = SQL2.dbTypes.MySQL, .ConnectionString = OtherDb.ConnectionString(name)})
+        conf.dbConnections.Add(New AutoprovLibs.v2.Structures.Config.dbConnection With {.Index = 0, .ID = "", .Type = SQL2.dbTypes.MySQL, .ConnectionString = SystemTests.OtherDb.ConnectionString(name)})
         AutoprovLibs.v2.Config.SaveConfig(conf)
         HelpersAutoprov.Application.SetDbConnectionsII(True)
     End Sub
@@ -494,144 +632,6 @@ Public Class SystemSteps
 
     Public Shared Function SitePath() As String
         Return HttpRuntime.AppDomainAppPath
-    End Function
-
-End Class
-
-''' <summary>Other databases on the test server: made fresh with the application's tables, and used by the test process.</summary>
-Public NotInheritable Class OtherDb
-
-    Public Shared Function ConnectionString(name As String) As String
-        Return SQL2.BuildConnectionString_MYSQL(Harness.DbHost, Harness.DbPort, name, Harness.DbUser, Harness.DbPassword, 300, False, True)
-    End Function
-
-    ''' <summary>The database "&lt;test database&gt;_&lt;suffix&gt;", made anew with the tables of a Web2 server.</summary>
-    Public Shared Function Fresh(suffix As String) As String
-        TestDb.Ready()
-        Dim name As String = Harness.DbName & "_" & suffix
-        Assert.True(SQL2.ExecuteCommand("DROP DATABASE IF EXISTS `" & name & "`"))
-        Assert.True(SQL2.ExecuteCommand("CREATE DATABASE `" & name & "`"))
-        Use(name, Sub() HelpersAutoprov.Queries.CheckDB.CheckDbTables(HelpersAutoprov.XLicense.Enums.ServerType.Web2, True, True))
-        Return name
-    End Function
-
-    ''' <summary>Runs action with the test process's data layer on the named database.</summary>
-    Public Shared Sub Use(name As String, action As Action)
-        Dim saved = SQL2.Connections
-        SQL2.Connections = New List(Of SQL2.DB_Connection) From {New SQL2.DB_Connection(0, "", SQL2.dbTypes.MySQL, ConnectionString(name))}
-        Try
-            action()
-        Finally
-            SQL2.Connections = saved
-        End Try
-    End Sub
-
-End Class
-
-''' <summary>The autoprovisioning service stand-in (stubs/AutoprovService) on a free 127.0.0.1 port, on a database of its own.</summary>
-Public NotInheritable Class ServiceStandIn
-    Implements IDisposable
-
-    Private ReadOnly _process As Process
-    Public ReadOnly Url As String
-
-    Public Sub New(database As String)
-        Dim port As Integer = FreePort()
-        Url = String.Format("http://127.0.0.1:{0}/", port)
-        Dim testDir = Path.GetDirectoryName(New Uri(GetType(ServiceStandIn).Assembly.CodeBase).LocalPath)
-        Dim root = Harness.Shared.Root
-        Dim exe = Path.Combine(root, "stubs", "AutoprovService", testDir.Substring(Path.Combine(root, "tests").Length).TrimStart(Path.DirectorySeparatorChar), "AutoprovService.exe")
-        Assert.True(File.Exists(exe), exe)
-        _process = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" {2}", exe, OtherDb.ConnectionString(database), port)) With {
-                                 .UseShellExecute = False, .RedirectStandardOutput = True})
-        Dim started = _process.StandardOutput.ReadLine()
-        Assert.Contains("listening", started)
-    End Sub
-
-    Public Shared Function FreePort() As Integer
-        Dim l As New Sockets.TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        Dim port As Integer = DirectCast(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-        Return port
-    End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Process.Start("kill", "-TERM " & _process.Id).WaitForExit()
-        If Not _process.WaitForExit(10000) Then _process.Kill()
-        _process.Dispose()
-    End Sub
-
-End Class
-
-''' <summary>The vendor's download site for software.aspx: files the test made, served on 127.0.0.1.</summary>
-Public NotInheritable Class DownloadSite
-    Implements IDisposable
-
-    Private ReadOnly _listener As New HttpListener
-    Private ReadOnly _files As New Dictionary(Of String, Byte())
-    Public ReadOnly Url As String
-
-    Public Sub New()
-        Url = String.Format("http://127.0.0.1:{0}/download/", ServiceStandIn.FreePort())
-        _listener.Prefixes.Add(Url)
-        _listener.Start()
-        Threading.ThreadPool.QueueUserWorkItem(AddressOf Serve)
-    End Sub
-
-    Public Sub Put(name As String, content As Byte())
-        SyncLock _files
-            _files(name) = content
-        End SyncLock
-    End Sub
-
-    Private Sub Serve(state As Object)
-        Do
-            Dim ctx As HttpListenerContext
-            Try
-                ctx = _listener.GetContext()
-            Catch ex As Exception
-                Exit Do
-            End Try
-            Dim content As Byte() = Nothing
-            SyncLock _files
-                _files.TryGetValue(ctx.Request.Url.AbsolutePath.Substring(New Uri(Url).AbsolutePath.Length), content)
-            End SyncLock
-            ctx.Response.StatusCode = If(content Is Nothing, 404, 200)
-            If content IsNot Nothing Then ctx.Response.OutputStream.Write(content, 0, content.Length)
-            ctx.Response.Close()
-        Loop
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        _listener.Close()
-    End Sub
-
-End Class
-
-''' <summary>A softphone template as the download site holds it: a program with a product and a file version.</summary>
-Public NotInheritable Class SoftwareTemplate
-
-    Public Shared Function Make(productVersion As String, fileVersion As String) As Byte()
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "tpl" & Common.NewGUID(8))
-        Directory.CreateDirectory(dir)
-        Try
-            Dim name As New Reflection.AssemblyName("Brand1") With {.Version = New Version(fileVersion)}
-            Dim ab = AppDomain.CurrentDomain.DefineDynamicAssembly(name, Reflection.Emit.AssemblyBuilderAccess.Save, dir)
-            ab.SetCustomAttribute(New Reflection.Emit.CustomAttributeBuilder(GetType(Reflection.AssemblyFileVersionAttribute).GetConstructor({GetType(String)}), {fileVersion}))
-            ab.SetCustomAttribute(New Reflection.Emit.CustomAttributeBuilder(GetType(Reflection.AssemblyInformationalVersionAttribute).GetConstructor({GetType(String)}), {productVersion}))
-            Dim mb = ab.DefineDynamicModule("Brand1.exe", "Brand1.exe")
-            Dim tb = mb.DefineType("Template")
-            Dim main = tb.DefineMethod("Main", Reflection.MethodAttributes.Public Or Reflection.MethodAttributes.Static, GetType(Void), Type.EmptyTypes)
-            main.GetILGenerator().Emit(Reflection.Emit.OpCodes.Ret)
-            tb.CreateType()
-            ab.SetEntryPoint(main)
-            ab.DefineVersionInfoResource()
-            ab.Save("Brand1.exe")
-            Return File.ReadAllBytes(Path.Combine(dir, "Brand1.exe"))
-        Finally
-            Directory.Delete(dir, True)
-        End Try
     End Function
 
 End Class

@@ -1,6 +1,6 @@
-' The maker's general helper library (HelpersObnorelPublic): the rights an agent can hold, under the names
-' the pages use. The numbers are the application's (AutoprovLibs.v2.Enums.Rights): a view right is odd and its
-' edit right is the next number; NA (0) marks "no such right".
+' The maker's general helper library (HelpersObnorelPublic): the rights an agent can hold. The numbers are the
+' application's (AutoprovLibs.v2.Enums.Rights: a view right is odd and its edit right the next number), under the
+' names the pages use where they name them; NA (0) marks "no such right".
 Namespace HelpersObnorelPublic
 
     Partial Public Module Enums
@@ -9,8 +9,7 @@ Namespace HelpersObnorelPublic
             NA = 0
             SystemAgentsList = 11
             SystemAgentsEdit = 12
-            Page_Agents_View = 11
-            Page_SchemesView = 21
+            SchemesShow = 21
             SchemesEdit = 22
             ContactsShow = 25
             ContactsEdit = 26
@@ -24,24 +23,23 @@ Namespace HelpersObnorelPublic
             ParamsEdit = 42
             ParamsEditorShow = 43
             ParamsEditorEdit = 44
-            Page_ErrorParams_View = 45
+            ParamsErrorsShow = 45
             ParamsErrorsEdit = 46
-            Page_Texts_View = 51
+            MessagesShow = 51
             MessagesEdit = 52
             FormsShow = 55
             FormsEdit = 56
-            Page_Logs_View = 61
+            LogsShow = 61
             LogsDelete = 62
             AllLogsShow = 65
             AllLogsDelete = 66
             PollStatsShow = 67
-            Page_ImportExport_View = 71
             EditImportExport = 72
-            Page_DSUpdate_View = 81
+            SoftwareShow = 81
             SoftwareEdit = 82
-            Page_Configuration_View = 91
+            ConfigurationShow = 91
             ConfigurationEdit = 92
-            Page_Versions_View = 95
+            LicenseShow = 95
             LicenseEdit = 96
             LicenseKeysShow = 121
             LicenseKeysEdit = 122
