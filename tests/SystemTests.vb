@@ -296,6 +296,7 @@ Public Class SystemTests
             OtherDb.Use(empty, Sub() Assert.Equal(1, SQL2.SELECT_COUNT_FROM_TABLE(TestDb.Table(AutoprovConsts.dbTables.Agents), String.Format("LoginName='{0}'", login))))
         Finally
             Harness.Invoke(GetType(Site), "UseTestDatabase")
+            OtherDb.Drop(empty)
         End Try
     End Sub
 
@@ -341,6 +342,8 @@ Public Class SystemTests
                 Harness.Invoke(GetType(Site), "UseTestDatabase")
             End Try
         End Using
+        OtherDb.Drop(remote)
+        OtherDb.Drop(local)
     End Sub
 
     <Fact>
@@ -467,6 +470,10 @@ Public Class SystemTests
             Use(name, Sub() HelpersAutoprov.Queries.CheckDB.CheckDbTables(HelpersAutoprov.XLicense.Enums.ServerType.Web2, True, True))
             Return name
         End Function
+
+        Public Shared Sub Drop(name As String)
+            SQL2.ExecuteCommand("DROP DATABASE IF EXISTS `" & name & "`")
+        End Sub
 
         ''' <summary>Runs action with the test process's data layer on the named database.</summary>
         Public Shared Sub Use(name As String, action As Action)
