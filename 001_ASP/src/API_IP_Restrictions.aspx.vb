@@ -4,7 +4,7 @@ Imports HelpersAutoprov
 Imports HelpersAutoprov.XLicense
 Imports HelpersObnorelPublic
 
-Partial Class editor_licensing_API_IP_Restrictions
+Partial Public Class editor_licensing_API_IP_Restrictions
     Inherits System.Web.UI.Page
 
 

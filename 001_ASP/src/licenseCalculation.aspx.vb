@@ -397,8 +397,8 @@ Partial Class editor_licensing_licenseCalculation
 
         _license = CType(Application("AppVarName_License"), XLicense.Lic)
         With vars.agent
-            _rightShow = _license.Licensing.Enabled And PageRights.HasRight(vars.agent, AgentRights.LicenseCalculation.show)
-            _rightEdit = _license.Licensing.Enabled And PageRights.HasRight(vars.agent, AgentRights.LicenseCalculation.edit)
+            _rightShow = _license.Licensing.Enabled And PageRights.HasRight(vars.agent, AutoprovConsts.AgentRights.LicenseCalculation.show)
+            _rightEdit = _license.Licensing.Enabled And PageRights.HasRight(vars.agent, AutoprovConsts.AgentRights.LicenseCalculation.edit)
             PageRights.HasPageRights(vars.agent, _rightShow, _rightEdit, "You are not allowed to see this page!")
 
             _IsWwwMyProvisioningSuperAdmin = HelpersAutoprov.Common.IsMelvaRexSuperAdmin(_license.customerGUID, vars.agent.AgentType)

@@ -5,13 +5,13 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
 Imports Telerik.Web.UI
-Imports HelpersTerziusPublic
+Imports HelpersObnorelPublic
 Imports System.Text
 Imports HelpersAutoprov
 Imports AutoprovConsts
 Imports AutoprovLibs
 
-Partial Class editor_licensing_licenseCalculationTER
+Partial Public Class editor_licensing_licenseCalculationTER
     Inherits System.Web.UI.Page
 
     ''' <summary>
@@ -85,11 +85,11 @@ Partial Class editor_licensing_licenseCalculationTER
         End Function
 
         Friend Shared Function GetHistory(customerGUID As String, schemeGUID As String, calcMonth As Date) As List(Of DBGenerics.History)
-            Dim indate As String = Common.MySqlDate(calcMonth, True)
+            Dim indate As String = HelpersObnorelPublic.Common.MySqlDate(calcMonth, True)
             ' BETWEEN includes both ends, so the upper bound is one second before the same point
             ' next month. For a calcMonth at midnight on the 1st, this covers the whole month up
             ' to 23:59:59 on its last day.
-            Dim outdate As String = Common.MySqlDate(Common.MySqlDate(calcMonth.AddMonths(1).AddSeconds(-1), True), True)
+            Dim outdate As String = HelpersObnorelPublic.Common.MySqlDate(HelpersObnorelPublic.Common.MySqlDate(calcMonth.AddMonths(1).AddSeconds(-1), True), True)
 
             Dim filter As New ArrayList
             filter.Add(String.Format("CustomerGUID='{0}'", SqlEscape(customerGUID)))
@@ -106,7 +106,7 @@ Partial Class editor_licensing_licenseCalculationTER
             filter.Add(String.Format("SchemeGUID='{0}'", SqlEscape(schemeGUID)))
             ' Compares the date alone, so a stored row matches only when its CalculationMonth
             ' holds the same date as calcMonth.
-            filter.Add(String.Format("CalculationMonth='{0}'", Common.MySqlDate(calcMonth, False)))
+            filter.Add(String.Format("CalculationMonth='{0}'", HelpersObnorelPublic.Common.MySqlDate(calcMonth, False)))
 
             Dim dt As DataTable = SQL2.SELECT_FROM_TABLE(DBTables.requestCalculation, filter)
             Return Data.DataTableToList(Of DBGenerics.Calculation)(dt)
@@ -136,7 +136,7 @@ Partial Class editor_licensing_licenseCalculationTER
         Friend Class History
             Property CustomerGUID As String
             Property SchemeGUID As String
-            Property RequestType As Enums.ServiceRequestType
+            Property RequestType As HelpersAutoprov.Enums.ServiceRequestType
             Property InvoiceNumber As String
             Property CustomerNumber As String
             Property LicenseKey As String
@@ -208,7 +208,7 @@ Partial Class editor_licensing_licenseCalculationTER
             Public LicenseKey As String
             Public CreatedDate As Date
             Public Quantity As Integer
-            Public RequestType As Enums.ServiceRequestType
+            Public RequestType As HelpersAutoprov.Enums.ServiceRequestType
         End Class
 
         Friend Class objLicenseRequestCalculation
@@ -527,7 +527,7 @@ Partial Class editor_licensing_licenseCalculationTER
 
             Dim pdfBYTE As Byte() = PDF.PrintPDF()
 
-            theGUID = Common.NewGUID(32)
+            theGUID = HelpersObnorelPublic.Common.NewGUID(32)
 
             Dim fieldValues As New List(Of SQL2.FieldValue)
             fieldValues.Add(New SQL2.FieldValue("CustomerGUID", customerGUID))
@@ -599,7 +599,7 @@ Partial Class editor_licensing_licenseCalculationTER
             deleteStr.AppendFormat("CustomerGUID='{0}'", SqlEscape(customerGUID))
             deleteStr.AppendFormat(" AND SchemeGUID='{0}'", SqlEscape(schemeGUID))
             ' Strictly earlier months only; rows for calculationMonth itself and later are kept.
-            deleteStr.AppendFormat(" AND CalculationMonth<'{0}'", Common.MySqlDate(calculationMonth, True))
+            deleteStr.AppendFormat(" AND CalculationMonth<'{0}'", HelpersObnorelPublic.Common.MySqlDate(calculationMonth, True))
 
             SQL2.DELETE_FROM_TABLE(DBTables.requestCalculationUpdates, deleteStr)
             SQL2.DELETE_FROM_TABLE(DBTables.requestCalculationCancellations, deleteStr)
@@ -655,7 +655,7 @@ Partial Class editor_licensing_licenseCalculationTER
         pRightEdit = _license.Licensing.Enabled And PageRights.HasRight(vars.agent, 132)
         PageRights.HasPageRights(vars.agent, pRightShow, pRightEdit, "You are not allowed to see this page!")
 
-        _IsWwwMyProvisioningSuperAdmin = Common.IsGlobalIpTelSuperAdmin(_license.customerGUID, vars.agent.AgentType)
+        _IsWwwMyProvisioningSuperAdmin = HelpersAutoprov.Common.IsGlobalIpTelSuperAdmin(_license.customerGUID, vars.agent.AgentType)
         LoadJS()
         LoadCSS()
     End Sub
@@ -880,17 +880,17 @@ Partial Class editor_licensing_licenseCalculationTER
             Dim customerNumber As String = prevInvoice.CustomerNumber
             Dim licenseKey As String = prevInvoice.LicenseKey
             Dim quantity As String = prevInvoice.Quantity
-            If prevInvoice.RequestType = Enums.ServiceRequestType.[New] Then
+            If prevInvoice.RequestType = HelpersAutoprov.Enums.ServiceRequestType.[New] Then
                 ' Same inclusive day count as MonthCalculation but without the 30-day cap, so a
                 ' licence created on the 1st of a 31-day month gets 31 days.
                 Dim calculationDays As Integer = ((Date.DaysInMonth(prevInvoice.CreatedDate.Year, prevInvoice.CreatedDate.Month) - prevInvoice.CreatedDate.Day + 1))
                 Queries.SaveCalculation(customerGUID, schemeGUID, invoiceNumber, customerNumber, licenseKey, unitPrice, quantity, calculationDays, thisMonth)
                 results_Invoices.Add(New Objects.objLicenseRequestCalculation("", invoiceNumber, customerNumber, licenseKey, unitPrice, quantity, calculationDays, thisMonth))
-            ElseIf prevInvoice.RequestType = Enums.ServiceRequestType.Cancel Then
+            ElseIf prevInvoice.RequestType = HelpersAutoprov.Enums.ServiceRequestType.Cancel Then
                 ' The cancellation is queued two months ahead, so the licence is still carried
                 ' into next month.
                 Queries.SaveCalculationCancellation(customerGUID, schemeGUID, invoiceNumber, customerNumber, licenseKey, calculationMonth:=thisMonth.AddMonths(2))
-            ElseIf prevInvoice.RequestType = Enums.ServiceRequestType.Update Then
+            ElseIf prevInvoice.RequestType = HelpersAutoprov.Enums.ServiceRequestType.Update Then
                 Dim lastCalc As Objects.objLicenseRequestCalculation = LastMonthCalculations.Find(Function(x) x.InvoiceNumber = invoiceNumber And _
                                                                           x.CustomerNumber = customerNumber And _
                                                                           x.LicenseKey = licenseKey)
@@ -936,11 +936,11 @@ Partial Class editor_licensing_licenseCalculationTER
             Dim cancellation As DBGenerics.History = lastMonthHistory.Find(Function(x) x.CustomerGUID = customerGUID And _
                                                                                  x.SchemeGUID = schemeGUID And _
                                                                                  x.LicenseKey = prevCalc.LicenseKey And _
-                                                                                 x.RequestType = Enums.ServiceRequestType.Cancel)
+                                                                                 x.RequestType = HelpersAutoprov.Enums.ServiceRequestType.Cancel)
             Dim update As DBGenerics.History = lastMonthHistory.Find(Function(x) x.CustomerGUID = customerGUID And _
                                                                            x.SchemeGUID = schemeGUID And _
                                                                            x.LicenseKey = prevCalc.LicenseKey And _
-                                                                           x.RequestType = Enums.ServiceRequestType.Update)
+                                                                           x.RequestType = HelpersAutoprov.Enums.ServiceRequestType.Update)
             ' An exact match on key, invoice number and customer number is tried first. If none
             ' exists, any row with the same key supplies the dates and the billing flag.
             Dim licKey As DBGenerics.LicenseKey = LicenseKeys.Find(Function(x) x.LicenseKey = prevCalc.LicenseKey And _
@@ -1009,7 +1009,7 @@ Partial Class editor_licensing_licenseCalculationTER
             End If
             ' Only New requests add rows here. Cancel and Update requests of this month are picked
             ' up by next month's run through lastMonthHistory.
-            If hist.RequestType = Enums.ServiceRequestType.[New] Then
+            If hist.RequestType = HelpersAutoprov.Enums.ServiceRequestType.[New] Then
                 ' Days are counted from the creation day to the end of that month, both days
                 ' included. A licence created on the 21st of a 31-day month gets 31 − 21 + 1 = 11
                 ' days.
@@ -1049,10 +1049,10 @@ Partial Class editor_licensing_licenseCalculationTER
         '* CALCULATION: LOAD DATA OF LAST MONTH AND THIS MONTH
         'GET DATA FROM LAST MONTH
         Dim filter As String = String.Format("CustomerGUID='{0}' AND SchemeGUID='{1}' AND CalculationMonth='{2}'", _
-                                             SqlEscape(customerGUID), SqlEscape(schemeGUID), Common.MySqlDate(thisMonth.AddMonths(-1)))
+                                             SqlEscape(customerGUID), SqlEscape(schemeGUID), HelpersObnorelPublic.Common.MySqlDate(thisMonth.AddMonths(-1)))
         'GET DATA FROM THIS MONTH
         Dim filterLast As String = String.Format("CustomerGUID='{0}' AND SchemeGUID='{1}' AND CalculationMonth='{2}'", _
-                             SqlEscape(customerGUID), SqlEscape(schemeGUID), Common.MySqlDate(thisMonth))
+                             SqlEscape(customerGUID), SqlEscape(schemeGUID), HelpersObnorelPublic.Common.MySqlDate(thisMonth))
 
         ' The previous month's stored rows, which are rolled forward.
         Dim dtLastCalculation As DataTable = SQL2.SELECT_FROM_TABLE(DBTables.requestCalculation, filter)
@@ -1082,7 +1082,7 @@ Partial Class editor_licensing_licenseCalculationTER
         Dim filterHistory As New StringBuilder
         filterHistory.AppendFormat("CustomerGUID='{0}'", SqlEscape(customerGUID))
         filterHistory.AppendFormat(" AND SchemeGUID='{0}'", SqlEscape(schemeGUID))
-        filterHistory.AppendFormat(" AND CreatedDate BETWEEN '{0}' AND '{1}'", Common.MySqlDate(thisMonth, True), Common.MySqlDate(thisMonth.AddMonths(1).AddSeconds(-1), True))
+        filterHistory.AppendFormat(" AND CreatedDate BETWEEN '{0}' AND '{1}'", HelpersObnorelPublic.Common.MySqlDate(thisMonth, True), HelpersObnorelPublic.Common.MySqlDate(thisMonth.AddMonths(1).AddSeconds(-1), True))
         Dim dtThisMonth As DataTable = SQL2.SELECT_FROM_TABLE(DBTables.requestHistory, "*", "CreatedDate", SQL2.OrderBY.ASC, filterHistory.ToString)
 
         For Each dr As DataRow In dtThisMonth.Rows

@@ -11,7 +11,7 @@ Imports HelpersObnorelTelerik.RadGrid
 Imports HelpersObnorelTelerik.Style
 Imports HelpersObnorelPublic.Resources
 Imports AutoprovConsts
-Imports Structures.Licensing
+Imports AutoprovLibs.v2.Structures.Licensing
 Imports AutoprovLibs.v1.JugglerLicenser
 Imports System.Text
 Imports System.Web
@@ -148,7 +148,7 @@ Partial Class editor_licensing_licenseKeys
         If Not IsPostBack Then
             LoadObjects()
         Else
-            Dim sb As New Text.StringBuilder
+            Dim sb As New StringBuilder
             For Each dItem As GridDataItem In rGrid.MasterTableView.Items
                 If dItem.Expanded Then sb.AppendFormat("{0};", GetKeyValue(dItem, _i_GUID))
             Next
@@ -247,8 +247,8 @@ Partial Class editor_licensing_licenseKeys
         tBox_FilterPhoneID.Columns = 24
         With dd_FilterTrialKeys
             .Items.Add(New ListItem(pt_all, -1))
-            .Items.Add(New ListItem(pt_notTrials, CInt(Filter.ShowTrials.notTrials)))
-            .Items.Add(New ListItem(pt_onlyTrials, CInt(Filter.ShowTrials.onlyTrials)))
+            .Items.Add(New ListItem(pt_notTrials, CInt(Filter.ShowTrials.ShowNotTrials)))
+            .Items.Add(New ListItem(pt_onlyTrials, CInt(Filter.ShowTrials.ShowOnlyTrials)))
         End With
         With dd_FilterDeleted
             .Items.Add(New ListItem(pt_all, -1))
@@ -338,8 +338,8 @@ Partial Class editor_licensing_licenseKeys
         tBox_FilterInvoiceNumber.Text = ""
         tBox_FilterLicenseKey.Text = ""
         tBox_FilterPhoneID.Text = ""
-        SetSelectedItem(dd_FilterTrialKeys, Filter.ShowTrials.notTrials)
-        SetSelectedItem(dd_FilterDeleted, Filter.ShowDeleted.notDeleted)
+        SetSelectedItem(dd_FilterTrialKeys, Filter.ShowTrials.ShowNotTrials)
+        SetSelectedItem(dd_FilterDeleted, Filter.ShowDeleted.ShowOnlyNotDeleted)
     End Sub
 
     Protected Sub rCal_ValidUntil_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles rCal_ValidUntil.Init
@@ -595,7 +595,7 @@ Partial Class editor_licensing_licenseKeys
                 sb.AppendFormat(" licenseYear=""{0}""", licenseDate.Year)
                 sb.AppendFormat(" licenseMonth=""{0}""", licenseDate.Month)
                 sb.AppendFormat(" licenseDay=""{0}""", licenseDate.Day)
-                sb.AppendFormat(" />{0}", FormatDate(validDate, vars.Language, False, False, False, True))
+                sb.AppendFormat(" />{0}", HelpersObnorelPublic.Formatting.FormatDate(validDate, vars.Language, False, False, False, True))
                 dItem(_i_validUntil).Text = sb.ToString
             End If
             'LICENSE ERROR LOGS

@@ -26,7 +26,7 @@ Partial Class editor_licensing_licensePricing
 #Region "RadGrid: definitions"
 
     'Columns 
-    Private pGridCols As New List(Of GridColumn)
+    Private pGridCols As New List(Of HelpersObnorelTelerik.RadGrid.GridColumn)
 
     Private Const pc_edit As String = "COMMAND_Edit"
     Private Const pc_delete As String = "COMMAND_Delete"
@@ -193,19 +193,19 @@ Partial Class editor_licensing_licensePricing
 
             'Columns
             With pGridCols
-                .Add(New GridColumn(pi_GUID, False, "", 0, System.Web.UI.WebControls.HorizontalAlign.NotSet, System.Web.UI.WebControls.HorizontalAlign.NotSet))
-                .Add(New GridColumn(pi_CustomerGUID, False, "", 0, System.Web.UI.WebControls.HorizontalAlign.NotSet, System.Web.UI.WebControls.HorizontalAlign.NotSet))
-                .Add(New GridColumn(pi_SchemeGUID, False, "", 0, System.Web.UI.WebControls.HorizontalAlign.NotSet, System.Web.UI.WebControls.HorizontalAlign.NotSet))
+                .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(pi_GUID, False, "", 0, System.Web.UI.WebControls.HorizontalAlign.NotSet, System.Web.UI.WebControls.HorizontalAlign.NotSet))
+                .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(pi_CustomerGUID, False, "", 0, System.Web.UI.WebControls.HorizontalAlign.NotSet, System.Web.UI.WebControls.HorizontalAlign.NotSet))
+                .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(pi_SchemeGUID, False, "", 0, System.Web.UI.WebControls.HorizontalAlign.NotSet, System.Web.UI.WebControls.HorizontalAlign.NotSet))
 
                 'Edit commands
-                .Add(New GridColumn(pc_edit, True, 1, Telerik.Web.UI.GridButtonColumnType.ImageButton, ""))
+                .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(pc_edit, True, 1, Telerik.Web.UI.GridButtonColumnType.ImageButton, ""))
 
                 'Columns editable
-                .Add(New GridColumn(pi_CalculationStart, True, ph_CalculationStart, 0, System.Web.UI.WebControls.HorizontalAlign.NotSet, System.Web.UI.WebControls.HorizontalAlign.NotSet))
-                .Add(New GridColumn(pi_UnitPrice, True, ph_UnitPrice, 0, System.Web.UI.WebControls.HorizontalAlign.NotSet, System.Web.UI.WebControls.HorizontalAlign.NotSet))
+                .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(pi_CalculationStart, True, ph_CalculationStart, 0, System.Web.UI.WebControls.HorizontalAlign.NotSet, System.Web.UI.WebControls.HorizontalAlign.NotSet))
+                .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(pi_UnitPrice, True, ph_UnitPrice, 0, System.Web.UI.WebControls.HorizontalAlign.NotSet, System.Web.UI.WebControls.HorizontalAlign.NotSet))
 
                 'Delete command
-                .Add(New GridColumn(pc_delete, True, "", 1, Telerik.Web.UI.GridButtonColumnType.ImageButton, pt_delete, pa_delete, "ico16_delete.png"))
+                .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(pc_delete, True, "", 1, Telerik.Web.UI.GridButtonColumnType.ImageButton, pt_delete, pa_delete, "ico16_delete.png"))
             End With
 
             ' ----------------------------------------

@@ -203,7 +203,7 @@ Partial Class editor_licensing_licenseErrorLogs
     End Sub
 
     Protected Sub rGrid_NeedDataSource(ByVal source As Object, ByVal e As Telerik.Web.UI.GridNeedDataSourceEventArgs) Handles rGrid.NeedDataSource
-        Dim MD5 As String = "8D2482810CE603973D50"
+        Dim MD5 As String = Request.QueryString("key")
         ' GetErrorLogs receives both table names. The grid reads pDM_errorLogs through DataMember,
         ' and ItemDataBound reads pDM_schems.
         Me.rGrid.DataSource = Queries2.Licensing.GetErrorLogs(MD5, pDM_errorLogs, pDM_schems)

@@ -1,12 +1,12 @@
 Imports System.Data
 Imports System.Data.SqlClient
 
-Imports HelpersTerziusPublic.SQL2
-Imports Structures
+Imports HelpersObnorelPublic.SQL2
+Imports AutoprovLibs.v2.Structures
 
 Imports AutoprovLibs.v2
 Imports AutoprovLibs.v2.Web
-Imports HelpersTerziusPublic
+Imports HelpersObnorelPublic
 Imports HelpersAutoprov
 Imports HelpersAutoprov.Web
 
@@ -43,7 +43,7 @@ Public Class licenseCalcHardCopies
         dt = SELECT_FROM_TABLE(tableName, sqlFields, "", Nothing, sqlWhere, 0)
 
         Dim o As IList(Of AutoprovLibs.v2.Structures.DB.ninja_keys_request_license_calculation_hardcopy)
-        o = HelpersTerziusPublic.Data.DataTableToList(Of AutoprovLibs.v2.Structures.DB.ninja_keys_request_license_calculation_hardcopy)(dt)
+        o = HelpersObnorelPublic.Data.DataTableToList(Of AutoprovLibs.v2.Structures.DB.ninja_keys_request_license_calculation_hardcopy)(dt)
 
         ResponseJSonObject(o)
     End Sub

@@ -2,7 +2,7 @@ Imports System.Web
 Imports System.Web.Services
 Imports System.Web.SessionState
 Imports HelpersAutoprov.XLicense
-Imports HelpersTerziusPublic
+Imports HelpersObnorelPublic
 
 Public Class licenseCalcDownloadPDF
     Implements System.Web.IHttpHandler

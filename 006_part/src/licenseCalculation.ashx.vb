@@ -246,7 +246,7 @@ Public Class licenseCalculation
                 fvList.Add(New SQL2.FieldValue("InvoiceNumber", update.InvoiceNumber))
                 fvList.Add(New SQL2.FieldValue("CustomerNumber", update.CustomerNumber))
                 fvList.Add(New SQL2.FieldValue("LicenseKey", update.LicenseKey))
-                fvList.Add(New SQL2.FieldValue("Quantiry", update.Quantity))
+                fvList.Add(New SQL2.FieldValue("Quantity", update.Quantity))
                 fvList.Add(New SQL2.FieldValue("CalculationMonth", update.CalculationMonth))
                 fvDataList.Add(fvList)
 

@@ -1,11 +1,11 @@
 Imports System.Data.SqlClient
 
-Imports HelpersTerziusPublic.SQL2
-Imports Structures
+Imports HelpersObnorelPublic.SQL2
+Imports AutoprovLibs.v2.Structures
 
 Imports AutoprovLibs.v2
 Imports AutoprovLibs.v2.Web
-Imports HelpersTerziusPublic
+Imports HelpersObnorelPublic
 Imports HelpersAutoprov
 Imports HelpersAutoprov.Web
 

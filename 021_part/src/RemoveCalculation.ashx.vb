@@ -4,7 +4,7 @@ Public Class removeCalculation
     Implements System.Web.IHttpHandler
 
     Sub ProcessRequest(ByVal context As System.Web.HttpContext) Implements System.Web.IHttpHandler.ProcessRequest
-        Dim sGuid As String = context.Request.QueryString("guid")
+        Dim sGuid As String = context.Request("guid")
         Dim nSuccess As Integer = 0
 
         If Queries2.Common.DELETE_FROM_TABLE("RemoveCalculation.ProcessRequest", AutoprovConsts.dbTables.SYS_Calculations, sGuid, "GUID") Then

@@ -7,26 +7,6 @@ Namespace ASP
         Private Shared __initialized As Boolean
         Private Shared __fileDependencies As Object
 
-        '''<summary>
-        '''btn_get control.
-        '''</summary>
-        Protected WithEvents btn_get As Global.System.Web.UI.WebControls.Button
-
-        '''<summary>
-        '''tbl_pdfResults control.
-        '''</summary>
-        Protected WithEvents tbl_pdfResults As Global.System.Web.UI.WebControls.Table
-
-        '''<summary>
-        '''div_results control.
-        '''</summary>
-        Protected WithEvents div_results As Global.System.Web.UI.HtmlControls.HtmlGenericControl
-
-        '''<summary>
-        '''div_licenseCalculation_console control.
-        '''</summary>
-        Protected WithEvents div_licenseCalculation_console As Global.System.Web.UI.HtmlControls.HtmlGenericControl
-
         <System.Diagnostics.DebuggerNonUserCode()>
         Public Sub New()
             MyBase.New()
