@@ -151,6 +151,9 @@ cp "$NM/jquery-ui/dist/jquery-ui.js" "$SITE/js/jquery-ui.js"
 # The site's own data (App_Data/base_configuration.xml: the base configuration a new database gets).
 cp -r "$ROOT/site/App_Data" "$SITE/"
 
+# The billing definitions in the app-data folder when it has none yet (site/appdata: the plainest form, no customer).
+[ -f "${APPDATA}extern_scheme_definitions.xml" ] || cp "$ROOT/site/appdata/extern_scheme_definitions.xml" "$APPDATA"
+
 sed "s#@APP_DATA_FOLDER@#${APPDATA//#/\\#}#g" "$ROOT/site/web.config" > "$SITE/web.config"
 
 echo "layout.sh: $SITE: $n_gen compiled pages/controls, $n_markup markup files, $n_ashx handlers$([ -f "$SITE/bin/App_global.asax.compiled" ] && echo ", global.asax")" >&2

@@ -547,7 +547,7 @@ Partial Class editor_licensing_licenseCalculation
         Dim schemes As ArrayList = SQL2.GetArrayList(query)
 
         Dim errExtern As Exception = Nothing
-        Dim inOutExtern As String = InOut.ReadTextData(System.IO.Path.Combine("C:\NinjaAutoprovAppData\", "extern_scheme_definitions.xml"), errExtern)
+        Dim inOutExtern As String = InOut.ReadTextData(System.IO.Path.Combine(Consts.ConfigManager.APP_DATA_FOLDER, "extern_scheme_definitions.xml"), errExtern)
         Dim errXml As Exception = Nothing
         Dim externSchemes As AutoprovLibs.v2.Structures.ExternSchemesDefinition = HelpersObnorelPublic.Data.XMLtoGeneric(Of AutoprovLibs.v2.Structures.ExternSchemesDefinition)(inOutExtern, "extern_schemes", errXml)
 

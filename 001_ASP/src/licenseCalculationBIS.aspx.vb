@@ -140,7 +140,7 @@ Partial Class editor_licensing_licenseCalculationBIS
         '----------------------------------------------------------------------------------------------------------
         Dim readError As Exception = Nothing
         Dim fileName As String = "extern_scheme_definitions.xml"
-        Dim strPath As String = IO.Path.Combine("C:\NinjaAutoprovAppData\", fileName)
+        Dim strPath As String = IO.Path.Combine(Consts.ConfigManager.APP_DATA_FOLDER, fileName)
 
         Dim xmlExternSchemesDefinition As String = HelpersObnorelPublic.InOut.ReadTextData(strPath, readError)
 

@@ -788,7 +788,7 @@ Partial Public Class editor_licensing_licenseCalculationTER
         Dim al As ArrayList = SQL2.GetArrayList(sb)
         'GET ALL EXTERN SCHEMES ORDERED BY NAME
         Dim IsExPropertiesCSV_Missing As Exception = Nothing
-        Dim extDefStr As String = InOut.ReadTextData(IO.Path.Combine("C:\NinjaAutoprovAppData\", "extern_scheme_definitions.xml"), IsExPropertiesCSV_Missing)
+        Dim extDefStr As String = InOut.ReadTextData(IO.Path.Combine(Consts.ConfigManager.APP_DATA_FOLDER, "extern_scheme_definitions.xml"), IsExPropertiesCSV_Missing)
         Dim extDef As AutoprovLibs.v2.Structures.ExternSchemesDefinition = Data.XMLtoGeneric(Of v2.Structures.ExternSchemesDefinition)(extDefStr, "extern_schemes")
         ' Cleared first so profiles of a previously chosen customer do not remain.
         cmb_schemes.Items.Clear()
