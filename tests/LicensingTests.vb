@@ -1,0 +1,164 @@
+Imports System.Text.RegularExpressions
+Imports AutoprovConsts
+Imports HelpersObnorelPublic
+Imports Xunit
+
+''' <summary>Rows of the licensing tables, written by the tests in the test database.</summary>
+Public Class LicensingData
+
+    Public Shared Function Save(t As dbTables, guid As String, ParamArray fields As Object()) As String
+        Dim values As New List(Of SQL2.FieldValue)
+        For i As Integer = 0 To fields.Length - 1 Step 2
+            values.Add(New SQL2.FieldValue(CStr(fields(i)), fields(i + 1)))
+        Next
+        Assert.True(SQL2.SaveRow(TestDb.Table(t), values, "GUID", guid, True))
+        Return guid
+    End Function
+
+    Public Shared Function NewGuid() As String
+        Return Common.NewGUID(32)
+    End Function
+
+    Public Shared Function Scheme(description As String, Optional isBrand As Integer = 0) As String
+        Return Save(dbTables.Schemes, NewGuid(), "Description", description, "isBrand", isBrand)
+    End Function
+
+    Public Shared Function Count(t As dbTables, column As String, value As String) As Integer
+        Return SQL2.SELECT_COUNT_FROM_TABLE(TestDb.Table(t), String.Format("{0}='{1}'", column, value))
+    End Function
+
+    ''' <summary>The billing definitions file of the site's app-data folder, with one customer and its schemes.</summary>
+    Public Shared Sub WriteExternSchemes(customerGUID As String, ParamArray schemes As String())
+        Dim xml As New Text.StringBuilder("<?xml version=""1.0"" encoding=""utf-8""?><extern_schemes>")
+        xml.AppendFormat("<customer guid=""{0}"" description=""Customer"">", customerGUID)
+        For i As Integer = 0 To schemes.Length - 1 Step 2
+            xml.AppendFormat("<scheme guid=""{0}"" description=""{1}"" />", schemes(i), schemes(i + 1))
+        Next
+        xml.Append("</customer></extern_schemes>")
+        IO.File.WriteAllText(IO.Path.Combine(Harness.Shared.AppData, "extern_scheme_definitions.xml"), xml.ToString)
+    End Sub
+
+End Class
+
+''' <summary>The licensing and billing jobs (J48–J62) through their pages and handlers, behind a licence the tests
+''' build with licensing enabled.</summary>
+Public Class LicensingTests
+
+    Public Sub New()
+        TestDb.Ready()
+    End Sub
+
+    ''' <summary>A browser signed in as an agent of the given type, on a licensing licence (the vendor's when asked).</summary>
+    Private Shared Function SignedIn(vendor As Boolean, agentType As Enums.AgentType, Optional rights As String = "") As Browser
+        Harness.Invoke(GetType(Site), "PlaceLicence", HelpersAutoprov.XLicense.Enums.ServerType.Web2, True, vendor, "")
+        Harness.Invoke(GetType(Site), "UseTestDatabase")
+        Dim b = Harness.Browser()
+        b.Invoke(GetType(Site), "SignIn", LicensingData.NewGuid(), agentType, rights, "")
+        Return b
+    End Function
+
+    ''' <summary>A customer with one New request of 3 licences on 11 June 2020 and a unit price of 1.5 from 01/2020.</summary>
+    Private Shared Sub BillingData(ByRef customerGUID As String, ByRef schemeGUID As String)
+        customerGUID = LicensingData.Save(dbTables.RequestCustomers, LicensingData.NewGuid(), "Company", "ACME " & Common.NewGUID(4))
+        schemeGUID = LicensingData.NewGuid()
+        LicensingData.Save(dbTables.RequestHistory, LicensingData.NewGuid(), "CustomerGUID", customerGUID, "SchemeGUID", schemeGUID,
+                           "RequestType", HelpersAutoprov.Enums.ServiceRequestType.New, "InvoiceNumber", "INV-1", "CustomerNumber", "CU-1",
+                           "LicenseKey", "ABCDE12345ABCDE12345", "Quantity", 3, "CreatedDate", New Date(2020, 6, 11, 10, 0, 0))
+        LicensingData.Save(dbTables.Pricing, LicensingData.NewGuid(), "CustomerGUID", customerGUID, "SchemeGUID", schemeGUID,
+                           "CalculationStart", New Date(2020, 1, 1), "UnitPrice", 1.5)
+    End Sub
+
+    Private Shared Function CalculateJune2020(b As Browser, customerGUID As String, schemeGUID As String) As HostResponse
+        Return b.Get(String.Format("/handlers/licensing/licenseCalculation.ashx?y=2020&m=6&cid={0}&cdesc=ACME&sid={1}&sdesc=Softphone", customerGUID, schemeGUID))
+    End Function
+
+    ''' <summary>The objects of a JSON array of flat objects, their values as text.</summary>
+    Private Shared Function JsonObjects(json As String) As List(Of Dictionary(Of String, String))
+        Return Regex.Matches(json, "\{[^{}]*\}").Cast(Of Match).Select(
+            Function(o) Regex.Matches(o.Value, """(\w+)"":(""[^""]*""|[^,}]*)").Cast(Of Match).ToDictionary(
+                Function(f) f.Groups(1).Value, Function(f) f.Groups(2).Value.Trim(""""c))).ToList
+    End Function
+
+    ''' <summary>The text a PDF shows (its uncompressed content streams' strings).</summary>
+    Private Shared Function PdfText(pdf As Byte()) As String
+        Dim raw As String = Text.Encoding.GetEncoding(1252).GetString(pdf)
+        Return String.Join(" ", Regex.Matches(raw, "\(((?:\\.|[^\\)])*)\)\s*Tj").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
+    End Function
+
+    <Fact>
+    Public Sub LicenceStatsGiveEachSchemesCountersPerDayOverTheRange()
+        Dim b = SignedIn(False, Enums.AgentType.Admin)
+        Dim s1 = LicensingData.Scheme("Stats A"), s2 = LicensingData.Scheme("Stats B")
+        LicensingData.Save(dbTables.LicenseKeys, LicensingData.NewGuid(), "SchemeGUID", s1, "LicenseCounter", 2, "LicenseDate", New Date(2021, 3, 2, 9, 0, 0))
+        LicensingData.Save(dbTables.LicenseKeys, LicensingData.NewGuid(), "SchemeGUID", s1, "LicenseCounter", 3, "LicenseDate", New Date(2021, 3, 2, 15, 0, 0))
+        LicensingData.Save(dbTables.LicenseKeys, LicensingData.NewGuid(), "SchemeGUID", s2, "LicenseCounter", 5, "LicenseDate", New Date(2021, 3, 3, 12, 0, 0))
+        LicensingData.Save(dbTables.LicenseKeys, LicensingData.NewGuid(), "SchemeGUID", s2, "LicenseCounter", 7, "LicenseDate", New Date(2021, 3, 9, 12, 0, 0))
+
+        Dim r = b.Get(String.Format("/handlers/licensing/licenseStats.ashx?schemes={0};{1}&date_start=01.03.2021&date_end=04.03.2021", s1, s2))
+        Assert.Equal(200, r.Status)
+        Dim stats = JsonObjects(r.Text)
+        Dim counter = Function(scheme As String, day As String) stats.Where(Function(x) x("SchemeGUID") = scheme AndAlso x("LicenseDay") = day).Sum(Function(x) CDec(x("LicenseCounter")))
+        Assert.Equal(5, counter(s1, "02.03.2021"))
+        Assert.Equal(5, counter(s2, "03.03.2021"))
+        ' Every day of the range is there for both schemes; the key of 9 March is outside it.
+        Assert.Equal(8, stats.Count)
+        Assert.Equal(0, counter(s2, "04.03.2021"))
+        Assert.Equal("Stats A", stats.First(Function(x) x("SchemeGUID") = s1 AndAlso x("LicenseDay") = "02.03.2021")("SchemeDescription"))
+    End Sub
+
+    <Fact>
+    Public Sub LicenceStatsNeedASignedInAgent()
+        Harness.Invoke(GetType(Site), "PlaceLicence", HelpersAutoprov.XLicense.Enums.ServerType.Web2, True, False, "")
+        Dim r = Harness.Browser().Get("/handlers/licensing/licenseStats.ashx?schemes=x&date_start=01.03.2021&date_end=04.03.2021")
+        Assert.Equal("", r.Text)
+    End Sub
+
+    <Fact>
+    Public Sub MonthIsCalculatedListedDownloadedAsPdfAndRemoved()
+        Dim customerGUID As String = Nothing, schemeGUID As String = Nothing
+        BillingData(customerGUID, schemeGUID)
+        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+
+        ' J58: the month is calculated and its hard copy stored; asked again, the same hard copy is given.
+        Dim guid As String = CalculateJune2020(b, customerGUID, schemeGUID).Text
+        Assert.Matches("^[0-9a-f]{32}$", guid)
+        Assert.Equal(guid, CalculateJune2020(b, customerGUID, schemeGUID).Text)
+        Dim row As DataRow = SQL2.SELECT_ROW_FROM_TABLE(TestDb.Table(dbTables.RequestCalculation), customerGUID, "CustomerGUID")
+        Assert.Equal(20, CInt(row("CalculationDays")))     ' 11 to 30 June
+        Assert.Equal(3, CInt(row("Quantity")))
+
+        ' J59: the hard copies of the customer's scheme.
+        Dim list = JsonObjects(b.Get(String.Format("/handlers/licensing/licenseCalcHardCopies.ashx?cid={0}&sid={1}", customerGUID, schemeGUID)).Text)
+        Assert.Single(list)
+        Assert.Equal(guid, CStr(list(0)("GUID")))
+        Assert.Equal(2020, CInt(list(0)("Year")))
+        Assert.Equal(6, CInt(list(0)("Month")))
+
+        ' J60: the PDF, whose text holds the month's total: 3 licences x 20 days x 1.5 / 30 = 3.
+        Dim pdf = b.Get(String.Format("/handlers/licensing/licenseCalcDownloadPDF.ashx?guid={0}&y=2020&m=6&cus=ACME&sch=Softphone", guid))
+        Assert.Equal("application/pdf", pdf.Header("Content-Type").Split(";"c)(0))
+        Assert.Contains("calculation_2020_6_ACME_Softphone.pdf", pdf.Header("Content-Disposition"))
+        Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(pdf.Body, 0, 4))
+        Dim shown As String = PdfText(pdf.Body)
+        Assert.Contains("Total amount for this month", shown)
+        Assert.Matches("3[.,]000", shown)
+        Assert.Contains("ABCDE12345ABCDE12345", shown)
+
+        ' J61: the month is removed as the page's script posts it.
+        Dim removed = b.Post("/handlers/removeCalculation.ashx", New Dictionary(Of String, String) From {{"guid", guid}})
+        Assert.Equal("[""1""]", removed.Text)
+        Assert.Equal(0, LicensingData.Count(dbTables.RequestCalculationHardcopy, "GUID", guid))
+    End Sub
+
+    <Fact>
+    Public Sub BillingHandlersAnswerNothingToANonVendorAgent()
+        Dim customerGUID As String = Nothing, schemeGUID As String = Nothing
+        BillingData(customerGUID, schemeGUID)
+        ' A super-admin, but the licence is not the vendor's.
+        Dim b = SignedIn(False, Enums.AgentType.SuperAdmin)
+        Assert.Equal("", CalculateJune2020(b, customerGUID, schemeGUID).Text)
+        Assert.Equal(0, LicensingData.Count(dbTables.RequestCalculationHardcopy, "CustomerGUID", customerGUID))
+        Assert.Equal("", b.Get(String.Format("/handlers/licensing/licenseCalcHardCopies.ashx?cid={0}&sid={1}", customerGUID, schemeGUID)).Text)
+    End Sub
+
+End Class
