@@ -161,4 +161,34 @@ Public Class LicensingTests
         Assert.Equal("", b.Get(String.Format("/handlers/licensing/licenseCalcHardCopies.ashx?cid={0}&sid={1}", customerGUID, schemeGUID)).Text)
     End Sub
 
+    <Fact>
+    Public Sub DevelopmentCalculationBillsLastMonthAndServesItsPdf()
+        Harness.Invoke(GetType(Site), "PlaceLicence", HelpersAutoprov.XLicense.Enums.ServerType.Web2, True, False, "")
+        Harness.Invoke(GetType(Site), "UseTestDatabase")
+        Dim customerGUID = LicensingData.Save(dbTables.RequestCustomers, LicensingData.NewGuid(), "Company", "Dev " & Common.NewGUID(4))
+        Dim schemeGUID = LicensingData.Scheme("Dev scheme " & Common.NewGUID(4))
+        LicensingData.Save(dbTables.RequestLicense, LicensingData.NewGuid(), "SchemeGUID", schemeGUID)
+        Dim lastMonth As New Date(Today.Year, Today.Month, 1)
+        lastMonth = lastMonth.AddMonths(-1)
+        LicensingData.Save(dbTables.RequestHistory, LicensingData.NewGuid(), "CustomerGUID", customerGUID, "SchemeGUID", schemeGUID,
+                           "RequestType", HelpersAutoprov.Enums.ServiceRequestType.New, "InvoiceNumber", "DEV-1", "CustomerNumber", "DC-1",
+                           "LicenseKey", "DEVKEY0000DEVKEY0000", "Quantity", 2, "CreatedDate", lastMonth.AddDays(9))
+
+        ' J62: no sign-in; the customer and the scheme are picked and the calculation asked for.
+        Dim b = Harness.Browser()
+        Dim page = b.Get("/temp_dev/calculation.aspx")
+        Assert.Equal(200, page.Status)
+        Assert.Contains(customerGUID, page.Text)
+        page = b.PostBack(New Dictionary(Of String, String) From {{"cmb_customers", customerGUID}, {"cmb_schemes", schemeGUID}, {"btn_get", "Abrechnung"}})
+        Dim row As DataRow = SQL2.SELECT_ROW_FROM_TABLE(TestDb.Table(dbTables.RequestCalculation), customerGUID, "CustomerGUID")
+        Assert.Equal(Date.DaysInMonth(lastMonth.Year, lastMonth.Month) - 9, CInt(row("CalculationDays")))
+        Assert.Equal(0.86, CDbl(row("UnitPrice")), 3)
+
+        Dim link = Regex.Match(page.Text, "href=""(calculation\.aspx\?pdf=[^""]+)""")
+        Assert.True(link.Success, page.Text)
+        Dim pdf = b.Get(link.Groups(1).Value)
+        Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(pdf.Body, 0, 4))
+        Assert.Contains("DEVKEY0000DEVKEY0000", PdfText(pdf.Body))
+    End Sub
+
 End Class
