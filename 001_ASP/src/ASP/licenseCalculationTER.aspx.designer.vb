@@ -7,6 +7,7 @@ Namespace ASP
     <System.Runtime.CompilerServices.CompilerGlobalScope()>
     Public Class editor_licensing_licensecalculationter_aspx
         Inherits Global.editor_licensing_licenseCalculationTER
+        Implements System.Web.SessionState.IRequiresSessionState
 
         Private Shared initialized As Boolean
         Private Shared fileDependencies As Object
