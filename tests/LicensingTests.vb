@@ -72,6 +72,65 @@ Public Class LicensingTests
         Return b.Get(String.Format("/handlers/licensing/licenseCalculation.ashx?y=2020&m=6&cid={0}&cdesc=ACME&sid={1}&sdesc=Softphone", customerGUID, schemeGUID))
     End Function
 
+    ''' <summary>A new key of 20 hexadecimal capitals, and its written form.</summary>
+    Private Shared Function NewKey() As String
+        Return Common.NewGUID(32).Substring(0, 20).ToUpperInvariant
+    End Function
+
+    Private Shared Function Formatted(key As String) As String
+        Return AutoprovLibs.v1.JugglerLicenser.Formating.FormatCode(key)
+    End Function
+
+    ''' <summary>A licence key row of the scheme and customer number; returns the key.</summary>
+    Private Shared Function KeyRow(scheme As String, customerNumber As String, Optional trial As Integer = 0, Optional deleted As Integer = 0,
+                                   Optional minutesAgo As Integer = 0, Optional ByRef guid As String = Nothing) As String
+        Dim key As String = NewKey()
+        guid = LicensingData.Save(dbTables.LicenseKeys, LicensingData.NewGuid(), "SchemeGUID", scheme, "CustomerNumber", customerNumber,
+                                  "InvoiceNumber", "IN-" & key.Substring(0, 5), "LicenseKey", key, "IsTestKey", trial, "IsActive", 1,
+                                  "Billing", 0, "Deleted", deleted, "LicenseDate", Now.AddMinutes(-minutesAgo), "LicenseCounter", 1,
+                                  "Factor", 1, "BrandID", 1)
+        Return key
+    End Function
+
+    ''' <summary>The page's text without tags (highlights split the shown values).</summary>
+    Private Shared Function Shown(r As HostResponse) As String
+        Return Net.WebUtility.HtmlDecode(Regex.Replace(r.Text, "<[^>]+>", ""))
+    End Function
+
+    ''' <summary>The innermost table row that holds the text.</summary>
+    Private Shared Function RowWith(html As String, text As String) As String
+        Dim row = Regex.Matches(html, "<tr\b[^>]*>((?:(?!<tr\b).)*?)</tr>", RegexOptions.Singleline).Cast(Of Match).FirstOrDefault(Function(m) m.Value.Contains(text))
+        Assert.True(row IsNot Nothing, "no row with " & text)
+        Return row.Value
+    End Function
+
+    ''' <summary>The names of the image buttons of an HTML fragment, in order.</summary>
+    Private Shared Function ImageButtons(html As String) As List(Of String)
+        Return Regex.Matches(html, "<input type=""image"" name=""([^""]+)""").Cast(Of Match).Select(Function(m) m.Groups(1).Value).ToList
+    End Function
+
+    Private Shared Function Click(b As Browser, imageButton As String, Optional fields As Dictionary(Of String, String) = Nothing) As HostResponse
+        Dim all As New Dictionary(Of String, String)(If(fields, New Dictionary(Of String, String))) From {{imageButton & ".x", "1"}, {imageButton & ".y", "1"}}
+        Return b.PostBack(all)
+    End Function
+
+    ''' <summary>Follows a __doPostBack link of the last page (found by a piece of its postback argument or its class).</summary>
+    Private Shared Function PostBackLink(b As Browser, part As String) As HostResponse
+        Dim m = Regex.Matches(b.Last.Text, "__doPostBack\((?:&#39;|')([^&']+)(?:&#39;|'),(?:&#39;|')([^&']*)(?:&#39;|')\)[^>]*>").Cast(Of Match).FirstOrDefault(Function(x) x.Value.Contains(part))
+        Assert.True(m IsNot Nothing, "no postback link " & part)
+        Return b.PostBack(Nothing, m.Groups(1).Value, m.Groups(2).Value)
+    End Function
+
+    Private Shared ReadOnly Filter As String = "ctl00$cph_01$"
+
+    Private Shared Function SetKeyFilter(b As Browser, Optional scheme As String = "", Optional customerNumber As String = "", Optional licenseKey As String = "",
+                                         Optional trials As String = "0", Optional deleted As String = "0") As HostResponse
+        Return Click(b, Filter & "btn_FilterSet", New Dictionary(Of String, String) From {
+            {Filter & "dd_FilterSchemes", scheme}, {Filter & "tBox_FilterCustomerNumber", customerNumber}, {Filter & "tBox_FilterInvoiceNumber", ""},
+            {Filter & "tBox_FilterLicenseKey", licenseKey}, {Filter & "tBox_FilterPhoneID", ""},
+            {Filter & "dd_FilterTrialKeys", trials}, {Filter & "dd_FilterDeleted", deleted}})
+    End Function
+
     ''' <summary>The objects of a JSON array of flat objects, their values as text.</summary>
     Private Shared Function JsonObjects(json As String) As List(Of Dictionary(Of String, String))
         Return Regex.Matches(json, "\{[^{}]*\}").Cast(Of Match).Select(
@@ -189,6 +248,135 @@ Public Class LicensingTests
         Dim pdf = b.Get(link.Groups(1).Value)
         Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(pdf.Body, 0, 4))
         Assert.Contains("DEVKEY0000DEVKEY0000", PdfText(pdf.Body))
+    End Sub
+
+    <Fact>
+    Public Sub KeysAreFilteredBySchemeKeyTrialAndDeletedFlagsAndPaged()
+        Dim scheme = LicensingData.Scheme("Keys " & Common.NewGUID(4))
+        Dim customer As String = "CN" & Common.NewGUID(6)
+        Dim keys As New List(Of String)
+        For i As Integer = 0 To 21
+            keys.Add(KeyRow(scheme, customer, minutesAgo:=i))
+        Next
+        Dim trial = KeyRow(scheme, customer, trial:=1), deleted = KeyRow(scheme, customer, deleted:=1)
+        Dim other = KeyRow(LicensingData.Scheme("Other"), customer)
+        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+        Assert.Equal(200, b.Get("/editor/licensing/licenseKeys.aspx").Status)
+
+        ' J48: the scheme's keys without trials and deleted ones, newest first, 20 a page.
+        Dim page = Shown(SetKeyFilter(b, scheme:=scheme))
+        Assert.True(keys.Take(20).All(Function(k) page.Contains(Formatted(k))))
+        Assert.False(page.Contains(Formatted(keys(20))) OrElse page.Contains(Formatted(trial)) OrElse page.Contains(Formatted(deleted)) OrElse page.Contains(Formatted(other)))
+        page = Shown(PostBackLink(b, "Page||Next"))
+        Assert.True(page.Contains(Formatted(keys(20))) AndAlso page.Contains(Formatted(keys(21))))
+        Assert.DoesNotContain(Formatted(keys(0)), page)
+
+        Assert.Contains(Formatted(trial), Shown(SetKeyFilter(b, scheme:=scheme, trials:="1")))
+        Dim onlyDeleted = Shown(SetKeyFilter(b, scheme:=scheme, deleted:="1"))
+        Assert.Contains(Formatted(deleted), onlyDeleted)
+        Assert.DoesNotContain(Formatted(keys(0)), onlyDeleted)
+        ' A key with its dashes matches exactly; a piece of one matches as a part.
+        Dim byKey = Shown(SetKeyFilter(b, licenseKey:=Formatted(keys(5))))
+        Assert.Contains(Formatted(keys(5)), byKey)
+        Assert.DoesNotContain(Formatted(keys(6)), byKey)
+        Assert.Contains(Formatted(keys(7)), Shown(SetKeyFilter(b, customerNumber:=customer, licenseKey:=keys(7).Substring(0, 12))))
+    End Sub
+
+    <Fact>
+    Public Sub KeyIsToggledActiveAndBilling()
+        Dim guid As String = Nothing
+        Dim customer As String = "CN" & Common.NewGUID(6)
+        Dim key = KeyRow(LicensingData.Scheme("Toggle"), customer, guid:=guid)
+        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+        b.Get("/editor/licensing/licenseKeys.aspx")
+        Dim r = SetKeyFilter(b, customerNumber:=customer)
+
+        ' The first button of the key's row toggles IsActive, the second Billing.
+        Click(b, ImageButtons(RowWith(r.Text, Formatted(key)))(0))
+        Dim row = SQL2.SELECT_ROW_FROM_TABLE(TestDb.Table(dbTables.LicenseKeys), guid, "GUID")
+        Assert.Equal(0, CInt(row("IsActive")))
+        Click(b, ImageButtons(RowWith(b.Last.Text, Formatted(key)))(1))
+        row = SQL2.SELECT_ROW_FROM_TABLE(TestDb.Table(dbTables.LicenseKeys), guid, "GUID")
+        Assert.Equal(1, CInt(row("Billing")))
+        Assert.Equal(0, CInt(row("IsActive")))
+    End Sub
+
+    <Fact>
+    Public Sub PhoneIdIsUnregisteredThenDeletedAndItsDeletionRecordedForSync()
+        Dim customer As String = "CN" & Common.NewGUID(6)
+        Dim key = KeyRow(LicensingData.Scheme("Phones"), customer)
+        Dim phoneId As String = "PHONE-" & Common.NewGUID(8)
+        Dim phoneGUID = LicensingData.Save(dbTables.LicensePhoneIDs, LicensingData.NewGuid(), "LicenseKey", key, "PhoneID", phoneId, "MD5", "md5", "PhoneStatus", 1)
+        LicensingData.Save(dbTables.keysLicenseCodesLogs, LicensingData.NewGuid(), "LicenseKey", key, "PhoneID", phoneId, "PhoneStatus", 1, "Reason", 1)
+        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+        b.Get("/editor/licensing/licenseKeys.aspx")
+        SetKeyFilter(b, customerNumber:=customer)
+        PostBackLink(b, "ExpandCollapse||0")
+        Dim r = PostBackLink(b, "ExpandCollapse|0:0|0")
+        Assert.Contains("PhoneRequest", Shown(r))     ' the reason of the phone's log
+
+        ' The phone row's buttons: register/unregister, then delete.
+        Click(b, ImageButtons(RowWith(r.Text, phoneId.Replace("-", "&#45;")))(0))
+        Assert.Equal(0, CInt(SQL2.SELECT_ROW_FROM_TABLE(TestDb.Table(dbTables.LicensePhoneIDs), phoneGUID, "GUID")("PhoneStatus")))
+        r = If(b.Last.Text.Contains(phoneId.Replace("-", "&#45;")), b.Last, PostBackLink(b, "ExpandCollapse||0"))
+        Click(b, ImageButtons(RowWith(r.Text, phoneId.Replace("-", "&#45;")))(1))
+        Assert.Equal(0, LicensingData.Count(dbTables.LicensePhoneIDs, "GUID", phoneGUID))
+        Dim sync = SQL2.SELECT_ROW_FROM_TABLE(TestDb.Table(dbTables.syncPhoneIdsDeletes), phoneGUID, "GUID")
+        Assert.Equal(key, CStr(sync("LicenseKey")))
+        Assert.Equal(phoneId, CStr(sync("PhoneId")))
+    End Sub
+
+    <Fact>
+    Public Sub NewKeyIsGeneratedAndSavedWithDateCounterAndParams()
+        Dim guid As String = Nothing
+        Dim key = KeyRow(LicensingData.Scheme("Edit"), "CN-EDIT", guid:=guid)
+        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+        Dim r = b.Get("/editor/licensing/licenseKey.aspx?guid=" & guid)
+        Assert.Contains(Formatted(key), r.Text)
+        Assert.Contains("CN-EDIT", r.Text)
+
+        ' J49: a new key is made, then saved with a date, a counter and params.
+        Dim p As String = "ctl00$cph_01$"
+        r = Click(b, p & "btn_generateCode")
+        Dim newKey = Regex.Match(Shown(r), "[0-9A-F]{5}-[0-9A-F]{5}-[0-9A-F]{5}-[0-9A-F]{5}").Value
+        Assert.NotEqual("", newKey)
+        Assert.NotEqual(Formatted(key), newKey)
+        Click(b, p & "btn_save", New Dictionary(Of String, String) From {{p & "tbox_licenseDate", "01.02.2023"}, {p & "tbox_licenseCounter", "3"}, {p & "tbox_params", "seats=3"}})
+        Dim row = SQL2.SELECT_ROW_FROM_TABLE(TestDb.Table(dbTables.LicenseKeys), guid, "GUID")
+        Assert.Equal(newKey.Replace("-", ""), CStr(row("LicenseKey")))
+        Assert.Equal(3, CInt(row("LicenseCounter")))
+        Assert.Equal(3.0, CDbl(row("Factor")))
+        Assert.Equal(New Date(2023, 2, 1), CDate(row("LicenseDate")).Date)
+        Assert.Equal("seats=3", AutoprovLibs.v2.Queries2.Licensing.GetLicenseKeyParams(guid))
+
+        ' Saved with no params, the key's params are removed.
+        Click(b, p & "btn_save", New Dictionary(Of String, String) From {{p & "tbox_licenseDate", "01.02.2023"}, {p & "tbox_licenseCounter", "3"}, {p & "tbox_params", ""}})
+        Assert.Equal(0, LicensingData.Count(dbTables.keysLicenseCodesParams, "LicenseCodeGUID", guid))
+    End Sub
+
+    <Fact>
+    Public Sub KeyEditIsEmptyForAnAgentWhoIsNotTheVendorsSuperAdmin()
+        Dim guid As String = Nothing
+        Dim key = KeyRow(LicensingData.Scheme("Edit"), "CN-NOT", guid:=guid)
+        Dim b = SignedIn(False, Enums.AgentType.SuperAdmin)
+        Dim r = b.Get("/editor/licensing/licenseKey.aspx?guid=" & guid)
+        Assert.DoesNotContain(Formatted(key), r.Text)
+        Assert.DoesNotContain("btn_save", r.Text)
+    End Sub
+
+    <Fact>
+    Public Sub KeysErrorLogsAreShownWithTheirSchemes()
+        Dim scheme = LicensingData.Scheme("Errors " & Common.NewGUID(4))
+        Dim key = NewKey()
+        LicensingData.Save(dbTables.keysLicenseErrorLogs, LicensingData.NewGuid(), "LicenseKey", key, "SchemeGUID", scheme, "ErrorString", "seat limit reached", "CreatedDate", Now)
+        LicensingData.Save(dbTables.keysLicenseErrorLogs, LicensingData.NewGuid(), "LicenseKey", NewKey(), "SchemeGUID", scheme, "ErrorString", "another key", "CreatedDate", Now)
+        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+
+        ' J50: the logs of the key asked for.
+        Dim r = Shown(b.Get("/editor/licensing/licenseErrorLogs.aspx?key=" & key))
+        Assert.Contains("seat limit reached", r)
+        Assert.DoesNotContain("another key", r)
+        Assert.Contains("Errors ", r)
     End Sub
 
 End Class
