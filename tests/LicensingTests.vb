@@ -131,6 +131,20 @@ Public Class LicensingTests
             {Filter & "dd_FilterTrialKeys", trials}, {Filter & "dd_FilterDeleted", deleted}})
     End Function
 
+    ''' <summary>The full name of the last page's form field whose name ends with $suffix.</summary>
+    Private Shared Function FieldName(b As Browser, suffix As String) As String
+        Dim m = Regex.Match(b.Last.Text, "name=""([^""]*\$" & Regex.Escape(suffix) & ")""")
+        Assert.True(m.Success, "no field " & suffix)
+        Return m.Groups(1).Value
+    End Function
+
+    ''' <summary>Follows the __doPostBack link of the last page that shows the text.</summary>
+    Private Shared Function PostBackLinkText(b As Browser, text As String) As HostResponse
+        Dim m = Regex.Match(b.Last.Text, "__doPostBack\(&#39;([^&]+)&#39;,&#39;([^&]*)&#39;\)""[^>]*>" & Regex.Escape(text) & "</a>")
+        Assert.True(m.Success, "no link " & text)
+        Return b.PostBack(Nothing, m.Groups(1).Value, m.Groups(2).Value)
+    End Function
+
     ''' <summary>The objects of a JSON array of flat objects, their values as text.</summary>
     Private Shared Function JsonObjects(json As String) As List(Of Dictionary(Of String, String))
         Return Regex.Matches(json, "\{[^{}]*\}").Cast(Of Match).Select(
@@ -377,6 +391,72 @@ Public Class LicensingTests
         Assert.Contains("seat limit reached", r)
         Assert.DoesNotContain("another key", r)
         Assert.Contains("Errors ", r)
+    End Sub
+
+    <Fact>
+    Public Sub ApiIpRestrictionIsAddedEditedAndDeleted()
+        Dim scheme = LicensingData.Scheme("API " & Common.NewGUID(4))
+        Dim description As String = "Office " & Common.NewGUID(6)
+        Dim table As String = TestDb.Table(dbTables.ninja_keys_license_API_IP_restrictions)
+        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+        Dim r = b.Get("/editor/licensing/API_IP_Restrictions.aspx")
+
+        ' J54: added through the edit form (its lists as the form's script leaves them).
+        Click(b, Regex.Match(r.Text, "name=""([^""]+)""[^>]*class=""rgAdd""").Groups(1).Value)
+        b.PostBack(New Dictionary(Of String, String) From {
+            {FieldName(b, "tbox_Description"), description}, {FieldName(b, "hid_ipAddresses"), ";10.0.0.1;10.0.0.2"},
+            {FieldName(b, "hid_schemes"), ";" & scheme}, {FieldName(b, "btn_save"), "Save"}})
+        Dim row = SQL2.SELECT_ROW_FROM_TABLE(table, description, "Description")
+        Assert.Equal("10.0.0.1;10.0.0.2", CStr(row("IPAddresses")))
+        Assert.Equal(scheme, CStr(row("SchemeGUIDs")))
+        r = b.Get("/editor/licensing/API_IP_Restrictions.aspx")
+        Assert.Contains("API ", RowWith(r.Text, description))     ' the scheme by its description
+
+        ' Edited: the form shows the stored values; one address removed.
+        Click(b, ImageButtons(RowWith(r.Text, description))(0))
+        Assert.Equal(description, b.Field(FieldName(b, "tbox_Description")))
+        b.PostBack(New Dictionary(Of String, String) From {
+            {FieldName(b, "tbox_Description"), description & " B"}, {FieldName(b, "hid_ipAddresses"), "10.0.0.2"}, {FieldName(b, "btn_save"), "Save"}})
+        row = SQL2.SELECT_ROW_FROM_TABLE(table, CStr(row("GUID")), "GUID")
+        Assert.Equal(description & " B", CStr(row("Description")))
+        Assert.Equal("10.0.0.2", CStr(row("IPAddresses")))
+
+        ' Deleted by the row's last button.
+        r = b.Get("/editor/licensing/API_IP_Restrictions.aspx")
+        Click(b, ImageButtons(RowWith(r.Text, description & " B")).Last)
+        Assert.Equal(0, LicensingData.Count(dbTables.ninja_keys_license_API_IP_restrictions, "GUID", CStr(row("GUID"))))
+    End Sub
+
+    <Fact>
+    Public Sub PricingIsSavedForACustomersScheme()
+        Dim customerGUID As String = Nothing, schemeGUID As String = Nothing
+        BillingData(customerGUID, schemeGUID)
+        LicensingData.WriteExternSchemes(customerGUID, schemeGUID, "Article " & schemeGUID.Substring(0, 6))
+        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+        Dim r = b.Get("/editor/licensing/licensePricing.aspx")
+
+        ' J55: the customer's scheme as the billing definitions name it; picked, its prices are shown.
+        Assert.Contains("Article " & schemeGUID.Substring(0, 6), RowWith(r.Text, String.Format("schemeGUID=""{0}""", schemeGUID)))
+        b.PostBack(New Dictionary(Of String, String) From {{FieldName(b, "hid_customerGUID"), customerGUID}, {FieldName(b, "hid_schemeGUID"), schemeGUID}, {FieldName(b, "btn_dummy"), "x"}})
+        Assert.Contains("1.500", RowWith(b.Last.Text, "01/2020"))
+
+        ' Added: the month picked (kept as its first day) and the unit price.
+        r = PostBackLinkText(b, "Add new record")
+        Dim insertRow = RowWith(r.Text, "TB_UnitPrice")
+        Click(b, ImageButtons(insertRow)(0), New Dictionary(Of String, String) From {{FieldName(b, "CalculationStart"), "2024-03-15"}, {FieldName(b, "TB_UnitPrice"), "0,75"}})
+        Dim price = AutoprovLibs.v2.Queries2.Licensing.GetLicensePricing(schemeGUID).Single(Function(x) x.CalculationStart.Year = 2024)
+        Assert.Equal(New Date(2024, 3, 1), price.CalculationStart)
+        Assert.Equal(0.75, price.UnitPrice, 3)
+        Assert.Equal(customerGUID, price.CustomerGUID)
+
+        ' Edited in place, then deleted.
+        Click(b, ImageButtons(RowWith(b.Last.Text, "03/2024"))(0))
+        Click(b, ImageButtons(RowWith(b.Last.Text, "TB_UnitPrice"))(0), New Dictionary(Of String, String) From {{FieldName(b, "CalculationStart"), "2024-04-01"}, {FieldName(b, "TB_UnitPrice"), "0.8"}})
+        price = AutoprovLibs.v2.Queries2.Licensing.GetLicensePricing(schemeGUID).Single(Function(x) x.GUID = price.GUID)
+        Assert.Equal(New Date(2024, 4, 1), price.CalculationStart)
+        Assert.Equal(0.8, price.UnitPrice, 3)
+        Click(b, ImageButtons(RowWith(b.Last.Text, "04/2024")).Last)
+        Assert.Equal(0, LicensingData.Count(dbTables.LicensePrice, "GUID", price.GUID))
     End Sub
 
 End Class
