@@ -459,4 +459,52 @@ Public Class LicensingTests
         Assert.Equal(0, LicensingData.Count(dbTables.LicensePrice, "GUID", price.GUID))
     End Sub
 
+    <Fact>
+    Public Sub MonthlyBillingMakesAHardCopyPerPricedMonthAndServesItsPdf()
+        Dim customerGUID = LicensingData.Save(dbTables.RequestCustomers, LicensingData.NewGuid(), "Company", "Bill " & Common.NewGUID(4))
+        Dim schemeGUID = LicensingData.NewGuid()
+        Dim lastMonth As Date = New Date(Today.Year, Today.Month, 1).AddMonths(-1)
+        For Each request In {New With {.Month = lastMonth.AddMonths(-1), .Key = "PREVMONTHKEY00000000"}, New With {.Month = lastMonth, .Key = "LASTMONTHKEY00000000"}}
+            LicensingData.Save(dbTables.RequestHistory, LicensingData.NewGuid(), "CustomerGUID", customerGUID, "SchemeGUID", schemeGUID,
+                               "RequestType", HelpersAutoprov.Enums.ServiceRequestType.New, "InvoiceNumber", "INV-T", "CustomerNumber", "CU-T",
+                               "LicenseKey", request.Key, "Quantity", 3, "CreatedDate", request.Month.AddDays(10))
+        Next
+        ' Priced from last month on only.
+        LicensingData.Save(dbTables.Pricing, LicensingData.NewGuid(), "CustomerGUID", customerGUID, "SchemeGUID", schemeGUID, "CalculationStart", lastMonth, "UnitPrice", 2.0)
+        LicensingData.WriteExternSchemes(customerGUID, schemeGUID, "Article T")
+        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+
+        ' J56: the menu's page leads to the monthly billing; the customer picked offers its scheme.
+        Assert.Equal("/editor/licensing/licenseCalculationTER.aspx", b.Get("/editor/licensing/licenseCalculation.aspx").Location)
+        Dim r = b.Get("/editor/licensing/licenseCalculationTER.aspx")
+        Dim customers As String = FieldName(b, "cmb_customers"), schemes As String = FieldName(b, "cmb_schemes")
+        r = b.PostBack(New Dictionary(Of String, String) From {{customers, customerGUID}})
+        Assert.Contains("Article T", r.Text)
+        r = b.PostBack(New Dictionary(Of String, String) From {{schemes, schemeGUID}, {FieldName(b, "btn_get"), "Abrechnung"}})
+
+        ' The month without a price is reported; last month is billed and gets its hard copy.
+        Assert.Contains(String.Format("{0:00}/{1}. No pricing found", lastMonth.AddMonths(-1).Month, lastMonth.AddMonths(-1).Year), Shown(r))
+        Dim link = Regex.Match(r.Text, String.Format("href=""(\?pdf=(\w+)&amp;y={0}&amp;m={1}&amp;[^""]*)""", lastMonth.Year, lastMonth.Month))
+        Assert.True(link.Success)
+        Dim rows = SQL2.SELECT_FROM_TABLE(TestDb.Table(dbTables.RequestCalculation), New List(Of String) From {String.Format("CustomerGUID='{0}'", customerGUID)})
+        Dim days As Integer = Math.Min(30, Date.DaysInMonth(lastMonth.Year, lastMonth.Month) - 10)
+        Assert.Equal(1, rows.Rows.Count)
+        Assert.Equal(days, CInt(rows.Rows(0)("CalculationDays")))
+        Assert.Equal("LASTMONTHKEY00000000", CStr(rows.Rows(0)("LicenseKey")))
+
+        ' The hard copy's PDF: header totals and the month's amount (3 licences x days x 2 / 30).
+        Dim pdf = b.Get(link.Groups(1).Value)
+        Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(pdf.Body, 0, 4))
+        Dim shownPdf As String = PdfText(pdf.Body)
+        Assert.Contains("Sum Licenses:", shownPdf)
+        Assert.Matches((3 * days * 2.0 / 30).ToString("0.000", Globalization.CultureInfo.InvariantCulture).Replace(".", "[.,]"), shownPdf)
+
+        ' Asked again, the month keeps its hard copy.
+        b.Get("/editor/licensing/licenseCalculationTER.aspx")
+        b.PostBack(New Dictionary(Of String, String) From {{customers, customerGUID}})
+        r = b.PostBack(New Dictionary(Of String, String) From {{schemes, schemeGUID}, {FieldName(b, "btn_get"), "Abrechnung"}})
+        Assert.Contains("?pdf=" & link.Groups(2).Value, r.Text)
+        Assert.Equal(1, LicensingData.Count(dbTables.RequestCalculationHardcopy, "CustomerGUID", customerGUID))
+    End Sub
+
 End Class
