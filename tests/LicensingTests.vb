@@ -507,4 +507,62 @@ Public Class LicensingTests
         Assert.Equal(1, LicensingData.Count(dbTables.RequestCalculationHardcopy, "CustomerGUID", customerGUID))
     End Sub
 
+    <Fact>
+    Public Sub StatsPageOffersTheBrandSchemesThatHaveKeys()
+        Dim brand = LicensingData.Scheme("Brand stats " & Common.NewGUID(4), isBrand:=1)
+        Dim noKeys = LicensingData.Scheme("Brand without keys " & Common.NewGUID(4), isBrand:=1)
+        KeyRow(brand, "CN-STATS")
+        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+
+        ' J51: the chart page; its schemes to pick, its data from the stats handler.
+        Dim r = b.Get("/editor/licensing/licenseStats.aspx")
+        Assert.Equal(200, r.Status)
+        Assert.Contains(brand, r.Text)
+        Assert.DoesNotContain(noKeys, r.Text)
+        Assert.Contains("handlers/licensing/licenseStats.ashx", r.Text)
+    End Sub
+
+    <Fact>
+    Public Sub ForcedDemoPollLogsAreListedNewestFirstWithTheirReasons()
+        Dim scheme = LicensingData.Scheme("Demo " & Common.NewGUID(4))
+        Dim key = NewKey()
+        LicensingData.Save(dbTables.logs_poll_force_demo, LicensingData.NewGuid(), "LicenseKey", key, "PhoneId", "DEMO-PHONE", "Counter", 7,
+                           "Reason", AutoprovLibs.v2.Enums.ForceDemoReason.KeyExpired, "SchemeGUID", scheme, "ParentTagStr", "tag")
+        Dim b = SignedIn(False, Enums.AgentType.Admin)
+
+        ' J53: a page of the logs with the counter, the reason's name and the scheme.
+        Dim row = RowWith(b.Get("/editor/licensing/logsPoll.aspx").Text, key)
+        Assert.Contains(">07<", row)
+        Assert.Contains("KeyExpired", row)
+        Assert.Contains("Demo ", row)
+    End Sub
+
+    <Fact>
+    Public Sub BrowserDrivenBillingPageOpensForTheRightsItNeeds()
+        ' J57: the work-in-progress page opens with the calculation rights, and is refused without them.
+        Dim b = SignedIn(False, Enums.AgentType.Admin, "131;132")
+        Dim r = b.Get("/editor/licensing/licenseCalculationBIS.aspx")
+        Assert.Equal(200, r.Status)
+        Assert.DoesNotContain("You are not allowed to see this page!", r.Text)
+        Assert.Contains("You are not allowed to see this page!", SignedIn(False, Enums.AgentType.Admin, "121").Get("/editor/licensing/licenseCalculationBIS.aspx").Text)
+    End Sub
+
+    <Theory>
+    <InlineData("/editor/licensing/licenseKeys.aspx", "121")>
+    <InlineData("/editor/licensing/API_IP_Restrictions.aspx", "121")>
+    <InlineData("/editor/licensing/licensePricing.aspx", "135")>
+    <InlineData("/editor/licensing/licenseCalculationTER.aspx", "131")>
+    <InlineData("/editor/licensing/licenseErrorLogs.aspx?key=x", "121")>
+    Public Sub LicensingPagesNeedTheirRightAndLicensingInTheLicence(page As String, right As String)
+        Dim refused As String = "You are not allowed to see this page!"
+        Assert.DoesNotContain(refused, SignedIn(False, Enums.AgentType.Admin, right).Get(page).Text)
+        Assert.Contains(refused, SignedIn(False, Enums.AgentType.Admin, "21;22").Get(page).Text)
+        If page.Contains("ErrorLogs") Then Return     ' the error logs check the right alone
+        ' With licensing off in the licence the right does not open the page.
+        Harness.Invoke(GetType(Site), "PlaceLicence", HelpersAutoprov.XLicense.Enums.ServerType.Web2, False, False, "")
+        Dim b = Harness.Browser()
+        b.Invoke(GetType(Site), "SignIn", LicensingData.NewGuid(), Enums.AgentType.Admin, right, "")
+        Assert.Contains(refused, b.Get(page).Text)
+    End Sub
+
 End Class
