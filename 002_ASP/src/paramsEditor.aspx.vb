@@ -87,7 +87,7 @@ Partial Class editor_phone_params_paramsEditor
         Dim maxProxiesTemplate As Integer = CInt(hid_MaxProxiesTemplate.Value)
 
         If maxProxies > maxProxiesTemplate Then
-            Dim msg As String = String.Format(_a_maxProxiesFormat, "C:\NinjaAutoprovAppData\", "base_params.xml")
+            Dim msg As String = String.Format(_a_maxProxiesFormat, Consts.ConfigManager.APP_DATA_FOLDER, "base_params.xml")
             msg = Replace(msg, "\", "\\")
             Notification.DialogBox.ShowDialogBox(msg, False, 0)
         End If
@@ -200,7 +200,7 @@ Partial Class editor_phone_params_paramsEditor
         _a_dataSaved = Resources.GetString(rmObnorelPublic, pageName, "", 3, True)
         _a_maxProxiesFormat = Resources.GetString(rmObnorelPublic, pageName, "", 4, True)
 
-        a_html_noBaseParamsBrands = String.Format("<div style=""color:firebrick; font-weight:bold; letter-spacing:10px;"">CAUTION!</div>You have no ""base_params.xml"" file for branded schemes!<br>Copy a valid xml file into <b><u>""{0}""</u></b>. (Xml-file must be named as <b><u>""{1}""</u></b>)", "C:\NinjaAutoprovAppData\", "base_params.xml")
+        a_html_noBaseParamsBrands = String.Format("<div style=""color:firebrick; font-weight:bold; letter-spacing:10px;"">CAUTION!</div>You have no ""base_params.xml"" file for branded schemes!<br>Copy a valid xml file into <b><u>""{0}""</u></b>. (Xml-file must be named as <b><u>""{1}""</u></b>)", Consts.ConfigManager.APP_DATA_FOLDER, "base_params.xml")
     End Sub
 
     Private Sub LoadObjects()

@@ -2,7 +2,7 @@ Option Strict Off
 
 Imports System.Web.UI.WebControls
 
-Partial Class editor_phone_params_errorParams
+Partial Public Class editor_phone_params_errorParams
     Inherits System.Web.UI.Page
     Implements System.Web.SessionState.IRequiresSessionState
 

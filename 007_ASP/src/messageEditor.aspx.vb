@@ -188,9 +188,9 @@ Partial Class editor_phone_params_messageEditor
 	End Sub
 	Private Function HasSendRight() As Boolean
 		Select Case _messageLevel
-			Case AutoprovConsts.Intern.MessageLevel.EMessageLevel_SelectedScheme : Return HelpersObnorelPublic.PageRights.HasRight(vars.agent, EditorRights.Scheme.Send_Poll_Messages)
-			Case AutoprovConsts.Intern.MessageLevel.EMessageLevel_SelectedGroup : Return HelpersObnorelPublic.PageRights.HasRight(vars.agent, EditorRights.Group.Send_Poll_Messages)
-			Case AutoprovConsts.Intern.MessageLevel.EMessageLevel_SelectedAccount : Return HelpersObnorelPublic.PageRights.HasRight(vars.agent, EditorRights.Account.Send_Poll_Messages)
+			Case AutoprovConsts.Intern.MessageLevel.EMessageLevel_SelectedScheme : Return HelpersObnorelPublic.PageRights.HasRight(vars.agent, AutoprovConsts.EditorRights.Scheme.Send_Poll_Messages)
+			Case AutoprovConsts.Intern.MessageLevel.EMessageLevel_SelectedGroup : Return HelpersObnorelPublic.PageRights.HasRight(vars.agent, AutoprovConsts.EditorRights.Group.Send_Poll_Messages)
+			Case AutoprovConsts.Intern.MessageLevel.EMessageLevel_SelectedAccount : Return HelpersObnorelPublic.PageRights.HasRight(vars.agent, AutoprovConsts.EditorRights.Account.Send_Poll_Messages)
 		End Select
 		Return False
 	End Function

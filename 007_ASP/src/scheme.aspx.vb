@@ -207,7 +207,7 @@ Public Class editor_phone_params_scheme
         builder.Append(nl & "var savedSetupTemplate = '';")
         builder.Append(nl & "var arrSetupTemplates = new Array();")
         '//
-        For Each template As Structures.SetupTemplate In Queries2.Schemes.GetSetupTemplates(pLicense.Brands)
+        For Each template As AutoprovLibs.v2.Structures.SetupTemplate In Queries2.Schemes.GetSetupTemplates(pLicense.Brands)
             builder.AppendFormat(nl & "arrSetupTemplates.push( [{0}, '{1}/{2}'] );", template.BrandID, template.Version, template.Build)
         Next
         '//

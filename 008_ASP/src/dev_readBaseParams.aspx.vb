@@ -114,7 +114,7 @@ Partial Class dev_readBaseParams
     End Sub
 
     Private Sub ReadBaseParams()
-        Dim strPath As String = IO.Path.Combine("C:\NinjaAutoprovAppData\", "base_params.xml")
+        Dim strPath As String = IO.Path.Combine(Consts.ConfigManager.APP_DATA_FOLDER, "base_params.xml")
         Dim sException As Exception = Nothing
         Dim strXml As String = HelpersObnorelPublic.InOut.ReadTextData(strPath, sException)
         pBaseParams = HelpersObnorelPublic.Data.XMLtoGeneric(Of BaseParams)(strXml, "xwcg", sException)

@@ -12,8 +12,8 @@ Public Class pollReload
         Dim response As New Structures.HandlerResponse.PollReload
         Dim sv As SessionVars = HttpContext.Current.Session("SessionVariables")
 
-        If sv Is Nothing Then response.Errors.Add(New Structures.HandlerResponse.PollReload.Error(Structures.HandlerResponse.PollReload.ErrorType.NotLogin, "")) : SetResponse(response) : Exit Sub
-        If Not HelpersObnorelPublic.PageRights.HasRight(sv.agent, Structures.PageRight.poll_reload) Then response.Errors.Add(New Structures.HandlerResponse.PollReload.Error(Structures.HandlerResponse.PollReload.ErrorType.NoRight, "")) : SetResponse(response) : Exit Sub
+        If sv Is Nothing Then response.Errors.Add(New Structures.HandlerResponse.PollReload.Error(Structures.HandlerResponse.PollReload.ErrorType.Session_expired, "")) : SetResponse(response) : Exit Sub
+        If Not HelpersObnorelPublic.PageRights.HasRight(sv.agent, Structures.PageRight.poll_reload) Then response.Errors.Add(New Structures.HandlerResponse.PollReload.Error(Structures.HandlerResponse.PollReload.ErrorType.Not_enough_rights_to_proceed, "")) : SetResponse(response) : Exit Sub
 
         Dim schemeGUID As String = context.Request.QueryString("schemeGUID")
         Dim groupGUID As String = context.Request.QueryString("groupGUID")

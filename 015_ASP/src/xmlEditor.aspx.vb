@@ -134,7 +134,7 @@ Public Class temp_dev_xmlEditor_xmlEditor
     Private Sub LoadTreeView()
         Dim xmlDoc As New System.Xml.XmlDocument()
         ' Loaded during Init, so a missing or malformed file fails the whole page.
-        Dim xmlPath As String = "C:\NinjaAutoprovAppData\xmse_output_20170201_222047.xml"
+        Dim xmlPath As String = Consts.ConfigManager.APP_DATA_FOLDER & "xmse_output_20170201_222047.xml"
         xmlDoc.Load(xmlPath)
 
         Dim cacheRTN = New Telerik.Web.UI.RadTreeNode("Params")
@@ -176,7 +176,7 @@ Public Class temp_dev_xmlEditor_xmlEditor
 
     Private Sub LoadFromXmlDocument()
         Dim xmlDoc As New System.Xml.XmlDocument()
-        Dim xmlPath As String = "C:\NinjaAutoprovAppData\temp_params.xml"
+        Dim xmlPath As String = Consts.ConfigManager.APP_DATA_FOLDER & "temp_params.xml"
         xmlDoc.Load(xmlPath)
 
         Dim sb As New System.Text.StringBuilder()

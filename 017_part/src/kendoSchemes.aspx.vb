@@ -110,7 +110,7 @@ Partial Class temp_dev_schemes_kendoSchemes
                         ResponseBYTE(data, fileName, ResponseType.asFILE, Nothing)
                     End If
                 Case enuPostBackTypes.send_reload_poll
-                    PollReload.SetReloadPoll(schemeGUID, String.Empty, String.Empty, pLicense.pollTimer)
+                    AutoprovLibs.v2.Queries.PollReload.SetReloadPoll(schemeGUID, String.Empty, String.Empty, pLicense.pollTimer)
                     Call Notification.DialogBox.ShowDialogBox(pt_PollReloaded, True, 3)
                     Call ReloadAutoprovAppicationData(Services.ServiceType.wsPrd_SCH)
             End Select

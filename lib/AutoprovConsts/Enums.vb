@@ -70,24 +70,26 @@ Namespace AutoprovConsts
         Registered = 1
     End Enum
 
+    ''' <summary>The param types of base_params.xml (the numbers 008's BaseParams reads too); the editor draws a
+    ''' type by one name and its save reads it by the other.</summary>
     Public Enum XmlParamsTypes
-        ignored = 0
-        separator = 1
-        separatorLine = 2
-        separatorText = 3
-        str = 4
-        hiddenStr = 5
-        multiLineStr = 6
-        password = 7
-        password_encrypted_sip = 8
-        bool = 9
-        checkbox_b_s = 10
-        integer_u_b = 11
-        textbox_s = 12
-        list = 13
-        combobox_s = 14
-        listmbox_u_s = 15
-        uploadFile = 16
+        str = 1
+        textbox_s = 1
+        bool = 2
+        checkbox_b_s = 2
+        list = 3
+        combobox_s = 3
+        password = 4
+        password_encrypted_sip = 4
+        uploadFile = 5
+        integer_u_b = 5
+        multiLineStr = 9
+        listmbox_u_s = 9
+        hiddenStr = 10
+        ignored = 10
+        separator = 11
+        separatorLine = 12
+        separatorText = 13
     End Enum
 
     Public Class AgentRights
