@@ -151,6 +151,10 @@ cp "$NM/jquery-ui/dist/jquery-ui.js" "$SITE/js/jquery-ui.js"
 # The site's own data (App_Data/base_configuration.xml: the base configuration a new database gets).
 cp -r "$ROOT/site/App_Data" "$SITE/"
 
+# The app-data folder's files the code reads from it (site/AppData: base_params.xml, the params template …), each
+# copied only when the folder has none.
+for f in "$ROOT"/site/AppData/*; do [ -e "$APPDATA$(basename "$f")" ] || cp "$f" "$APPDATA"; done
+
 sed "s#@APP_DATA_FOLDER@#${APPDATA//#/\\#}#g" "$ROOT/site/web.config" > "$SITE/web.config"
 
 echo "layout.sh: $SITE: $n_gen compiled pages/controls, $n_markup markup files, $n_ashx handlers$([ -f "$SITE/bin/App_global.asax.compiled" ] && echo ", global.asax")" >&2
