@@ -120,6 +120,14 @@ Public Class ImportExport
 
     Private Shared Sub ExportDT(ByRef DS As DataSet, dbTable As dbTables, condition As String)
         Dim tableName As String = DB.GetTableName(dbTable)
+        If DS.Tables.Contains(tableName) Then
+            ' Two export names of one table (db_configurations and db_params are both the params table): its rows once.
+            Dim more As DataTable = SQL2.SELECT_FROM_TABLE(tableName, condition, "")
+            more.PrimaryKey = {more.Columns(0)}
+            DS.Tables(tableName).PrimaryKey = {DS.Tables(tableName).Columns(0)}
+            DS.Tables(tableName).Merge(more)
+            Exit Sub
+        End If
         DS.Tables.Add(SQL2.SELECT_FROM_TABLE(tableName, condition, ""))
         DS.Tables(DS.Tables.Count - 1).TableName = tableName
     End Sub
