@@ -245,4 +245,55 @@ Public Class SchemesTests
         Assert.Contains("Not enough rights to proceed", b.Get("/handlers/schemes/pollReload.ashx?schemeGUID=x").Text)
     End Sub
 
+
+    ' --- J14 ---
+
+    <Fact>
+    Public Sub SchemeIsCreatedAndEdited()
+        Dim desc = "New " & Common.NewGUID(6)
+        Dim b = SignedIn(Enums.AgentType.Admin, "21;22;81;82", "")
+        b.Get("/editor/phone_params/scheme.aspx?sid=&type=0")
+        Dim r = b.PostBack(New Dictionary(Of String, String) From {{"ctl00$cph_01$tbox_Description", desc}, {"ctl00$cph_01$dd_pollTimer", "90"},
+                                                                   {"ctl00$cph_01$btn_save.x", "1"}, {"ctl00$cph_01$btn_save.y", "1"}})
+        Dim g = CStr(SQL2.SELECT_ROW_FROM_TABLE(TestDb.Table(AutoprovConsts.dbTables.Schemes), desc, "Description")("GUID"))
+        Assert.Contains("Poll data realoaded successfully", r.Text)
+        Assert.Equal(desc, CStr(Scheme(g)("Description")))
+        Assert.Equal(90, CInt(Scheme(g)("pollTimer")))
+
+        r = b.Get("/editor/phone_params/scheme.aspx?sid=" & g & "&type=0")
+        Assert.Equal(desc, b.Field("ctl00$cph_01$tbox_Description"))
+        b.PostBack(New Dictionary(Of String, String) From {{"ctl00$cph_01$tbox_Description", desc & " edited"}, {"ctl00$cph_01$btn_save.x", "1"}, {"ctl00$cph_01$btn_save.y", "1"}})
+        Assert.Equal(desc & " edited", CStr(Scheme(g)("Description")))
+        Assert.Equal(90, CInt(Scheme(g)("pollTimer")))
+    End Sub
+
+    <Fact>
+    Public Sub SchemeWithADescriptionInUseIsNotSaved()
+        Dim desc = "Taken " & Common.NewGUID(6)
+        NewScheme(desc)
+        Dim b = SignedIn(Enums.AgentType.Admin, "81;82", "")
+        b.Get("/editor/phone_params/scheme.aspx?sid=&type=0")
+        Dim g = b.Field("ctl00$cph_01$hid_schemeGUID")
+        Dim r = b.PostBack(New Dictionary(Of String, String) From {{"ctl00$cph_01$tbox_Description", desc}, {"ctl00$cph_01$btn_save.x", "1"}, {"ctl00$cph_01$btn_save.y", "1"}})
+        Assert.Contains("This description exists already.", r.Text)
+        Assert.Null(Scheme(g))
+        Assert.Contains("Not enabled to load this editor type!", b.Get("/editor/phone_params/scheme.aspx?sid=" & g & "&type=x").Text)
+    End Sub
+
+    ' --- J15 ---
+
+    <Fact>
+    Public Sub SchemesCompilationSettingsAreSaved()
+        Dim g = NewScheme("Compile " & Common.NewGUID(6))
+        Dim b = SignedIn(Enums.AgentType.Admin, "81;82", "")
+        Dim r = b.Get("/editor/phone_params/scheme.aspx?sid=" & g & "&type=1")
+        Assert.Contains("ctl00$cph_01$dd_brandId", r.Text)
+        Assert.DoesNotContain("ctl00$cph_01$dd_pollTimer", r.Text)
+        b.PostBack(New Dictionary(Of String, String) From {{"ctl00$cph_01$cbox_isBrand", "on"}, {"ctl00$cph_01$dd_setupTemplate", "6.5.3/1234"},
+                                                           {"ctl00$cph_01$btn_save.x", "1"}, {"ctl00$cph_01$btn_save.y", "1"}})
+        Assert.Equal(1, CInt(Scheme(g)("isBrand")))
+        Assert.Equal("6.5.3/1234", CStr(Scheme(g)("setupTemplate")))
+        Assert.Equal(60, CInt(Scheme(g)("pollTimer")))
+    End Sub
+
 End Class

@@ -11,6 +11,7 @@ Namespace ASP
     <System.Runtime.CompilerServices.CompilerGlobalScope()>
     Public Class editor_phone_params_paramseditor_aspx
         Inherits Global.editor_phone_params_paramsEditor
+        Implements System.Web.SessionState.IRequiresSessionState
 
         ''' <summary>
         ''' Shared, so the dependency list is built once per application domain, not once per

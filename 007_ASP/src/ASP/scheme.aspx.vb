@@ -13,6 +13,7 @@ Namespace ASP
     <System.Runtime.CompilerServices.CompilerGlobalScope()>
     Public Class editor_phone_params_scheme_aspx
         Inherits Global.editor_phone_params_scheme
+        Implements System.Web.SessionState.IRequiresSessionState
 
         ''' <summary>
         ''' These shared fields belong to the type, not to a request. They are written once and then
