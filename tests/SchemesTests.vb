@@ -146,21 +146,29 @@ Public Class SchemesTests
         Assert.Contains("Poll data reloaded... OK", b.Last.Text)
     End Sub
 
-    ' --- J19 ---
+    ' --- J19 (and the agent filter of J13) ---
+
+    ''' <summary>Lists the schemes of a new agent who holds only the given one (the agent filter of admins).</summary>
+    Private Shared Sub ListAgentsSchemes(b As Browser, schemeGUID As String)
+        Dim agent = Common.NewGUID(32)
+        Assert.True(AutoprovLibs.v2.Queries2.Agents.Save(agent, 1, 0, "21", True, schemeGUID, True, "ag_" & agent.Substring(0, 8), "p", True, "F", "Filter", "", 0, True))
+        b.Get("/editor/phone_params/schemes.aspx")
+        b.PostBack(New Dictionary(Of String, String) From {{"ctl00$cph_01$dd_Agents", agent}}, eventTarget:="ctl00$cph_01$dd_Agents")
+        Assert.Equal(1, Regex.Matches(b.Last.Text, "<tr class=""rg(?:Alt)?Row").Count)
+    End Sub
 
     <Fact>
     Public Sub BrandFlagIsOfferedOnlyToTheVendorsSuperAdmin()
         Dim g = NewScheme("Brand " & Common.NewGUID(6))
         Dim b = SignedIn(Enums.AgentType.SuperAdmin, "", "")
-        b.Get("/editor/phone_params/schemes.aspx")
+        ListAgentsSchemes(b, g)
         Assert.DoesNotContain("Toggle brand", Row(b, g))
 
         Harness.Invoke(GetType(Site), "PlaceLicence", HelpersAutoprov.XLicense.Enums.ServerType.Web2, False, True, _svc.Url)
-        b.Get("/editor/phone_params/schemes.aspx")
+        ListAgentsSchemes(b, g)
         PressInRow(b, g, "Toggle brand")
         Assert.Equal(1, CInt(Scheme(g)("isBrand")))
     End Sub
-
 
     ' --- J16 ---
 
@@ -294,6 +302,184 @@ Public Class SchemesTests
         Assert.Equal(1, CInt(Scheme(g)("isBrand")))
         Assert.Equal("6.5.3/1234", CStr(Scheme(g)("setupTemplate")))
         Assert.Equal(60, CInt(Scheme(g)("pollTimer")))
+    End Sub
+
+
+    ''' <summary>Presses the first image button of the last response with that title.</summary>
+    Private Shared Function Press(b As Browser, title As String, Optional fields As Dictionary(Of String, String) = Nothing) As HostResponse
+        Dim m = Regex.Match(b.Last.Text, "<input type=""image"" name=""([^""]+)"" (?:id=""[^""]*"" )?title=""" & Regex.Escape(title) & """")
+        Assert.True(m.Success, title & " button not found")
+        Dim f = If(fields, New Dictionary(Of String, String))
+        f(m.Groups(1).Value & ".x") = "1"
+        f(m.Groups(1).Value & ".y") = "1"
+        Return b.PostBack(f)
+    End Function
+
+    ''' <summary>The name of the last response's input or textarea whose name ends with the suffix.</summary>
+    Private Shared Function NameOf_(b As Browser, suffix As String) As String
+        Dim m = Regex.Match(b.Last.Text, "name=""([^""]*" & Regex.Escape(suffix) & ")""")
+        Assert.True(m.Success, suffix & " not found")
+        Return m.Groups(1).Value
+    End Function
+
+    ' --- J25 ---
+
+    <Fact>
+    Public Sub ParamSetsAreAddedEditedAndDeleted()
+        Dim g = NewScheme("Params " & Common.NewGUID(6))
+        Dim b = SignedIn(Enums.AgentType.Admin, "41;42", "")
+        b.Get("/editor/phone_params/params.aspx?sid=" & g)
+        Press(b, "Add new parameter set")
+        Press(b, "Insert", New Dictionary(Of String, String) From {{NameOf_(b, "$CB_boolActive"), "on"}, {NameOf_(b, "$TB_params"), "\System\PhoneName=first::" & vbCrLf & "\System\AutoStart=1"}})
+        Assert.Equal("\System\PhoneName=first::\System\AutoStart=1", AutoprovLibs.v2.Queries2.Params.getParams(g, AutoprovConsts.ParamsTypes.none))
+
+        Press(b, "Edit parameter set")
+        Press(b, "Update", New Dictionary(Of String, String) From {{NameOf_(b, "$TB_params"), "\System\PhoneName=second"}})
+        Assert.Equal("\System\PhoneName=second", AutoprovLibs.v2.Queries2.Params.getParams(g, AutoprovConsts.ParamsTypes.none))
+
+        Press(b, "Delete parameter set")
+        Assert.Equal(0, SQL2.SELECT_COUNT_FROM_TABLE(TestDb.Table(AutoprovConsts.dbTables.Params), String.Format("SchemeGUID='{0}'", g)))
+    End Sub
+
+    ' --- J28 ---
+
+    <Fact>
+    Public Sub ErrorParamsAreEditedAndSaved()
+        Dim table = TestDb.Table(AutoprovConsts.dbTables.Params)
+        Dim messageType = {1, 2, 3, 4}.First(Function(t) SQL2.SELECT_COUNT_FROM_TABLE(table, "lcid='0' AND messageType=" & t) = 0)
+        Dim guid = Common.NewGUID(32)
+        Dim text = "\Errors\Text=" & guid
+        Assert.True(AutoprovLibs.v2.Queries2.Params.Save(guid, "", 1, AutoprovConsts.ParamsTypes.ParamsOnErrorMessages, "0", text, messageType, 0, False))
+        Try
+            Dim b = SignedIn(Enums.AgentType.Admin, "45;46", "")
+            b.Get("/editor/phone_params/errorParams.aspx")
+            Dim m = Regex.Match(Row(b, guid), "<input type=""image"" name=""([^""]+)"" title=""Edit")
+            Assert.True(m.Success)
+            b.PostBack(New Dictionary(Of String, String) From {{m.Groups(1).Value & ".x", "1"}, {m.Groups(1).Value & ".y", "1"}})
+            Press(b, "Update", New Dictionary(Of String, String) From {{NameOf_(b, "$TB_params"), text & "::" & vbCrLf & "\Errors\Shown=1"}})
+            Assert.Equal(text & "::\Errors\Shown=1", CStr(SQL2.SELECT_SCALAR_FROM_TABLE(table, "params", "GUID='" & guid & "'", GetType(String))))
+        Finally
+            SQL2.DELETE_FROM_TABLE(table, guid, "GUID")
+        End Try
+    End Sub
+
+    ' --- J22 ---
+
+    <Fact>
+    Public Sub MessageToAGroupsPhonesIsStored()
+        Dim g = NewScheme("Msg " & Common.NewGUID(6))
+        Dim groupGUID = Common.NewGUID(32)
+        Dim b = SignedIn(Enums.AgentType.Admin, "34", "")
+        b.Get(String.Format("/editor/phone_params/messageEditor.aspx?level=2&sid={0}&gid={1}&aid=", g, groupGUID))
+        Press(b, "Next", New Dictionary(Of String, String) From {{"ctl00$cph_01$rEditor", Uri.EscapeDataString("<p>Restart, please</p>")}, {"ctl00$cph_01$tBox_Width", "400"}})
+        Dim row As DataRow = AutoprovLibs.v2.Queries2.PollMessages.GetLastMessage(AutoprovConsts.Intern.MessageLevel.Group, g, groupGUID, "")
+        Assert.NotNull(row)
+        Assert.Equal("<p>Restart, please</p>", CStr(row("Message")))
+        Assert.Equal(400, CInt(row("Width")))
+        Assert.Equal(g, CStr(SQL2.SELECT_SCALAR_FROM_TABLE(TestDb.Table(AutoprovConsts.dbTables.db_PollMessages), "SchemeGUID", "GroupGUID='" & groupGUID & "'", GetType(String))))
+        ' Reopened, the editor shows the last message.
+        Assert.Contains(Uri.EscapeDataString("<p>Restart, please</p>"), b.Get(String.Format("/editor/phone_params/messageEditor.aspx?level=2&sid={0}&gid={1}&aid=", g, groupGUID)).Text)
+    End Sub
+
+    <Fact>
+    Public Sub MessageIsNotStoredWithoutTheSendRight()
+        Dim g = NewScheme("NoMsg " & Common.NewGUID(6))
+        Dim b = SignedIn(Enums.AgentType.Admin, "21", "")
+        b.Get("/editor/phone_params/messageEditor.aspx?level=1&sid=" & g)
+        b.PostBack(New Dictionary(Of String, String) From {{"ctl00$cph_01$rEditor", "x"}, {"ctl00$cph_01$btn_Next.x", "1"}, {"ctl00$cph_01$btn_Next.y", "1"}})
+        Assert.Null(AutoprovLibs.v2.Queries2.PollMessages.GetLastMessage(AutoprovConsts.Intern.MessageLevel.Scheme, g, "", ""))
+    End Sub
+
+    ' --- J26 ---
+
+    <Fact>
+    Public Sub StructuredEditorSavesParamsAndReadsThemBack()
+        Dim g = NewScheme("Editor " & Common.NewGUID(6))
+        Dim b = SignedIn(Enums.AgentType.Admin, "43;44", "")
+        Dim r = b.Get("/editor/phone_params/paramsEditor.aspx?sid=" & g)
+        Assert.Contains("data-value=""AccountManagment_0""", r.Text)
+        Const uc As String = "ctl00$cph_01$uc_General$"
+        r = Press(b, "Save", New Dictionary(Of String, String) From {
+            {uc & "group__System_PhoneName", "radAllways__System_PhoneName"}, {uc & "tBox__System_PhoneName", "Desk phone"},
+            {uc & "group__System_AutoStart", "radExists__System_AutoStart"}, {uc & "cBox__System_AutoStart", "on"},
+            {uc & "group__System_Notes", "radAllways__System_Notes"}, {uc & "tBox__System_Notes", "line one" & vbCrLf & "line two"},
+            {uc & "group__System_MaxProxies", "radDefaultValue__System_MaxProxies"},
+            {"ctl00$cph_01$uc_AccountManagment_0$group__Accounts_Account_Server", "radAllways__Accounts_Account_Server"},
+            {"ctl00$cph_01$uc_AccountManagment_0$tBox__Accounts_Account_Server", "sip.test"}})
+        Assert.Equal(302, r.Status)
+        Dim saved = New AutoprovLibs.v2.libParams(AutoprovLibs.v2.Queries2.Params.getParams(g, AutoprovConsts.ParamsTypes.XmlParametersEditor))
+        Assert.Equal("Desk phone", saved.GetParamValue("\System\PhoneName"))
+        Assert.Equal("1", saved.GetParamValue("\System\AutoStart"))
+        Assert.Equal("line one::line two", saved.GetParamValue("\System\Notes"))
+        Assert.Equal("1", saved.GetParamValue("\System\MaxProxies"))
+        Assert.Equal("sip.test", saved.GetParamValue("\Accounts\Account_0\Server"))
+        Assert.Equal("", saved.GetParamValue("\System\RingTone"))
+        Assert.Equal({"NEVER", "EXISTS", "DEFAULTVALUE", "ALWAYS"}, {"\System\PhoneName", "\System\AutoStart", "\System\MaxProxies", "\System\RingTone"}.Select(Function(n) saved.AprSkipList.Find(Function(x) x.Name = n)?.Value).ToArray)
+
+        r = b.Follow()
+        Assert.Contains("value=""Desk phone""", r.Text)
+        Assert.Contains("value=""sip.test""", r.Text)
+    End Sub
+
+    ' --- J23 ---
+
+    <Fact>
+    Public Sub SchemeListAsJsonHoldsTheSavedSchemesOnlyForASession()
+        Dim tag As String = Common.NewGUID(6)
+        Dim g = {NewScheme("J" & tag & " one"), NewScheme("K" & tag & " two")}
+        Dim b = SignedIn(Enums.AgentType.dealer, "21", String.Join(";", g))
+        Dim r = b.Get("/handlers/schemes/getSchemes.ashx")
+        Assert.StartsWith("[{", r.Text)
+        Assert.Contains(String.Format("{{""GUID"":""{0}"",""Description"":""J{1} one"",", g(0), tag), r.Text)
+        Assert.InRange(r.Text.IndexOf("J" & tag & " one"), 0, r.Text.IndexOf("K" & tag & " two"))
+        Assert.Contains("K" & tag & " two", b.Get("/handlers/schemes/getSchemes.ashx?alpha_index=k").Text)
+        Assert.DoesNotContain("J" & tag & " one", b.Last.Text)
+        Assert.Equal("[]", Harness.Browser().Get("/handlers/schemes/getSchemes.ashx").Text)
+        Assert.Equal("[]", SignedIn(Enums.AgentType.dealer, "41", String.Join(";", g)).Get("/handlers/schemes/getSchemes.ashx").Text)
+    End Sub
+
+    ' --- J24 ---
+
+    <Fact>
+    Public Sub KendoSchemeListExportsAndReloads()
+        Dim desc = "Kendo " & Common.NewGUID(6)
+        Dim g = NewScheme(desc)
+        Dim b = SignedIn(Enums.AgentType.dealer, "21;22", g)
+        Dim r = b.Get("/temp_dev/schemes/kendoSchemes.aspx")
+        Assert.Equal(200, r.Status)
+        Assert.Contains("handlers/schemes/getSchemes.ashx", r.Text)
+        r = b.PostBack(New Dictionary(Of String, String) From {{"ctl00$cph_01$hid_postbackType", "0"}, {"ctl00$cph_01$hid_schemeGUID", g}, {"ctl00$cph_01$hid_description", "k"}, {"ctl00$cph_01$btn_postbackAction", ""}})
+        Assert.Equal(desc, CStr(Data.DeserializeDataset(r.Body, True, "EXPORT_KEY_PLACEHOLDER").Tables(TestDb.Table(AutoprovConsts.dbTables.Schemes)).Rows(0)("Description")))
+        b.Get("/temp_dev/schemes/kendoSchemes.aspx")
+        r = b.PostBack(New Dictionary(Of String, String) From {{"ctl00$cph_01$hid_postbackType", "1"}, {"ctl00$cph_01$hid_schemeGUID", g}, {"ctl00$cph_01$btn_postbackAction", ""}})
+        Assert.Contains("Restart poll sent successfully", r.Text)
+    End Sub
+
+    ' --- J27 ---
+
+    <Fact>
+    Public Sub DevelopmentParamsEditorShowsTheTemplateAndSavesTheFixedScheme()
+        Const scheme As String = "06b9e12f91ca497daa7f6c241aea60ea"
+        Dim b = Harness.Browser()
+        Dim r = b.Get("/temp_dev/readBaseParams.aspx")
+        Assert.Equal(200, r.Status)
+        Assert.Contains("<ul id=""ul_params""><li>General</li><li>Login</li><li>Brand</li><li>Account 0</li></ul>", r.Text)
+        Assert.Contains("G.722", r.Text)
+        b.PostBack(New Dictionary(Of String, String) From {{"cbox_skiplist_General_System_LogCalls", "on"}, {"General_System_LogCalls", "on"}, {"btn_save", "s a v e"}})
+        Dim saved = AutoprovLibs.v2.libParams.GetParams(scheme)
+        Assert.Equal("1", saved.GetParamValue("\System\LogCalls"))
+        Assert.Equal("NEVER", saved.AprSkipList.Find(Function(x) x.Name = "\System\LogCalls").Value)
+    End Sub
+
+    ' --- J29 ---
+
+    <Fact>
+    Public Sub XmlEditorShowsTheSampleFileAsATree()
+        Dim r = Harness.Browser().Get("/temp_dev/xmlEditor/xmlEditor.aspx")
+        Assert.Equal(200, r.Status)
+        Assert.Contains("data-text=""PhoneName"" data-value=""Softphone""", r.Text)
+        Assert.Matches("data-text=""AutoStart"" data-value=""true"" data-a-nodeid=""\w+"" data-a-datatype=""1""", r.Text)
+        Assert.Contains("data-text=""Account_0""", r.Text)
     End Sub
 
 End Class

@@ -641,7 +641,7 @@ Partial Class editor_phone_params_paramsEditor
                         paramsBuilder.AppendFormat("{0}={1}", paramName, paramValue)
                     End If
                 Else
-                    paramValue = Replace(Request.Form(postCtrl.UniqueID), System.Environment.NewLine, "::")
+                    paramValue = Replace(Request.Form(postCtrl.UniqueID), vbCrLf, "::")
                     paramsBuilder.AppendFormat("{0}={1}", paramName, paramValue)
                 End If
 

@@ -366,7 +366,7 @@ Partial Public Class editor_phone_params_errorParams
         Dim iparams As String = newValues(_i_params)
 
         'Remove carriage returns
-        iparams = Replace(iparams, "::" & Environment.NewLine, "::")
+        iparams = Replace(iparams, "::" & vbCrLf, "::")
 
         'Basic Error Handling
         Dim hasError As Boolean = False

@@ -221,7 +221,7 @@ Partial Public Class editor_phone_params_params
                 ' This reverses the line break the edit form adds after each "::", so the stored
                 ' text has none of those breaks. Only an exact "::" plus newline is removed; any
                 ' other line breaks the user typed are saved unchanged.
-                params = Replace(params, "::" & Environment.NewLine, "::")
+                params = Replace(params, "::" & vbCrLf, "::")
                 Dim boolError As Boolean = False
                 Dim aErrors As New ArrayList
                 If params = "" Then

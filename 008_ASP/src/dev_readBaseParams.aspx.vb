@@ -620,7 +620,7 @@ Partial Class dev_readBaseParams
                             ' "0".
                             paramValue = IIf(paramValue = "on", "1", "0")
                         ElseIf param.Type = BaseParams.Enums.xwcg_param_type.TextArea Then
-                            paramValue = Replace(paramValue, Environment.NewLine, "::")
+                            paramValue = Replace(paramValue, vbCrLf, "::")
                         End If
                     End If
 
