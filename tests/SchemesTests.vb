@@ -66,9 +66,9 @@ Public Class SchemesTests
         Harness.Invoke(GetType(Site), "UseTestDatabase")
     End Sub
 
-    Private Shared Function NewScheme(description As String, Optional isBrand As Integer = 0) As String
+    Private Shared Function NewScheme(description As String) As String
         Dim guid As String = Common.NewGUID(32)
-        Assert.True(AutoprovLibs.v2.Queries2.Schemes.Save(New AutoprovLibs.v2.Structures.DB.Scheme With {.GUID = guid, .Description = description, .active = 1, .isBrand = isBrand, .phoneId = Common.NewGUID(32), .brandId = 1, .pollTimer = 60}))
+        Assert.True(AutoprovLibs.v2.Queries2.Schemes.Save(New AutoprovLibs.v2.Structures.DB.Scheme With {.GUID = guid, .Description = description, .active = 1, .phoneId = Common.NewGUID(32), .brandId = 1, .pollTimer = 60}))
         Return guid
     End Function
 
@@ -168,6 +168,9 @@ Public Class SchemesTests
         ListAgentsSchemes(b, g)
         PressInRow(b, g, "Toggle brand")
         Assert.Equal(1, CInt(Scheme(g)("isBrand")))
+        Assert.Null(Row(b, g))
+        b.Invoke(GetType(SchemesSite), "SetSchemeList", 20, True)   ' the brand schemes
+        ListAgentsSchemes(b, g)
     End Sub
 
     ' --- J16 ---
