@@ -422,7 +422,7 @@ Partial Public Class Queries2
 
                 ' Pads the range with empty entries so that times without polls show as zero. The
                 ' padding starts from the web server's clock, while the query uses the database's
-                ' NOW, and steps interval minutes. interval must be above zero, or this loop never
+                ' NOW, and steps interval seconds. interval must be above zero, or this loop never
                 ' advances.
                 Dim dateStartForeach As Date = Now.AddHours(-periodHours)
                 While dateStartForeach < Now
@@ -430,7 +430,7 @@ Partial Public Class Queries2
                     If result.Find(Function(x) x.TimeSlice = dateStartForeach) Is Nothing Then
                         result.Add(New AutoprovLibs.v2.Structures.DB.poll_counter() With {.TimeSlice = dateStartForeach})
                     End If
-                    dateStartForeach = dateStartForeach.AddMinutes(interval)
+                    dateStartForeach = dateStartForeach.AddSeconds(interval)
                 End While
 
                 ' The padding entries were appended at the end, so the list is sorted again.

@@ -188,7 +188,7 @@ Public Class editor_logs_logsUC
         If sid = "" Then
             success = Queries2.Common.CLEAR_TABLE("page_allLogs.btn_ClearLoggs_Click()", AutoprovConsts.dbTables.logs)
         Else
-            Queries2.Common.DELETE_FROM_TABLE("page_allLogs.btn_ClearLoggs_Click()", AutoprovConsts.dbTables.logs,
+            success = Queries2.Common.DELETE_FROM_TABLE("page_allLogs.btn_ClearLoggs_Click()", AutoprovConsts.dbTables.logs,
                                                sid, "SchemeGUID")
         End If
         If success Then Notification.DialogBox.ShowDialogBox(_a_logsCleared, True, 3) : rGrid.Rebind()
