@@ -130,7 +130,7 @@ Partial Public Class editor_builder_mp_editor
         rAjaxLoadPanelSmall.Controls.Add(imgLoading)
 
         ' setup ajax rebind for grid
-        Dim rGrid As RadGrid = DirectCast(cph_01.FindControl("rGrid"), RadGrid)
+        Dim rGrid As Telerik.Web.UI.RadGrid = DirectCast(cph_01.FindControl("rGrid"), Telerik.Web.UI.RadGrid)
         If rGrid IsNot Nothing Then
             rAjaxManager.AjaxSettings.AddAjaxSetting(rAjaxManager, rGrid, rAjaxLoadPanel)
         End If
@@ -189,9 +189,9 @@ Partial Public Class editor_builder_mp_editor
         Dim radButton As String = e.Argument
         If radButton > "" Then
             Dim wc As Object = cph_01.Page.FindControl(radButton)
-            If (TypeOf (wc) Is RadGrid) Then
-                Dim grid As RadGrid
-                grid = DirectCast(wc, RadGrid)
+            If (TypeOf (wc) Is Telerik.Web.UI.RadGrid) Then
+                Dim grid As Telerik.Web.UI.RadGrid
+                grid = DirectCast(wc, Telerik.Web.UI.RadGrid)
                 grid.Rebind()
             End If
         End If
@@ -514,8 +514,8 @@ Partial Public Class editor_builder_mp_editor
         imgInfo.ImageUrl = Consts.URLs.Images.Icons.x32.info
         imgInfo.ToolTip = _t_about
 
-        DrawHelpLink(ctrlButtons, Enums.Language.English)
-        DrawHelpLink(ctrlButtons, Enums.Language.German)
+        DrawHelpLink(ctrlButtons, HelpersAutoprov.Enums.Language.English)
+        DrawHelpLink(ctrlButtons, HelpersAutoprov.Enums.Language.German)
 
         Dim imgLogout As New Image()
         ctrlButtons.Controls.Add(imgLogout)
@@ -532,14 +532,14 @@ Partial Public Class editor_builder_mp_editor
         End If
     End Sub
 
-    Private Sub DrawHelpLink(parentDiv As HtmlGenericControl, language As Enums.Language)
+    Private Sub DrawHelpLink(parentDiv As HtmlGenericControl, language As HelpersAutoprov.Enums.Language)
         Dim h As New HyperLink
         parentDiv.Controls.Add(h)
         Dim helpURL As String = "https://www.helpdocs.example/manual/{0}/index.html"
         ' Any language other than German falls back to the English manual.
-        Dim helpLanguage As String = IIf(language = Enums.Language.German, "german", "english")
+        Dim helpLanguage As String = IIf(language = HelpersAutoprov.Enums.Language.German, "german", "english")
 
-        h.ToolTip = IIf(language = Enums.Language.German, _t_helpGerman, _t_helpEnglish)
+        h.ToolTip = IIf(language = HelpersAutoprov.Enums.Language.German, _t_helpGerman, _t_helpEnglish)
         ' The help icon file is chosen by the numeric value of the language enum.
         h.ImageUrl = String.Format(Consts.URLs.Images.Icons.x32.format_help, CInt(language))
         h.NavigateUrl = String.Format(helpURL, helpLanguage)

@@ -118,8 +118,8 @@ Public Class editor_builder_mp_popup
         If (ctrl_id > "") Then
             Dim ctrl As Object = cph_01.Page.FindControl(ctrl_id)
             ' Only a RadGrid is rebound; a missing ID or any other control type is ignored.
-            If (TypeOf ctrl Is RadGrid) Then
-                DirectCast(ctrl, RadGrid).Rebind()
+            If (TypeOf ctrl Is Telerik.Web.UI.RadGrid) Then
+                DirectCast(ctrl, Telerik.Web.UI.RadGrid).Rebind()
             End If
         End If
 

@@ -5,6 +5,7 @@ Option Explicit On
 Namespace ASP
 Public Class editor_builder_editor_aspx
     Inherits Global.editor_builder_editor
+    Implements System.Web.SessionState.IRequiresSessionState
 
     Public Sub New()
         Me.AppRelativeVirtualPath = "~/editor/builder/editor.aspx"

@@ -156,6 +156,12 @@ Namespace ASP
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "</body>" & vbCrLf & "</html>" & vbCrLf))
         End Sub
 
+        Protected Overrides ReadOnly Property SupportAutoEvents As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+
         ''' <summary>
         ''' The tree is built here, before Init, so the fields are set by the time any Init handler
         ''' runs.
