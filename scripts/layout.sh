@@ -118,6 +118,7 @@ done <<'EOF'
 020_ASP/src/editor/system/configuration.aspx|/editor/system/configuration.aspx
 020_ASP/src/editor/system/settings.aspx|/editor/system/settings.aspx
 020_ASP/src/software.aspx|/editor/system/software.aspx
+023_ASP/src/editor/builder/cmd.aspx|/editor/builder/cmd.aspx
 023_ASP/src/editor/builder/mp_popup2.master|/editor/builder/mp_popup2.master
 023_ASP/src/error.aspx|/editor/builder/error.aspx
 EOF

@@ -10,7 +10,7 @@ Public Class editor_builder_captcha
         ' Se il parametro è numerico uso l'altezza mandata in QueryString, altrimenti il default
         Dim captchaHeight As Integer = IIf(IsNumeric(Request.QueryString("h")), Request.QueryString("h"), 24)
         ' Genera il codice captcha ed imposta il colore dello sfondo e del testo
-        HelpersTerziusPublic.Common.Captcha(Session("SessionLoginCaptcha"), captchaWidth, captchaHeight, 96, ColorTranslator.FromHtml("#ddd"), ColorTranslator.FromHtml("#ddd"), ColorTranslator.FromHtml("#ddd"), Drawing.Color.LightSteelBlue)
+        HelpersObnorelPublic.Common.Captcha(Session("SessionLoginCaptcha"), captchaWidth, captchaHeight, 96, ColorTranslator.FromHtml("#ddd"), ColorTranslator.FromHtml("#ddd"), ColorTranslator.FromHtml("#ddd"), Drawing.Color.LightSteelBlue)
     End Sub
 
 End Class

@@ -191,11 +191,11 @@ Public Class editor_builder_login
                 For Each Brand In _license.Brands
                     Dim _filesPath As String = ""
 
-                    InOut.MoveAllFiles(_filesPath, "C:\NinjaAutoprovAppData\", "C:\NinjaAutoprovAppData\Templates\", checkExist:=False, searchPattern:={String.Format("{0}*.exe", Brand.BrandName)})
+                    InOut.MoveAllFiles(_filesPath, Consts.ConfigManager.APP_DATA_FOLDER, Consts.ConfigManager.APP_DATA_FOLDER & "Templates\", checkExist:=False, searchPattern:={String.Format("{0}*.exe", Brand.BrandName)})
                     ' _filesPath is reset before the second call so each move starts from an empty
                     ' value.
                     _filesPath = ""
-                    InOut.MoveAllFiles(_filesPath, "C:\NinjaAutoprovAppData\", "C:\NinjaAutoprovAppData\Templates\", checkExist:=False, searchPattern:={String.Format("{0}*.zip", Brand.BrandName)})
+                    InOut.MoveAllFiles(_filesPath, Consts.ConfigManager.APP_DATA_FOLDER, Consts.ConfigManager.APP_DATA_FOLDER & "Templates\", checkExist:=False, searchPattern:={String.Format("{0}*.zip", Brand.BrandName)})
                 Next
 
             Catch ex As Exception
@@ -222,14 +222,14 @@ Public Class editor_builder_login
                     Dim dirFiles As IO.DirectoryInfo = New IO.DirectoryInfo(_filesPath)
                     If Not dirFiles.Exists Then dirFiles.Create()
 
-                    Dim dirAppData As IO.DirectoryInfo = New IO.DirectoryInfo("C:\NinjaAutoprovAppData\")
+                    Dim dirAppData As IO.DirectoryInfo = New IO.DirectoryInfo(Consts.ConfigManager.APP_DATA_FOLDER)
 
                     ' Only subfolders whose name is exactly 32 characters long are moved under
                     ' Setups. Directory.Move throws if the target already exists, and that ends
                     ' the loop in the Catch.
                     For Each dirSub In dirAppData.GetDirectories
                         If dirSub.Name.Length = 32 Then
-                            IO.Directory.Move(dirSub.FullName, IO.Path.Combine("C:\NinjaAutoprovAppData\", "Setups", dirSub.Name))
+                            IO.Directory.Move(dirSub.FullName, IO.Path.Combine(Consts.ConfigManager.APP_DATA_FOLDER, "Setups", dirSub.Name))
                         End If
                     Next
                 End If
@@ -242,7 +242,7 @@ Public Class editor_builder_login
             Try
                 ' The Temp folder is removed on every first GET of the login page; a failure is
                 ' only logged.
-                InOut.DeleteDirectory(IO.Path.Combine("C:\NinjaAutoprovAppData\", "Temp\"))
+                InOut.DeleteDirectory(IO.Path.Combine(Consts.ConfigManager.APP_DATA_FOLDER, "Temp\"))
             Catch ex As Exception
                 HelpersAutoprov.Log.WriteLog(ex)
             End Try
@@ -711,23 +711,23 @@ Public Class editor_builder_login
         Dim strUrl As String = "../../editor/builder/editor.aspx"
         ' The first right in this order picks the start page. An agent with none of them gets
         ' editor.aspx.
-        If Me.HasRight(agent, Enums.Rights.Page_SchemesView) Then
+        If Me.HasRight(agent, AutoprovLibs.v2.Enums.Rights.SchemesShow) Then
             strUrl = "../../editor/phone_params/schemes.aspx"
-        ElseIf Me.HasRight(agent, Enums.Rights.Page_ErrorParams_View) Then
+        ElseIf Me.HasRight(agent, AutoprovLibs.v2.Enums.Rights.ParamsErrorsShow) Then
             strUrl = "../../editor/phone_params/errorParams.aspx"
-        ElseIf Me.HasRight(agent, Enums.Rights.Page_Texts_View) Then
+        ElseIf Me.HasRight(agent, AutoprovLibs.v2.Enums.Rights.MessagesShow) Then
             strUrl = "../../editor/phone_params/messages.aspx"
-        ElseIf Me.HasRight(agent, Enums.Rights.Page_Logs_View) Then
+        ElseIf Me.HasRight(agent, AutoprovLibs.v2.Enums.Rights.LogsShow) Then
             strUrl = "../../editor/logs/logs.aspx"
-        ElseIf Me.HasRight(agent, Enums.Rights.Page_Agents_View) Then
+        ElseIf Me.HasRight(agent, AutoprovLibs.v2.Enums.Rights.AgentsShow) Then
             strUrl = "../../editor/system/agents.aspx"
-        ElseIf Me.HasRight(agent, Enums.Rights.Page_ImportExport_View) Then
+        ElseIf Me.HasRight(agent, AutoprovLibs.v2.Enums.Rights.ImportExportEdit) Then
             strUrl = "../../editor/system/importExport.aspx"
-        ElseIf Me.HasRight(agent, Enums.Rights.Page_Configuration_View) Then
+        ElseIf Me.HasRight(agent, AutoprovLibs.v2.Enums.Rights.ConfigurationShow) Then
             strUrl = "../../editor/system/configuration.aspx"
-        ElseIf Me.HasRight(agent, Enums.Rights.Page_DSUpdate_View) Then
+        ElseIf Me.HasRight(agent, AutoprovLibs.v2.Enums.Rights.SoftwareShow) Then
             strUrl = "../../editor/system/software.aspx"
-        ElseIf Me.HasRight(agent, Enums.Rights.Page_Versions_View) Then
+        ElseIf Me.HasRight(agent, AutoprovLibs.v2.Enums.Rights.LicenseShow) Then
             strUrl = "../../editor/system/license.aspx"
         End If
 
@@ -761,7 +761,7 @@ Public Class editor_builder_login
         End If
     End Sub
 
-    Private Function HasRight(ByVal agent As Structures.Agent, ByVal rightShow As Enums.Rights) As Boolean
+    Private Function HasRight(ByVal agent As Structures.Agent, ByVal rightShow As AutoprovLibs.v2.Enums.Rights) As Boolean
         ' Either the given right or the enum member whose value is one higher grants access, so
         ' the Rights enum must keep each such pair adjacent. Or does not short-circuit, so both
         ' checks always run.
