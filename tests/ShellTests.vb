@@ -25,6 +25,20 @@ Public Class ShellTests
         CType(HttpContext.Current.Application("AppVarName_License"), HelpersAutoprov.XLicense.Lic).licenseDate = Today.AddDays(-days)
     End Sub
 
+    ''' <summary>A client licence with two primary servers.</summary>
+    Public Shared Sub PlaceClientLicence()
+        Site.PlaceLicence(HelpersAutoprov.XLicense.Enums.ServerType.Client, False, False, "http://127.0.0.1:1/")
+        Dim lic = CType(HttpContext.Current.Application("AppVarName_License"), HelpersAutoprov.XLicense.Lic)
+        For Each n In {"A", "B"}
+            lic.PrimaryServers.Add(New HelpersAutoprov.XLicense.LicPrimaryServer With {.ServerGUID = New String(n.ToLower()(0), 32), .Description = "Server " & n, .AutoprovURL = "http://127.0.0.1:1/" & n & "/", .Enabled = True})
+        Next
+    End Sub
+
+    ''' <summary>The session's current primary server: the licence's n-th.</summary>
+    Public Shared Sub ChoosePrimaryServer(n As Integer)
+        HttpContext.Current.Session("Session_PrimaryServer") = CType(HttpContext.Current.Application("AppVarName_License"), HelpersAutoprov.XLicense.Lic).PrimaryServers(n)
+    End Sub
+
     ' --- helpers ---
 
     ''' <summary>Opens the login page and logs in with the captcha of the session (or the one given).</summary>
@@ -168,6 +182,19 @@ Public Class ShellTests
         Assert.DoesNotContain("ico32_cmd.png", r.Text)
         Assert.Contains("var orig_seconds = ", r.Text) ' SESSION_TIMEOUT_MINUTES > 0: the countdown, no keep-alive frame
         Assert.DoesNotContain("autoReloader.aspx", r.Text)
+    End Sub
+
+    <Fact>
+    Public Sub EditorFrameListsThePrimaryServersWithTheSessionsOneInGreen()
+        Harness.Invoke(GetType(ShellTests), "PlaceClientLicence")
+        Dim b = Harness.Browser()
+        b.Invoke(GetType(Site), "SignIn", Common.NewGUID(32), Enums.AgentType.Admin, "21", "")
+        Dim r = b.Get("/editor/builder/editor.aspx")
+        Assert.Equal(200, r.Status)
+        Assert.Contains("autoprov url: http://127.0.0.1:1/<br><span style='color:gray'>Primary server: ""<b><a href='http://127.0.0.1:1/A/?echo'", r.Text)
+        Assert.Contains("<span style='color:gray'>Primary server: ""<b><a href='http://127.0.0.1:1/B/?echo'", r.Text)
+        b.Invoke(GetType(ShellTests), "ChoosePrimaryServer", 1)
+        Assert.Contains("<span style='color:green'>Primary server: ""<b><a href='http://127.0.0.1:1/B/?echo'", b.Get("/editor/builder/editor.aspx").Text)
     End Sub
 
     <Fact>

@@ -357,7 +357,7 @@ Partial Public Class editor_builder_mp_editor
                 Dim server As HelpersAutoprov.XLicense.LicPrimaryServer
                 For Each server In _license.PrimaryServers
                     .Append("<br>")
-                    .AppendFormat("<span style='color:{0}'>", IIf(serverCurrent.ServerGUID = server.ServerGUID, "green", "gray"))
+                    .AppendFormat("<span style='color:{0}'>", IIf(serverCurrent IsNot Nothing AndAlso serverCurrent.ServerGUID = server.ServerGUID, "green", "gray"))
                     .AppendFormat("Primary server: ""<b><a href='{0}?echo' target='_blank' title='{0}'>{1}</a></b>""", server.AutoprovURL, server.Description)
                     .AppendFormat("</span>")
                 Next
