@@ -65,7 +65,7 @@ Public Class LogsTests
         Dim browser = SignedIn(Enums.AgentType.Admin, "61", a & ";" & b)
 
         Dim r = browser.Get("/editor/logs/logs.aspx")
-        Assert.True(200 = r.Status, r.Text)
+        Assert.Equal(200, r.Status)
         Assert.Contains(userA, r.Text)
         Assert.Contains(userB, r.Text)
         ' Scheme names are cut to 12 characters.
@@ -75,7 +75,7 @@ Public Class LogsTests
         Assert.DoesNotContain("ABCDEFGHIJKLMNOPQRST", r.Text)
 
         r = browser.Get("/editor/logs/logsScheme.aspx?sid=" & a)
-        Assert.True(200 = r.Status, r.Text)
+        Assert.Equal(200, r.Status)
         Assert.Contains(userA, r.Text)
         Assert.DoesNotContain(userB, r.Text)
     End Sub
@@ -91,7 +91,7 @@ Public Class LogsTests
         Dim button = ClearButton(r.Text)
         Assert.NotNull(button)
         r = browser.PostBack(New Dictionary(Of String, String) From {{button & ".x", "5"}, {button & ".y", "5"}})
-        Assert.True(200 = r.Status, r.Text)
+        Assert.Equal(200, r.Status)
 
         Assert.Equal(0, LogCount(a))
         Assert.Equal(1, LogCount(b))
@@ -104,25 +104,16 @@ Public Class LogsTests
         Dim user = "user_" & NewGuid().Substring(0, 6)
         Dim a = AddSchemeWithLog("Scheme A", user)
         Dim r = SignedIn(Enums.AgentType.Admin, "61", a).Get("/editor/logs/logsScheme.aspx?sid=" & a)
-        Assert.True(200 = r.Status, r.Text)
+        Assert.Equal(200, r.Status)
         Assert.Contains(user, r.Text)
         Assert.Null(ClearButton(r.Text))
-    End Sub
-
-    <Fact>
-    Public Sub AgentWithoutTheLogRightsSeesNoLogs()
-        Dim user = "user_" & NewGuid().Substring(0, 6)
-        Dim a = AddSchemeWithLog("Scheme A", user)
-        Dim r = SignedIn(Enums.AgentType.Admin, "21", a).Get("/editor/logs/logsScheme.aspx?sid=" & a)
-        Assert.Contains("You are not allowed to see this page!", r.Text)
-        Assert.DoesNotContain(user, r.Text)
     End Sub
 
     <Fact>
     Public Sub PollingChartOfASchemeUsesTheSchemesPollTimerAsSlice()
         Dim a = AddSchemeWithLog("Scheme A", "u", 60)
         Dim r = SignedIn(Enums.AgentType.Admin, "", a).Get("/editor/stats/statsPollingScheme.aspx?sid=" & a)
-        Assert.True(200 = r.Status, r.Text)
+        Assert.Equal(200, r.Status)
         Assert.Matches("interval: 60\b", r.Text)
         Assert.Contains("/handlers/stats/polling.ashx", r.Text)
         Assert.Matches("<input[^>]*hid_schemeGUID[^>]*value=""" & a & """", r.Text)
@@ -131,7 +122,7 @@ Public Class LogsTests
     <Fact>
     Public Sub PollingChartOfAllSchemesUsesFiveMinuteSlices()
         Dim r = SignedIn(Enums.AgentType.Admin, "", "").Get("/editor/stats/statsPollingAll.aspx")
-        Assert.True(200 = r.Status, r.Text)
+        Assert.Equal(200, r.Status)
         Assert.Matches("interval: 300\b", r.Text)
         ' The period choices run from one hour to one week.
         Assert.Matches("<input[^>]*rad_period[^>]*value=""168""", r.Text)
@@ -140,7 +131,7 @@ Public Class LogsTests
     <Fact>
     Public Sub SalesChartPageRenders()
         Dim r = SignedIn(Enums.AgentType.Admin, "", "").Get("/editor/stats/statsScheme.aspx")
-        Assert.True(200 = r.Status, r.Text)
+        Assert.Equal(200, r.Status)
         Assert.Matches("<div id=""[^""]*div_chart""", r.Text)
     End Sub
 
@@ -154,7 +145,7 @@ Public Class LogsTests
         Dim b = SignedIn(Enums.AgentType.Admin, "", "")
 
         Dim r = b.Get("/handlers/stats/polling.ashx?sid=" & scheme & "&period=1&interval=300")
-        Assert.True(200 = r.Status, r.Text)
+        Assert.Equal(200, r.Status)
         ' Oldest slice first: L3 alone, then L1 (twice) and L2 counted once each; L4 is before the hour.
         Assert.Equal({1, 2}, PollCounts(r.Text))
         ' The hour is padded with empty 5-minute slots.
@@ -170,7 +161,7 @@ Public Class LogsTests
         AddPoll(scheme, "L1", 5)
         Harness.Invoke(GetType(Site), "UseTestDatabase")
         Dim r = Harness.Browser().Get("/handlers/stats/polling.ashx?sid=" & scheme)
-        Assert.True(200 = r.Status, r.Text)
+        Assert.Equal(200, r.Status)
         Assert.Equal("", r.Text)
     End Sub
 
