@@ -45,8 +45,9 @@ Namespace HelpersObnorelPublic
         End Function
 
         ''' <summary>
-        ''' Removes the page's content (the content areas of its master page, or the whole form) and puts
-        ''' <paramref name="message"/> (HTML) in its place.
+        ''' Hides the page's content (the content areas of its master page, or the whole form) and puts
+        ''' <paramref name="message"/> (HTML) in its place. The controls stay in the tree, so page code that
+        ''' still runs on them does not fail.
         ''' </summary>
         Public Shared Sub ClearPageControls(message As String)
             Dim page As Page = Scripts.CurrentPage()
@@ -55,7 +56,9 @@ Namespace HelpersObnorelPublic
             If page.Master IsNot Nothing Then FindContentAreas(page.Master, areas)
             If areas.Count = 0 AndAlso page.Form IsNot Nothing Then areas.Add(page.Form)
             For Each area As Control In areas
-                area.Controls.Clear()
+                For Each c As Control In area.Controls
+                    c.Visible = False
+                Next
             Next
             If areas.Count > 0 AndAlso Not String.IsNullOrEmpty(message) Then
                 areas(0).Controls.Add(New LiteralControl(String.Format("<div class=""pageRightsMessage"">{0}</div>", message)))
