@@ -20,6 +20,7 @@
 #   *.ashx                     a one-line WebHandler file per handler class that compiles, at the path its callers use
 #   js/jquery.js, js/jquery-ui.js  from the npm packages in site/package.json (installed into site/node_modules)
 #   web.config                 from site/web.config, @APP_DATA_FOLDER@ replaced
+#   APP_DATA_DIR/<file>        each file of site/AppData (base_params.xml …) the folder does not hold yet
 set -euo pipefail
 
 ROOT="$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)"
