@@ -20,6 +20,7 @@
 #   *.ashx                     a one-line WebHandler file per handler class that compiles, at the path its callers use
 #   js/jquery.js, js/jquery-ui.js  from the npm packages in site/package.json (installed into site/node_modules)
 #   web.config                 from site/web.config, @APP_DATA_FOLDER@ replaced
+#   APP_DATA_DIR/<file>        each file of site/AppData (base_params.xml …) the folder does not hold yet
 set -euo pipefail
 
 ROOT="$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)"
@@ -111,12 +112,14 @@ done <<'EOF'
 012_ASP/src/web/index.aspx|/index.aspx
 015_ASP/src/xmlEditor.aspx|/temp_dev/xmlEditor/xmlEditor.aspx
 017_part/src/kendoSchemes.aspx|/temp_dev/schemes/kendoSchemes.aspx
+018_ASP/src/editor/builder/mp_wizard.master|/editor/builder/mp_wizard.master
 018_ASP/src/wizard.aspx|/editor/wizard/wizard.aspx
 020_ASP/src/ASP/importexport.aspx|/editor/system/importExport.aspx
 020_ASP/src/agents.aspx|/editor/system/agents.aspx
 020_ASP/src/editor/system/configuration.aspx|/editor/system/configuration.aspx
 020_ASP/src/editor/system/settings.aspx|/editor/system/settings.aspx
 020_ASP/src/software.aspx|/editor/system/software.aspx
+023_ASP/src/editor/builder/cmd.aspx|/editor/builder/cmd.aspx
 023_ASP/src/editor/builder/mp_popup2.master|/editor/builder/mp_popup2.master
 023_ASP/src/error.aspx|/editor/builder/error.aspx
 EOF
@@ -151,8 +154,9 @@ cp "$NM/jquery-ui/dist/jquery-ui.js" "$SITE/js/jquery-ui.js"
 # The site's own data (App_Data/base_configuration.xml: the base configuration a new database gets).
 cp -r "$ROOT/site/App_Data" "$SITE/"
 
-# The billing definitions in the app-data folder when it has none yet (site/appdata: the plainest form, no customer).
-[ -f "${APPDATA}extern_scheme_definitions.xml" ] || cp "$ROOT/site/appdata/extern_scheme_definitions.xml" "$APPDATA"
+# The app-data folder's files the code reads from it (site/AppData: base_params.xml, the params template …), each
+# copied only when the folder has none.
+for f in "$ROOT"/site/AppData/*; do [ -e "$APPDATA$(basename "$f")" ] || cp "$f" "$APPDATA"; done
 
 sed "s#@APP_DATA_FOLDER@#${APPDATA//#/\\#}#g" "$ROOT/site/web.config" > "$SITE/web.config"
 

@@ -2,7 +2,7 @@ Option Strict Off
 
 Imports System.Web.UI.WebControls
 
-Partial Class editor_phone_params_errorParams
+Partial Public Class editor_phone_params_errorParams
     Inherits System.Web.UI.Page
     Implements System.Web.SessionState.IRequiresSessionState
 
@@ -366,7 +366,7 @@ Partial Class editor_phone_params_errorParams
         Dim iparams As String = newValues(_i_params)
 
         'Remove carriage returns
-        iparams = Replace(iparams, "::" & Environment.NewLine, "::")
+        iparams = Replace(iparams, "::" & vbCrLf, "::")
 
         'Basic Error Handling
         Dim hasError As Boolean = False

@@ -114,7 +114,7 @@ Partial Class dev_readBaseParams
     End Sub
 
     Private Sub ReadBaseParams()
-        Dim strPath As String = IO.Path.Combine("C:\NinjaAutoprovAppData\", "base_params.xml")
+        Dim strPath As String = IO.Path.Combine(Consts.ConfigManager.APP_DATA_FOLDER, "base_params.xml")
         Dim sException As Exception = Nothing
         Dim strXml As String = HelpersObnorelPublic.InOut.ReadTextData(strPath, sException)
         pBaseParams = HelpersObnorelPublic.Data.XMLtoGeneric(Of BaseParams)(strXml, "xwcg", sException)
@@ -620,7 +620,7 @@ Partial Class dev_readBaseParams
                             ' "0".
                             paramValue = IIf(paramValue = "on", "1", "0")
                         ElseIf param.Type = BaseParams.Enums.xwcg_param_type.TextArea Then
-                            paramValue = Replace(paramValue, Environment.NewLine, "::")
+                            paramValue = Replace(paramValue, vbCrLf, "::")
                         End If
                     End If
 
