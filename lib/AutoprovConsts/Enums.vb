@@ -22,9 +22,10 @@ Namespace AutoprovConsts
         Undefined = -1
         None = 0
         IDLE = 1
-        HOLD = 2
-        Reload = 3
-        Disabled_by_scheme = 4
+        ''' <summary>2: scheme.aspx leaves this value out of a scheme's choices, as Queries2.Accounts does by name.</summary>
+        Disabled_by_scheme = 2
+        HOLD = 3
+        Reload = 4
         OnedriveDownloadLog = 5
     End Enum
 
