@@ -297,10 +297,11 @@ Public Class LicensingTests
     End Sub
 
     <Fact>
-    Public Sub KeyIsToggledActiveAndBilling()
+    Public Sub KeyIsToggledActiveAndBillingAndGivenAValidUntilDate()
         Dim guid As String = Nothing
         Dim customer As String = "CN" & Common.NewGUID(6)
         Dim key = KeyRow(LicensingData.Scheme("Toggle"), customer, guid:=guid)
+        Assert.True(SQL2.SaveRow(TestDb.Table(dbTables.LicenseKeys), New List(Of SQL2.FieldValue) From {New SQL2.FieldValue("ValidUntil", New Date(2027, 1, 31))}, "GUID", guid))
         Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
         b.Get("/editor/licensing/licenseKeys.aspx")
         Dim r = SetKeyFilter(b, customerNumber:=customer)
@@ -313,6 +314,12 @@ Public Class LicensingTests
         row = SQL2.SELECT_ROW_FROM_TABLE(TestDb.Table(dbTables.LicenseKeys), guid, "GUID")
         Assert.Equal(1, CInt(row("Billing")))
         Assert.Equal(0, CInt(row("IsActive")))
+
+        ' A day picked in the valid-until calendar of the key (its GUID in the hidden field) ends the key on that day.
+        Assert.Contains(String.Format("guid=""{0}""", guid), RowWith(b.Last.Text, Formatted(key)))
+        b.PostBack(New Dictionary(Of String, String) From {{Filter & "hid_guid", guid}}, Filter & "rCal_ValidUntil", "d:2027-3-5")
+        row = SQL2.SELECT_ROW_FROM_TABLE(TestDb.Table(dbTables.LicenseKeys), guid, "GUID")
+        Assert.Equal(New Date(2027, 3, 5, 23, 59, 59), CDate(row("ValidUntil")))
     End Sub
 
     <Fact>
