@@ -2,7 +2,7 @@ Imports System.Data
 Imports System.Data.SqlClient
 
 Imports HelpersObnorelPublic.SQL2
-Imports AutoprovLibs.v2.Structures
+Imports Structures
 
 Imports AutoprovLibs.v2
 Imports AutoprovLibs.v2.Web
