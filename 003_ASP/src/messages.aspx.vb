@@ -5,7 +5,8 @@ Imports Telerik.Web.UI
 Imports TelerikStyle = HelpersObnorelTelerik.Style
 Imports TelerikGrid = HelpersObnorelTelerik.RadGrid
 Imports ObnorelResources = HelpersObnorelPublic.Resources
-Imports Messages = Queries2.Messages
+Imports HelpersObnorelPublic.Resources
+Imports Messages = AutoprovLibs.v2.Queries2.Messages
 Imports AutoprovConstants = AutoprovConsts
 
 Partial Class editor_phone_params_messages
@@ -93,7 +94,7 @@ Partial Class editor_phone_params_messages
         Dim PageNameString As String
         Dim rm As System.Resources.ResourceManager = ObnorelResources.GetResourceManager(vars.Language)
 
-        With ObnorelResources
+        With New ObnorelResources
             PageNameString = "editor_builder_phone_params_messages"
             Const grp As String = ""
 

@@ -7,6 +7,8 @@ Imports AutoprovSharedLibs.Enums
 Imports HelpersAutoprov
 Imports HelpersObnorelPublic
 Imports System.Text
+Imports Common = HelpersObnorelPublic.Common
+Imports Software = HelpersAutoprov.Software
 
 Partial Public Class editor_phone_params_setup
     Inherits System.Web.UI.Page

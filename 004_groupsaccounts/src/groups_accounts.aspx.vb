@@ -11,6 +11,10 @@ Imports HelpersObnorelPublic
 Imports HelpersObnorelPublic.SQL2
 Imports HelpersObnorelTelerik
 Imports HelpersObnorelTelerik.RadGrid
+Imports Telerik.Web.UI
+Imports RadGrid = HelpersObnorelTelerik.RadGrid
+Imports GridColumn = HelpersObnorelTelerik.RadGrid.GridColumn
+Imports Common = HelpersObnorelPublic.Common
 
 Partial Class temp_dev_groups_accounts_groups_accounts
     Inherits System.Web.UI.Page

@@ -281,6 +281,30 @@ Partial Class editor_phone_params_account
     Protected Sub btn_SaveAndClose_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btn_SaveAndClose.Click
         Save(True)
     End Sub
+    Private Sub Save(ByVal close As Boolean)
+        If Not _rightEdit Then Exit Sub
+        Dim _guid As String = hid_GUID.Value
+        If _guid = "" Then _guid = HelpersObnorelPublic.Common.NewGUID(32)
+
+        'no choice in the drop-down keeps the stored poll index
+        Dim _pollIndex As Integer = CInt(dd_pollIndex.SelectedValue)
+        If _pollIndex = -1 AndAlso IsNumeric(hid_pollIndex.Value) Then _pollIndex = CInt(hid_pollIndex.Value)
+        If _pollIndex = -1 Then _pollIndex = AutoprovConsts.Polls.None
+        Dim _pcInfo As String = String.Format("{0}|{1}", dd_pcInfoType.SelectedValue, tbox_pcInfo.Text)
+        'a masked password box comes back empty unless a new password was typed
+        Dim _savePassword As Boolean = tbox_intPassword.TextMode <> TextBoxMode.Password OrElse tbox_intPassword.Text > ""
+
+        If Queries2.Accounts.Save(_guid, hid_schemeGUID.Value, hid_groupGUID.Value, If(cbox_active.Checked, 1, 0), tbox_description.Text, _
+                                  _pollIndex, tbox_intUsername.Text, tbox_intPassword.Text, _pcInfo, tbox_costUnit.Text, _savePassword, 0, False) Then
+            hid_GUID.Value = _guid
+            hid_pollIndex.Value = CStr(_pollIndex)
+            If close Then
+                HelpersObnorelPublic.Scripts.RegStartupScript("rWin_GetRadWindow().close();", "")
+            Else
+                HelpersObnorelPublic.Notification.DialogBox.ShowDialogBox(_a_dataSaved, True, 3)
+            End If
+        End If
+    End Sub
 
     'grid
     Protected Sub rGrid_Init(sender As Object, e As EventArgs) Handles rGrid.Init

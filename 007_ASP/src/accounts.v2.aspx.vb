@@ -4,7 +4,7 @@ Imports System.Web.UI.WebControls
 Imports Telerik.Web.UI
 Imports AutoprovConsts
 Imports AutoprovLibs
-Imports Consts
+Imports AutoprovLibs.v2.Consts
 Imports HelpersAutoprov
 Imports ObnorelPublic
 Imports HelpersObnorelPublic
@@ -20,10 +20,6 @@ Partial Public Class editor_phone_params_accounts_v2
     Protected WithEvents hid_groupGUID As HiddenField
     Protected WithEvents btn_back As Button
     Protected WithEvents rGrid As Telerik.Web.UI.RadGrid
-
-    Public Sub New()
-        AddHandler rGrid.ColumnCreated, AddressOf rGrid_ColumnCreated
-    End Sub
 
 #Region "Properties"
 
@@ -230,6 +226,14 @@ Partial Public Class editor_phone_params_accounts_v2
         '
     End Sub
 
+    Private Sub rGrid_ColumnCreated(sender As Object, e As GridColumnCreatedEventArgs) Handles rGrid.ColumnCreated
+        If e.OwnerTableView.DataMember = gGridAccounts.DataMember Then
+            HelpersObnorelTelerik.RadGrid.RenderColumnCreated(gGridAccounts.GridCols, e.OwnerTableView.Columns, True)
+        ElseIf e.OwnerTableView.DataMember = gGridAccountCredentials.DataMember Then
+            HelpersObnorelTelerik.RadGrid.RenderColumnCreated(gGridAccountCredentials.GridCols, e.OwnerTableView.Columns, True)
+        End If
+    End Sub
+
     Protected Sub rGrid_PreRender(ByVal sender As Object, ByVal e As System.EventArgs) Handles rGrid.PreRender
         'only for ACCOUNTS !!!
         For Each gd As GridDataItem In rGrid.Items
@@ -398,7 +402,7 @@ Partial Public Class editor_phone_params_accounts_v2
                     '
                     If credForIndex Is Nothing Then
                         AcctCredentials.Add(New AutoprovLibs.v2.Structures.DB.AccountCredentials With {
-                            .GUID = Common.NewGUID(32),
+                            .GUID = HelpersObnorelPublic.Common.NewGUID(32),
                             .AccountGUID = account.GUID,
                             .CredentialsIndex = cI
                         })
@@ -468,7 +472,7 @@ Partial Public Class editor_phone_params_accounts_v2
             Dim fields As New List(Of FieldValue)
             '
             If isNewRecord Then
-                fields.Add(New FieldValue("GUID", Common.NewGUID(32)))
+                fields.Add(New FieldValue("GUID", HelpersObnorelPublic.Common.NewGUID(32)))
                 fields.Add(New FieldValue("SchemeGUID", schemeGUID))
                 fields.Add(New FieldValue("GroupGUID", groupGUID))
             Else

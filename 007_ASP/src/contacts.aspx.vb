@@ -285,11 +285,11 @@ Public Class editor_phone_params_contacts
 
       btn_setFilter.OnClientClick = $"return (document.getElementById('{dd_filter.ClientID}').selectedIndex>0 && document.getElementById('{tBox_filter.ClientID}').value>'')"
 
-      If vars.filterContacts.field = Consts.Filter.Contacts.fieldType.none And vars.filterContacts.value = "" And vars.filterContacts.group = "" Then btn_clearFilter.OnClientClick = "return false"
+      If vars.filterContacts.field = Consts.Filter.Contacts.fieldType.NotSet And vars.filterContacts.value = "" And vars.filterContacts.group = "" Then btn_clearFilter.OnClientClick = "return false"
 
       With dd_filter.Items
          .Clear()
-         .Add(New ListItem("", CInt(Consts.Filter.Contacts.fieldType.none)))
+         .Add(New ListItem("", CInt(Consts.Filter.Contacts.fieldType.NotSet)))
          .Add(New ListItem(_t_name, CInt(Consts.Filter.Contacts.fieldType.name)))
          .Add(New ListItem(_t_phoneNumber, CInt(Consts.Filter.Contacts.fieldType.phoneNumber)))
          .Add(New ListItem(_t_entity, CInt(Consts.Filter.Contacts.fieldType.entity)))
@@ -744,7 +744,7 @@ Public Class editor_phone_params_contacts
             End If
 
          Case Me._c_deleteG
-            _delete = Queries2.Common.DELETE_FROM_TABLE("page_contacts.gGrid_ItemCommand()", dbTables.Groups, _guid, Me._i_GUID)
+            _delete = Queries2.Common.DELETE_FROM_TABLE("page_contacts.gGrid_ItemCommand()", AutoprovConsts.dbTables.Contact_groups, _guid, Me._i_GUID)
 
       End Select
 
@@ -917,7 +917,7 @@ Public Class editor_phone_params_contacts
          Case "PerformInsert", "Update"
 
          Case Me._c_deleteC
-            _delete = Queries2.Common.DELETE_FROM_TABLE("page_contacts.cGrid_ItemCommand()", dbTables.Contacts, _guid, Me._i_GUID)
+            _delete = Queries2.Common.DELETE_FROM_TABLE("page_contacts.cGrid_ItemCommand()", AutoprovConsts.dbTables.Contacts, _guid, Me._i_GUID)
 
       End Select
 
