@@ -14,42 +14,6 @@ Namespace ASP
 Public Class editor_phone_params_brandfiles_aspx
     Inherits Global.editor_phone_params_brandFiles
 
-    '''<summary>
-    '''hid_SchemeGUID control.
-    '''</summary>
-    '''<remarks>
-    '''Auto-generated field.
-    '''To modify move field declaration from designer file to code-behind file.
-    '''</remarks>
-    Protected WithEvents hid_SchemeGUID As Global.System.Web.UI.WebControls.HiddenField
-
-    '''<summary>
-    '''tr_upload control.
-    '''</summary>
-    '''<remarks>
-    '''Auto-generated field.
-    '''To modify move field declaration from designer file to code-behind file.
-    '''</remarks>
-    Protected WithEvents tr_upload As Global.System.Web.UI.HtmlControls.HtmlTableRow
-
-    '''<summary>
-    '''upl_file control.
-    '''</summary>
-    '''<remarks>
-    '''Auto-generated field.
-    '''To modify move field declaration from designer file to code-behind file.
-    '''</remarks>
-    Protected WithEvents upl_file As Global.System.Web.UI.HtmlControls.HtmlInputFile
-
-    '''<summary>
-    '''btn_Upload control.
-    '''</summary>
-    '''<remarks>
-    '''Auto-generated field.
-    '''To modify move field declaration from designer file to code-behind file.
-    '''</remarks>
-    Protected WithEvents btn_Upload As Global.System.Web.UI.WebControls.ImageButton
-
     Private Shared __initialized As Boolean
     Private Shared __fileDependencies As Object
     Private Shared __PageInspector_SetTraceDataMethod As MethodInfo = __PageInspector_LoadHelper("SetTraceData")

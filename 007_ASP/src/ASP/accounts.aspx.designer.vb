@@ -10,50 +10,6 @@ Public Class editor_phone_params_accounts_aspx
     Private Shared __fileDependencies As Object
     Private Shared __PageInspector_SetTraceDataMethod As System.Reflection.MethodInfo = __PageInspector_LoadHelper("SetTraceData")
 
-    Protected WithEvents hid_SchemeGUID As Global.System.Web.UI.WebControls.HiddenField
-
-    Protected WithEvents hid_AlphaIndex As Global.System.Web.UI.WebControls.HiddenField
-
-    Protected WithEvents hid_gridExpands As Global.System.Web.UI.WebControls.HiddenField
-
-    Protected WithEvents hid_AvailableGroups As Global.System.Web.UI.WebControls.HiddenField
-
-    Protected WithEvents hid_AccountGUID As Global.System.Web.UI.WebControls.HiddenField
-
-    Protected WithEvents hid_AccountImportGroupGUID As Global.System.Web.UI.WebControls.HiddenField
-
-    Protected WithEvents hid_GridExpandedIndexes As Global.System.Web.UI.WebControls.HiddenField
-
-    Protected WithEvents lbl_filter As Global.System.Web.UI.WebControls.Label
-
-    Protected WithEvents dd_filter As Global.System.Web.UI.WebControls.DropDownList
-
-    Protected WithEvents tBox_filter As Global.System.Web.UI.WebControls.TextBox
-
-    Protected WithEvents btn_setFilter As Global.System.Web.UI.WebControls.ImageButton
-
-    Protected WithEvents btn_clearFilter As Global.System.Web.UI.WebControls.ImageButton
-
-    Protected WithEvents div_reassign As Global.System.Web.UI.HtmlControls.HtmlGenericControl
-
-    Protected WithEvents lbl_Groups As Global.System.Web.UI.WebControls.Label
-
-    Protected WithEvents dd_Groups As Global.System.Web.UI.WebControls.DropDownList
-
-    Protected WithEvents btn_ReassignAccount As Global.System.Web.UI.WebControls.ImageButton
-
-    Protected WithEvents div_import As Global.System.Web.UI.HtmlControls.HtmlGenericControl
-
-    Protected WithEvents upl_import As Global.System.Web.UI.WebControls.FileUpload
-
-    Protected WithEvents cBox_removeExisting As Global.System.Web.UI.WebControls.CheckBox
-
-    Protected WithEvents btn_import As Global.System.Web.UI.WebControls.ImageButton
-
-    Protected WithEvents tbl_import As Global.System.Web.UI.HtmlControls.HtmlTable
-
-    Protected WithEvents lbl_ImportAccountsInfo As Global.System.Web.UI.WebControls.Label
-
     <System.Diagnostics.DebuggerNonUserCode()>
     Public Sub New()
         MyBase.New()

@@ -7,21 +7,6 @@ Namespace ASP
 Public Class editor_phone_params_accounts_v2_aspx
     Inherits Global.editor_phone_params_accounts_v2
 
-    '''<summary>
-    '''hid_schemeGUID элемент управления.
-    '''</summary>
-    Protected hid_schemeGUID As Global.System.Web.UI.WebControls.HiddenField
-
-    '''<summary>
-    '''hid_groupGUID элемент управления.
-    '''</summary>
-    Protected hid_groupGUID As Global.System.Web.UI.WebControls.HiddenField
-
-    '''<summary>
-    '''btn_back элемент управления.
-    '''</summary>
-    Protected btn_back As Global.System.Web.UI.WebControls.Button
-
     Private Shared __initialized As Boolean
 
     Private Shared __fileDependencies As Object
