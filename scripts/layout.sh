@@ -20,6 +20,7 @@
 #   *.ashx                     a one-line WebHandler file per handler class that compiles, at the path its callers use
 #   js/jquery.js, js/jquery-ui.js  from the npm packages in site/package.json (installed into site/node_modules)
 #   web.config                 from site/web.config, @APP_DATA_FOLDER@ replaced
+#   App_Data/                  site/App_Data, and base_configuration.bin made from its base_configuration.xml
 set -euo pipefail
 
 ROOT="$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)"
@@ -150,6 +151,11 @@ cp "$NM/jquery-ui/dist/jquery-ui.js" "$SITE/js/jquery-ui.js"
 
 # The site's own data (App_Data/base_configuration.xml: the base configuration a new database gets).
 cp -r "$ROOT/site/App_Data" "$SITE/"
+# App_Data/base_configuration.bin: the same rows as Queries2.Messages reads its default message templates (tables under
+# their physical names, HelpersObnorelPublic.Data.SerializeDataset, compressed, with the key the code names).
+csharp -r:"$SITE/bin/Helpers.dll" -r:System.Data -r:System.Xml -e "var ds = new System.Data.DataSet(); ds.ReadXml(\"$SITE/App_Data/base_configuration.xml\");
+  foreach (System.Data.DataTable t in ds.Tables) t.TableName = HelpersAutoprov.DB.GetTableName((AutoprovConsts.dbTables)System.Enum.Parse(typeof(AutoprovConsts.dbTables), t.TableName, true));
+  System.IO.File.WriteAllBytes(\"$SITE/App_Data/base_configuration.bin\", HelpersObnorelPublic.Data.SerializeDataset(ds, true, \"YOUR_DATASET_KEY\"));" > /dev/null
 
 sed "s#@APP_DATA_FOLDER@#${APPDATA//#/\\#}#g" "$ROOT/site/web.config" > "$SITE/web.config"
 

@@ -1,0 +1,134 @@
+Imports System.Text
+Imports Xunit
+Imports HelpersObnorelPublic
+Imports AutoprovLibs.v2
+
+''' <summary>Issue 6 (jobs J30–J43): account groups, accounts, contacts, brand files, setup and message templates, through the pages.</summary>
+Public Class AccountsTests
+
+    Private Shared ReadOnly _site As New Lazy(Of Boolean)(
+        Function()
+            TestDb.Ready()
+            Harness.Invoke(GetType(Site), "PlaceLicence", HelpersAutoprov.XLicense.Enums.ServerType.Web2, False, False, "")
+            Harness.Invoke(GetType(Site), "UseTestDatabase")
+            Return True
+        End Function)
+
+    Public Sub New()
+        Assert.True(_site.Value)
+    End Sub
+
+    ''' <summary>A browser whose session is an admin agent with the given rights.</summary>
+    Private Shared Function SignedIn(rights As String) As Browser
+        Dim b = Harness.Browser()
+        b.Invoke(GetType(Site), "SignIn", Common.NewGUID(32), HelpersObnorelPublic.Enums.AgentType.Admin, rights, "")
+        Return b
+    End Function
+
+    Private Shared Function NewScheme() As String
+        Dim sid = Common.NewGUID(32)
+        Assert.True(Queries2.Schemes.Save(sid, "Scheme " & sid.Substring(0, 6), 1, 0, "", 0, 30, 0, AutoprovConsts.Polls.None, 1, "", 0, "", 0, New Date(1899, 12, 31), 0, 0, 0, 0, 0, AutoprovConsts.fetchUrlSequence.PrimaryServer, 0, True))
+        Return sid
+    End Function
+
+    <Fact>
+    Public Sub GroupsPageShowsTheSchemesGroups()
+        Dim sid = NewScheme()
+        Assert.True(Queries2.Groups.Save(Common.NewGUID(32), sid, 1, "Sales team", 0, AutoprovConsts.Polls.None, "", 0, True))
+        Dim b = SignedIn("33;34;35;36")
+        Dim r = b.Get("/editor/phone_params/groups.v2.aspx?sid=" & sid)
+        Assert.Equal(200, r.Status)
+        Assert.Contains("Sales team", r.Text)
+    End Sub
+
+    ''' <summary>The event target of the link with the given text (a grid's "Add new record", "Save changes" …).</summary>
+    Private Shared Function LinkTarget(html As String, linkText As String) As String
+        Dim m = RegularExpressions.Regex.Match(html, "__doPostBack\(&#39;([^&]*)&#39;,&#39;&#39;\)""[^>]*>" & RegularExpressions.Regex.Escape(linkText) & "<")
+        Assert.True(m.Success, "no link " & linkText)
+        Return m.Groups(1).Value
+    End Function
+
+    ''' <summary>The names of the form fields whose name ends with $suffix, in page order.</summary>
+    Private Shared Function FieldNames(html As String, suffix As String) As List(Of String)
+        Return RegularExpressions.Regex.Matches(html, "name=""([^""]*\$" & RegularExpressions.Regex.Escape(suffix) & ")""").Cast(Of RegularExpressions.Match)().Select(Function(m) m.Groups(1).Value).ToList()
+    End Function
+
+    ''' <summary>The name of the image button with the given title in the table row that holds rowText ("" = any row).</summary>
+    Private Shared Function ImageButton(html As String, title As String, Optional rowText As String = "") As String
+        For Each row As RegularExpressions.Match In RegularExpressions.Regex.Matches(html, "<tr\b.*?</tr>", RegularExpressions.RegexOptions.Singleline)
+            If Not row.Value.Contains(rowText) Then Continue For
+            Dim m = RegularExpressions.Regex.Match(row.Value, "<input type=""image"" name=""([^""]*)""[^>]*title=""" & RegularExpressions.Regex.Escape(title) & """")
+            If m.Success Then Return m.Groups(1).Value
+        Next
+        Throw New Xunit.Sdk.XunitException("no button " & title & " in a row with " & rowText)
+    End Function
+
+    ''' <summary>Clicks an image button: posts the form back with its click coordinates and the given fields.</summary>
+    Private Shared Function Click(b As Browser, name As String, Optional fields As Dictionary(Of String, String) = Nothing) As HostResponse
+        Dim all As New Dictionary(Of String, String) From {{name & ".x", "5"}, {name & ".y", "5"}}
+        If fields IsNot Nothing Then
+            For Each kv In fields
+                all(kv.Key) = kv.Value
+            Next
+        End If
+        Return b.PostBack(all)
+    End Function
+
+    <Fact>
+    Public Sub Scratch()
+        Dim sid = NewScheme()
+        Dim gid = Common.NewGUID(32)
+        Assert.True(Queries2.Groups.Save(gid, sid, 1, "Sales team", 0, AutoprovConsts.Polls.None, "", 0, True))
+        Dim aid = Common.NewGUID(32)
+        Assert.True(Queries2.Accounts.Save(aid, sid, gid, 1, "Ann", AutoprovConsts.Polls.None, "ann", "pw", "1|PC1", "CU1", True, 0, True))
+        Assert.True(Queries2.Accounts.SaveCredentials(Common.NewGUID(32), aid, 0, "Ann L", "200", "200a", "secret"))
+        Dim b = SignedIn("31;32;33;34;35;36")
+        Dim r = b.Get("/editor/phone_params/accounts.v2.aspx?sid=" & sid & "&gid=" & gid)
+        IO.File.WriteAllText("/tmp/acc/s1.html", r.Text)
+        r = b.PostBack(Nothing, "ctl00$cph_01$rGrid", "ExpandCollapse||0")
+        IO.File.WriteAllText("/tmp/acc/s2.html", r.Text)
+        Dim f As New Dictionary(Of String, String)
+        f(FieldNames(r.Text, "TB_description")(0)) = "Ann Lee"
+        f(FieldNames(r.Text, "TB_Username")(0)) = "201"
+        r = b.PostBack(f, LinkTarget(r.Text, "Save changes"))
+        IO.File.WriteAllText("/tmp/acc/s3.html", r.Text)
+    End Sub
+
+End Class
+
+''' <summary>File uploads for the import and upload tests: the last response's form sent back as multipart/form-data.</summary>
+Partial Public Class Browser
+    Public Function PostBackWithFile(fields As IDictionary(Of String, String), fileField As String, fileName As String, content As Byte()) As HostResponse
+        Dim body = Last.Text.Substring(Last.Text.IndexOf("<form", StringComparison.OrdinalIgnoreCase))
+        Dim form As New Dictionary(Of String, String)
+        For Each m As RegularExpressions.Match In RegularExpressions.Regex.Matches(body, "<input\b([^>]*)>", RegularExpressions.RegexOptions.IgnoreCase)
+            Dim name = Attr(m.Groups(1).Value, "name"), type = If(Attr(m.Groups(1).Value, "type"), "text").ToLowerInvariant()
+            If name Is Nothing OrElse {"submit", "button", "image", "reset", "file"}.Contains(type) Then Continue For
+            If (type = "checkbox" OrElse type = "radio") AndAlso Not RegularExpressions.Regex.IsMatch(m.Groups(1).Value, "\bchecked\b") Then Continue For
+            form(name) = If(Attr(m.Groups(1).Value, "value"), If(type = "checkbox", "on", ""))
+        Next
+        For Each kv In fields
+            form(kv.Key) = kv.Value
+        Next
+        Dim boundary = "----harness" & Guid.NewGuid().ToString("N")
+        Using ms As New IO.MemoryStream
+            Dim write = Sub(s As String)
+                            Dim b = Encoding.UTF8.GetBytes(s)
+                            ms.Write(b, 0, b.Length)
+                        End Sub
+            For Each kv In form
+                write(String.Format("--{0}{1}Content-Disposition: form-data; name=""{2}""{1}{1}{3}{1}", boundary, vbCrLf, kv.Key, kv.Value))
+            Next
+            write(String.Format("--{0}{1}Content-Disposition: form-data; name=""{2}""; filename=""{3}""{1}Content-Type: application/octet-stream{1}{1}", boundary, vbCrLf, fileField, fileName))
+            ms.Write(content, 0, content.Length)
+            write(String.Format("{1}--{0}--{1}", boundary, vbCrLf))
+            Dim req = Build("POST", LastUrl, Nothing)
+            req.Body = ms.ToArray()
+            req.Headers.Add(New String() {"Content-Type", "multipart/form-data; boundary=" & boundary})
+            Dim r = _host.Process(req)
+            KeepCookies(r)
+            Last = r
+            Return r
+        End Using
+    End Function
+End Class
