@@ -74,24 +74,109 @@ Public Class AccountsTests
         Return b.PostBack(all)
     End Function
 
-    <Fact>
-    Public Sub Scratch()
-        Dim sid = NewScheme()
+    Private Shared Function NewGroup(sid As String, description As String) As String
         Dim gid = Common.NewGUID(32)
-        Assert.True(Queries2.Groups.Save(gid, sid, 1, "Sales team", 0, AutoprovConsts.Polls.None, "", 0, True))
+        Assert.True(Queries2.Groups.Save(gid, sid, 1, description, 0, AutoprovConsts.Polls.None, "", 0, True))
+        Return gid
+    End Function
+
+    Private Shared Function Scalar(t As AutoprovConsts.dbTables, field As String, where As String) As String
+        Return CStr(SQL2.SELECT_SCALAR_FROM_TABLE(TestDb.Table(t), field, where, GetType(String)))
+    End Function
+
+    Private Shared Function Count(t As AutoprovConsts.dbTables, where As String) As Integer
+        Return SQL2.SELECT_COUNT_FROM_TABLE(TestDb.Table(t), where)
+    End Function
+
+    Private Shared Function GroupsPage(sid As String) As Browser
+        Dim b = SignedIn("33;34;35;36")
+        Assert.Equal(200, b.Get("/editor/phone_params/groups.v2.aspx?sid=" & sid).Status)
+        Return b
+    End Function
+
+    ' J30
+    <Fact>
+    Public Sub GroupCreatedInTheGridAndRenamed()
+        Dim sid = NewScheme()
+        Dim b = GroupsPage(sid)
+        Dim r = b.PostBack(Nothing, LinkTarget(b.Last.Text, "Add new group"))
+        r = Click(b, ImageButton(r.Text, "Insert"), New Dictionary(Of String, String) From {{FieldNames(r.Text, "TB_description")(0), "Support"}})
+        Assert.Contains("Support", r.Text)
+        Dim gid = Scalar(AutoprovConsts.dbTables.Groups, "GUID", String.Format("SchemeGUID='{0}' AND description='Support'", sid))
+        Assert.False(String.IsNullOrEmpty(gid))
+
+        r = Click(b, ImageButton(r.Text, "Edit group", "Support"))
+        r = Click(b, ImageButton(r.Text, "Update"), New Dictionary(Of String, String) From {{FieldNames(r.Text, "TB_description")(0), "Support desk"}})
+        Assert.Contains("Support desk", r.Text)
+        Assert.Equal("Support desk", Scalar(AutoprovConsts.dbTables.Groups, "description", String.Format("GUID='{0}'", gid)))
+        Assert.Equal(1, Count(AutoprovConsts.dbTables.Groups, String.Format("SchemeGUID='{0}'", sid)))
+    End Sub
+
+    ' J30: duplicate copies the group "(BIS)" with its accounts; delete removes a group with its accounts and credentials
+    <Fact>
+    Public Sub GroupDuplicatedWithItsAccountsThenDeleted()
+        Dim sid = NewScheme()
+        Dim gid = NewGroup(sid, "Field staff")
         Dim aid = Common.NewGUID(32)
-        Assert.True(Queries2.Accounts.Save(aid, sid, gid, 1, "Ann", AutoprovConsts.Polls.None, "ann", "pw", "1|PC1", "CU1", True, 0, True))
-        Assert.True(Queries2.Accounts.SaveCredentials(Common.NewGUID(32), aid, 0, "Ann L", "200", "200a", "secret"))
-        Dim b = SignedIn("31;32;33;34;35;36")
-        Dim r = b.Get("/editor/phone_params/accounts.v2.aspx?sid=" & sid & "&gid=" & gid)
-        IO.File.WriteAllText("/tmp/acc/s1.html", r.Text)
-        r = b.PostBack(Nothing, "ctl00$cph_01$rGrid", "ExpandCollapse||0")
-        IO.File.WriteAllText("/tmp/acc/s2.html", r.Text)
-        Dim f As New Dictionary(Of String, String)
-        f(FieldNames(r.Text, "TB_description")(0)) = "Ann Lee"
-        f(FieldNames(r.Text, "TB_Username")(0)) = "201"
-        r = b.PostBack(f, LinkTarget(r.Text, "Save changes"))
-        IO.File.WriteAllText("/tmp/acc/s3.html", r.Text)
+        Assert.True(Queries2.Accounts.Save(aid, sid, gid, 1, "Ann", AutoprovConsts.Polls.None, "ann", "pw", "", "", True, 0, True))
+        Assert.True(Queries2.Accounts.SaveCredentials(Common.NewGUID(32), aid, 0, "Ann", "200", "", "secret"))
+        Dim b = GroupsPage(sid)
+
+        Dim r = Click(b, ImageButton(b.Last.Text, "Duplicate group", "Field staff"))
+        Assert.Equal(2, Count(AutoprovConsts.dbTables.Groups, String.Format("SchemeGUID='{0}'", sid)))
+        Assert.Equal(2, Count(AutoprovConsts.dbTables.Accounts, String.Format("SchemeGUID='{0}'", sid)))
+
+        r = Click(b, ImageButton(r.Text, "Delete group", ">Field staff<"))
+        Assert.Equal(0, Count(AutoprovConsts.dbTables.Groups, String.Format("GUID='{0}'", gid)))
+        Assert.Equal(0, Count(AutoprovConsts.dbTables.Accounts, String.Format("GroupGUID='{0}'", gid)))
+        Assert.Equal(0, Count(AutoprovConsts.dbTables.Credentials, String.Format("AccountGUID='{0}'", aid)))
+        Assert.Equal(1, Count(AutoprovConsts.dbTables.Groups, String.Format("SchemeGUID='{0}'", sid)))
+    End Sub
+
+    Private Const ImportedAccounts As String = "1;Peter Sample;;testuser;testpwd;;Sample|4382||3773" & vbLf &
+                                               "0;Laura Example;1|PC-8378;laura;lpwd;CU7;Laura|2454|2454a|2455;Laura 2|2456||2457"
+
+    Private Shared Function Import(b As Browser, gid As String, content As String) As HostResponse
+        Return b.PostBackWithFile(New Dictionary(Of String, String) From {
+            {"ctl00$cph_01$hid_AccountImportGroupGUID", gid}, {"ctl00$cph_01$btn_import.x", "5"}, {"ctl00$cph_01$btn_import.y", "5"}},
+            "ctl00$cph_01$upl_import", "accounts.txt", Encoding.UTF8.GetBytes(content))
+    End Function
+
+    ' J34, J35
+    <Fact>
+    Public Sub AccountsImportedFromATextFileAreExportedAsTheSameCsv()
+        Dim sid = NewScheme()
+        Dim gid = NewGroup(sid, "Imported")
+        Dim b = GroupsPage(sid)
+        Dim r = Import(b, gid, ImportedAccounts)
+        Assert.Equal(200, r.Status)
+        Assert.Equal(2, Count(AutoprovConsts.dbTables.Accounts, String.Format("GroupGUID='{0}'", gid)))
+        Dim laura = Scalar(AutoprovConsts.dbTables.Accounts, "GUID", String.Format("GroupGUID='{0}' AND description='Laura Example'", gid))
+        Assert.Equal("2454a", Scalar(AutoprovConsts.dbTables.Credentials, "AuthUsername", String.Format("AccountGUID='{0}' AND CredentialsIndex=0", laura)))
+        Assert.Equal("Laura 2", Scalar(AutoprovConsts.dbTables.Credentials, "DisplayName", String.Format("AccountGUID='{0}' AND CredentialsIndex=1", laura)))
+
+        r = Click(b, ImageButton(r.Text, "Export accounts", "Imported"))
+        Assert.Equal("text/plain", r.Header("Content-Type").Split(";"c)(0))
+        Assert.Contains("accounts.csv", r.Header("Content-Disposition"))
+        Dim lines = ImportedAccounts.Split(ControlChars.Lf)
+        Assert.Equal({lines(1), lines(0)}, r.Text.Split(ControlChars.Lf))   ' ordered by description
+    End Sub
+
+    ' J34: a line whose "active" is not 1 or 0 is reported and skipped; an empty file imports nothing
+    <Fact>
+    Public Sub ImportReportsABadLineAndSkipsAnEmptyFile()
+        Dim sid = NewScheme()
+        Dim gid = NewGroup(sid, "Checked")
+        Dim b = GroupsPage(sid)
+        Dim r = Import(b, gid, "yes;Wrong;;u;p;;" & vbLf & "1;Right;;u2;p2;;")
+        Assert.Contains("Error on line 0", r.Text)
+        Assert.Contains("must be 1 or 0", r.Text)
+        Assert.Equal("Right", Scalar(AutoprovConsts.dbTables.Accounts, "description", String.Format("GroupGUID='{0}'", gid)))
+        Assert.Equal(1, Count(AutoprovConsts.dbTables.Accounts, String.Format("GroupGUID='{0}'", gid)))
+
+        r = Import(b, gid, "")
+        Assert.Equal(200, r.Status)
+        Assert.Equal(1, Count(AutoprovConsts.dbTables.Accounts, String.Format("GroupGUID='{0}'", gid)))
     End Sub
 
 End Class
