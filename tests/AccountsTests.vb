@@ -179,6 +179,62 @@ Public Class AccountsTests
         Assert.Equal(1, Count(AutoprovConsts.dbTables.Accounts, String.Format("GroupGUID='{0}'", gid)))
     End Sub
 
+    Private Shared Function NewAccount(sid As String, gid As String, description As String, username As String) As String
+        Dim aid = Common.NewGUID(32)
+        Assert.True(Queries2.Accounts.Save(aid, sid, gid, 1, description, AutoprovConsts.Polls.None, "int_" & username, "pw", "1|PC1", "CU1", True, 0, True))
+        Assert.True(Queries2.Accounts.SaveCredentials(Common.NewGUID(32), aid, 0, description, username, "", "secret"))
+        Return aid
+    End Function
+
+    ''' <summary>In a batch grid (accounts first, then the credentials of the expanded one): edits the first account and its first
+    ''' credential, marks the second account for deletion and saves; then adds a new account and saves.</summary>
+    Private Shared Sub BatchEdit(b As Browser, gridName As String)
+        Dim r = b.PostBack(Nothing, gridName, "ExpandCollapse||0")
+        Dim f As New Dictionary(Of String, String) From {
+            {FieldNames(r.Text, "TB_description")(0), "Ann Lee"},
+            {FieldNames(r.Text, "TB_Username")(0), "201"},
+            {FieldNames(r.Text, "DeleteCheckBox")(1), "on"}}
+        r = b.PostBack(f, LinkTarget(r.Text, "Save changes"))
+        Assert.Equal(200, r.Status)
+        r = b.PostBack(Nothing, LinkTarget(r.Text, "Add new record"))
+        r = b.PostBack(New Dictionary(Of String, String) From {{FieldNames(r.Text, "TB_description")(0), "Carl"}}, LinkTarget(r.Text, "Save changes"))
+        Assert.Equal(200, r.Status)
+    End Sub
+
+    Private Shared Sub AssertBatchEdited(sid As String, gid As String, ann As String, bob As String)
+        Assert.Equal("Ann Lee", Scalar(AutoprovConsts.dbTables.Accounts, "description", String.Format("GUID='{0}'", ann)))
+        Assert.Equal("201", Scalar(AutoprovConsts.dbTables.Credentials, "Username", String.Format("AccountGUID='{0}' AND CredentialsIndex=0", ann)))
+        Assert.Equal(0, Count(AutoprovConsts.dbTables.Accounts, String.Format("GUID='{0}'", bob)))
+        Assert.Equal(0, Count(AutoprovConsts.dbTables.Credentials, String.Format("AccountGUID='{0}'", bob)))
+        Assert.Equal(1, Count(AutoprovConsts.dbTables.Accounts, String.Format("SchemeGUID='{0}' AND GroupGUID='{1}' AND description='Carl'", sid, gid)))
+    End Sub
+
+    ' J31
+    <Fact>
+    Public Sub AccountsAndCredentialsBatchEdited()
+        Dim sid = NewScheme()
+        Dim gid = NewGroup(sid, "Batch")
+        Dim ann = NewAccount(sid, gid, "Ann", "200"), bob = NewAccount(sid, gid, "Bob", "300")
+        Dim b = SignedIn("31;32;33;34")
+        Assert.Contains("Bob", b.Get("/editor/phone_params/accounts.v2.aspx?sid=" & sid & "&gid=" & gid).Text)
+        BatchEdit(b, "ctl00$cph_01$rGrid")
+        AssertBatchEdited(sid, gid, ann, bob)
+        Assert.Equal("1|PC1", Scalar(AutoprovConsts.dbTables.Accounts, "pcInfo", String.Format("GUID='{0}'", ann)))
+    End Sub
+
+    ' J36: the development page edits its fixed scheme and group, without a session
+    <Fact>
+    Public Sub DevelopmentBatchGridEditsItsFixedGroup()
+        Const sid As String = "c721eadf1eba4460816db0b6e8db6867", gid As String = "5ec6627607c44c7b87907045872690b2"
+        SQL2.ExecuteCommand(String.Format("DELETE FROM {0} WHERE GroupGUID='{1}'", TestDb.Table(AutoprovConsts.dbTables.Accounts), gid))
+        Assert.True(Queries2.Groups.Save(gid, sid, 1, "Dev group", 0, AutoprovConsts.Polls.None, "", 0, True))
+        Dim ann = NewAccount(sid, gid, "Ann", "200"), bob = NewAccount(sid, gid, "Bob", "300")
+        Dim b = Harness.Browser()
+        Assert.Contains("Bob", b.Get("/temp_dev/groups_accounts/groups_accounts.aspx").Text)
+        BatchEdit(b, "rGrid")
+        AssertBatchEdited(sid, gid, ann, bob)
+    End Sub
+
 End Class
 
 ''' <summary>File uploads for the import and upload tests: the last response's form sent back as multipart/form-data.</summary>

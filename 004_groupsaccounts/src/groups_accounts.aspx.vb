@@ -321,6 +321,7 @@ Partial Class temp_dev_groups_accounts_groups_accounts
             values.Add(New FieldValue("pcInfo", pcInfo))
             values.Add(New FieldValue("CostUnit", costUnit))
 
+            values.ForEach(Sub(f) If f.Value Is Nothing Then f.Value = "") 'empty grid cells come as Nothing; the columns take ""
             Return values
         End Function
 
@@ -343,6 +344,7 @@ Partial Class temp_dev_groups_accounts_groups_accounts
             values.Add(New FieldValue(gGridAccountCredentials.ColNames.AuthUsername, authUsername))
             values.Add(New FieldValue(gGridAccountCredentials.ColNames.Password, password))
 
+            values.ForEach(Sub(f) If f.Value Is Nothing Then f.Value = "") 'empty grid cells come as Nothing; the columns take ""
             Return values
         End Function
 

@@ -487,6 +487,7 @@ Partial Public Class editor_phone_params_accounts_v2
             fields.Add(New FieldValue("pcInfo", pcInfo))
             fields.Add(New FieldValue("CostUnit", costUnit))
             '
+            fields.ForEach(Sub(f) If f.Value Is Nothing Then f.Value = "") 'empty grid cells come as Nothing; the columns take ""
             Return fields
         End Function
         '
@@ -513,6 +514,7 @@ Partial Public Class editor_phone_params_accounts_v2
             fields.Add(New FieldValue("AuthUsername", authUsername))
             fields.Add(New FieldValue("Password", password))
             '
+            fields.ForEach(Sub(f) If f.Value Is Nothing Then f.Value = "") 'empty grid cells come as Nothing; the columns take ""
             Return fields
         End Function
 
