@@ -9,7 +9,7 @@ Imports HelpersObnorelPublic.Resources
 Imports Messages = AutoprovLibs.v2.Queries2.Messages
 Imports AutoprovConstants = AutoprovConsts
 
-Partial Class editor_phone_params_messages
+Partial Public Class editor_phone_params_messages
     Inherits System.Web.UI.Page
 
     Protected WithEvents rGrid As RadGrid

@@ -37,10 +37,10 @@ Partial Public Class Setup
                                                 apr As Byte(), schemeParams As String, signSoftware As Boolean, outputType As OutputType,
                                                 ByRef fileNameOut As String, ByRef zipFile As Byte(), ByRef exceptionError As Exception) As Boolean
         Try
-            If packageType = SoftwarePackageType.BrandMSI Then Throw New NotSupportedException("MSI packages are built by the vendor's own tool, which is not available on this server.")
             If info Is Nothing OrElse info.TemplatePath = "" OrElse Not File.Exists(info.TemplatePath) Then
                 Throw New FileNotFoundException(String.Format("No setup template of brand '{0}' in {1}Templates", brandName, Consts.ConfigManager.APP_DATA_FOLDER))
             End If
+            If packageType = SoftwarePackageType.BrandMSI Then Throw New NotSupportedException("MSI packages are built by the vendor's own tool, which is not available on this server.")
             If apr Is Nothing Then Throw New ArgumentException("The setup's params (APR) could not be generated.")
 
             Dim folder As String = If(outputType = OutputType.CreateFTPPackage, Path.Combine(softwarePath, "Setups", schemeGUID),

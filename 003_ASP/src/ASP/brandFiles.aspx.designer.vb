@@ -13,6 +13,7 @@ Namespace ASP
 <CompilerGlobalScope>
 Public Class editor_phone_params_brandfiles_aspx
     Inherits Global.editor_phone_params_brandFiles
+    Implements System.Web.SessionState.IRequiresSessionState
 
     Private Shared __initialized As Boolean
     Private Shared __fileDependencies As Object

@@ -5,6 +5,7 @@ Namespace ASP
 <Global.System.Runtime.CompilerServices.CompilerGlobalScopeAttribute()>
 Public Class editor_phone_params_account_aspx
     Inherits Global.editor_phone_params_account
+    Implements System.Web.SessionState.IRequiresSessionState
 
     Private Shared __initialized As Boolean
 
