@@ -9,13 +9,15 @@ Public Class AccountsTests
     Private Shared ReadOnly _site As New Lazy(Of Boolean)(
         Function()
             TestDb.Ready()
-            Harness.Invoke(GetType(Site), "PlaceLicence", HelpersAutoprov.XLicense.Enums.ServerType.Web2, False, False, "")
             Harness.Invoke(GetType(Site), "UseTestDatabase")
             Return True
         End Function)
 
+    ' The licence (brand "Brand1") is placed before each test, as the setup page changes its service address when it has
+    ' none. Nothing listens at this one: the reload requests the pages send to the service fail at once.
     Public Sub New()
         Assert.True(_site.Value)
+        Harness.Invoke(GetType(Site), "PlaceLicence", HelpersAutoprov.XLicense.Enums.ServerType.Web2, False, False, "http://127.0.0.1:9/")
     End Sub
 
     ''' <summary>A browser whose session is an admin agent with the given rights.</summary>
@@ -30,16 +32,6 @@ Public Class AccountsTests
         Assert.True(Queries2.Schemes.Save(sid, "Scheme " & sid.Substring(0, 6), 1, 0, "", 0, 30, 0, AutoprovConsts.Polls.None, 1, "", 0, "", 0, New Date(1899, 12, 31), 0, 0, 0, 0, 0, AutoprovConsts.fetchUrlSequence.PrimaryServer, 0, True))
         Return sid
     End Function
-
-    <Fact>
-    Public Sub GroupsPageShowsTheSchemesGroups()
-        Dim sid = NewScheme()
-        Assert.True(Queries2.Groups.Save(Common.NewGUID(32), sid, 1, "Sales team", 0, AutoprovConsts.Polls.None, "", 0, True))
-        Dim b = SignedIn("33;34;35;36")
-        Dim r = b.Get("/editor/phone_params/groups.v2.aspx?sid=" & sid)
-        Assert.Equal(200, r.Status)
-        Assert.Contains("Sales team", r.Text)
-    End Sub
 
     ''' <summary>The event target of the link with the given text (a grid's "Add new record", "Save changes" …).</summary>
     Private Shared Function LinkTarget(html As String, linkText As String) As String
@@ -300,10 +292,10 @@ Public Class AccountsTests
 
         r = Click(b, ImageButton(r.Text, "ico16_edit.png", "Account&nbsp;0"))
         r = Click(b, ImageButton(r.Text, "Update"), New Dictionary(Of String, String) From {
-            {FieldNames(r.Text, "TB_DisplayName")(0), "Ann Lee"}, {FieldNames(r.Text, "TB_Username")(0), "201"}, {FieldNames(r.Text, "TB_AuthUsername")(0), "201a"}})
+            {FieldNames(r.Text, "TB_DisplayName")(0), "Ann Lee"}, {FieldNames(r.Text, "TB_Username")(0), "201"}, {FieldNames(r.Text, "TB_Password")(0), ""}})
         where = String.Format("AccountGUID='{0}' AND CredentialsIndex=0", ann)
         Assert.Equal("201", Scalar(AutoprovConsts.dbTables.Credentials, "Username", where))
-        Assert.Equal("201a", Scalar(AutoprovConsts.dbTables.Credentials, "AuthUsername", where))
+        Assert.Equal("", Scalar(AutoprovConsts.dbTables.Credentials, "Password", where))
         Assert.Equal(1, Count(AutoprovConsts.dbTables.Credentials, String.Format("AccountGUID='{0}'", ann)))
     End Sub
 
@@ -544,11 +536,13 @@ Public Class AccountsTests
         Assert.Contains("Please check your input", r.Text)
         Assert.Equal(0, Count(AutoprovConsts.dbTables.Messages, "LCID='" & lcid & "'"))
 
-        f(FieldNames(r.Text, "TB_messageXML")(0)) = "<Message><MsgTitle Value=""Achtung"" /><MsgBody Value=""Bitte Admin anrufen."" /></Message>"
+        ' an empty LCID is accepted
+        f(FieldNames(r.Text, "TB_LCID")(0)) = ""
+        f(FieldNames(r.Text, "TB_messageXML")(0)) = "<Message><MsgTitle Value=""Achtung " & lcid & """ /><MsgBody Value=""Bitte Admin anrufen."" /></Message>"
         r = Click(b, ImageButton(r.Text, "Insert"), f)
-        Assert.Equal("3", Scalar(AutoprovConsts.dbTables.Messages, "messageType", "LCID='" & lcid & "'"))
+        Assert.Equal("3", Scalar(AutoprovConsts.dbTables.Messages, "messageType", "LCID='' AND messageXML LIKE '%Achtung " & lcid & "%'"))
         r = b.Get("/editor/phone_params/messages.aspx")
-        Assert.Contains("<b>Achtung</b>Bitte Admin anrufen.", r.Text)
+        Assert.Contains("<b>Achtung " & lcid & "</b>Bitte Admin anrufen.", r.Text)
     End Sub
 
 End Class

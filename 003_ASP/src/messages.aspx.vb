@@ -290,6 +290,7 @@ Partial Public Class editor_phone_params_messages
 
                 itemMsgType = _newValues(_i_messageType)
                 itemLCID = _newValues(_i_LCID)
+                If itemLCID Is Nothing Then itemLCID = "" 'an empty cell comes as Nothing
                 itemMsgXML = _newValues(_i_messageXML)
 
                 ListMsg = New ArrayList

@@ -418,6 +418,7 @@ Partial Class editor_phone_params_account
                 Dim _username As String = CStr(_values(_i_username))
                 Dim _authUsername As String = CStr(_values(_i_authUsername))
                 Dim _password As String = CStr(_values(_i_password))
+                _displayname = If(_displayname, "") : _username = If(_username, "") : _authUsername = If(_authUsername, "") : _password = If(_password, "") 'empty cells come as Nothing
 
                 Dim _updatedOK As Boolean = _
                     Queries2.Accounts.SaveCredentials(_pGUID, _GUID, e.Item.ItemIndex, _

@@ -30,7 +30,8 @@ Partial Public Class Setup
     ''' Builds the setup &lt;fileName&gt;.exe (brandName when fileName is empty) from the template and the APR, signed when
     ''' signSoftware (see SignSoftware). CreateZipFile: zipFile holds it, fileNameOut is &lt;archiveName&gt;.zip; CreateFTPPackage:
     ''' it is stored in the scheme's build folder under softwarePath, fileNameOut is its path. False and exceptionError when the
-    ''' template or the APR is missing or the package type is BrandMSI.
+    ''' template or the APR is missing or the package type is BrandMSI. isBrand and schemeParams are not read: the APR the caller
+    ''' generated already carries the scheme's params.
     ''' </summary>
     Public Shared Function BuildSoftwarePackage(packageType As SoftwarePackageType, schemeGUID As String, isBrand As Boolean, brandName As String,
                                                 fileName As String, archiveName As String, softwarePath As String, info As Structures.SoftwareTemplateFileInfo,
