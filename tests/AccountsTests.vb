@@ -545,6 +545,41 @@ Public Class AccountsTests
         Assert.Contains("<b>Achtung " & lcid & "</b>Bitte Admin anrufen.", r.Text)
     End Sub
 
+    ' Gating: without a session the pages send to the error page; without their rights they show the refusal
+    <Fact>
+    Public Sub PagesNeedASessionAndTheirRights()
+        Dim sid = NewScheme()
+        Dim anonymous = Harness.Browser()
+        Assert.Contains("error.aspx?is_popup_window=true", anonymous.Get("/editor/phone_params/groups.v2.aspx?sid=" & sid).Location)
+        Assert.Contains("error.aspx", anonymous.Get("/editor/phone_params/contacts.aspx?sid=" & sid).Location)
+
+        Dim b = SignedIn("21;22")
+        For Each page In {"groups.v2.aspx?sid=", "accounts.aspx?sid=", "contacts.aspx?sid=", "brandFiles.aspx?sid=", "setup.aspx?sid="}
+            Dim r = b.Get("/editor/phone_params/" & page & sid)
+            Assert.Contains("You are not allowed to see this page!", r.Text)
+        Next
+
+        ' brand files: shown with 81, but neither uploaded nor deleted without 82
+        b = SignedIn("81")
+        Dim html = b.Get("/editor/phone_params/brandFiles.aspx?sid=" & sid).Text
+        Assert.DoesNotContain("upl_file", html)
+        b.PostBackWithFile(New Dictionary(Of String, String) From {{"ctl00$cph_01$btn_Upload.x", "5"}, {"ctl00$cph_01$btn_Upload.y", "5"}},
+                           "ctl00$cph_01$upl_file", "logo.png", New Byte() {1, 2, 3})
+        Assert.Equal(0, Count(AutoprovConsts.dbTables.Files, String.Format("SchemeGUID='{0}'", sid)))
+    End Sub
+
+    ' J30: a group's active flag toggled from its button
+    <Fact>
+    Public Sub GroupActivatedAndDeactivated()
+        Dim sid = NewScheme()
+        Dim gid = NewGroup(sid, "Toggle")
+        Dim b = GroupsPage(sid)
+        Dim r = Click(b, ImageButton(b.Last.Text, "Deactivate group", "Toggle"))
+        Assert.Equal("0", Scalar(AutoprovConsts.dbTables.Groups, "active", String.Format("GUID='{0}'", gid)))
+        Click(b, ImageButton(r.Text, "Activate group", "Toggle"))
+        Assert.Equal("1", Scalar(AutoprovConsts.dbTables.Groups, "active", String.Format("GUID='{0}'", gid)))
+    End Sub
+
 End Class
 
 ''' <summary>File uploads for the import and upload tests: the last response's form sent back as multipart/form-data.</summary>
