@@ -21,6 +21,7 @@
 #   js/jquery.js, js/jquery-ui.js  from the npm packages in site/package.json (installed into site/node_modules)
 #   web.config                 from site/web.config, @APP_DATA_FOLDER@ replaced
 #   App_Data/                  site/App_Data, and base_configuration.bin made from its base_configuration.xml
+#   APP_DATA_DIR/<file>        each file of site/AppData (base_params.xml …) the folder does not hold yet
 set -euo pipefail
 
 ROOT="$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)"
@@ -158,6 +159,10 @@ cp -r "$ROOT/site/App_Data" "$SITE/"
 csharp -r:"$SITE/bin/Helpers.dll" -r:System.Data -r:System.Xml -e "var ds = new System.Data.DataSet(); ds.ReadXml(\"$SITE/App_Data/base_configuration.xml\");
   foreach (System.Data.DataTable t in ds.Tables) t.TableName = HelpersAutoprov.DB.GetTableName((AutoprovConsts.dbTables)System.Enum.Parse(typeof(AutoprovConsts.dbTables), t.TableName, true));
   System.IO.File.WriteAllBytes(\"$SITE/App_Data/base_configuration.bin\", HelpersObnorelPublic.Data.SerializeDataset(ds, true, \"YOUR_DATASET_KEY\"));" > /dev/null
+
+# The app-data folder's files the code reads from it (site/AppData: base_params.xml, the params template …), each
+# copied only when the folder has none.
+for f in "$ROOT"/site/AppData/*; do [ -e "$APPDATA$(basename "$f")" ] || cp "$f" "$APPDATA"; done
 
 sed "s#@APP_DATA_FOLDER@#${APPDATA//#/\\#}#g" "$ROOT/site/web.config" > "$SITE/web.config"
 
