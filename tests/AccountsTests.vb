@@ -282,12 +282,12 @@ Public Class AccountsTests
         Dim r = b.Get("/editor/phone_params/account.aspx?guid=" & ann & "&group=" & gid & "&scheme=" & sid)
         Assert.Contains("value=""Ann""", r.Text)
         r = Click(b, "ctl00$cph_01$btn_Save", New Dictionary(Of String, String) From {
-            {"ctl00$cph_01$tbox_description", "Ann Lee"}, {"ctl00$cph_01$dd_pcInfoType", "3"}, {"ctl00$cph_01$tbox_pcInfo", "alee"},
-            {"ctl00$cph_01$dd_pollIndex", "2"}, {"ctl00$cph_01$tbox_costUnit", "CU9"}})
+            {"ctl00$cph_01$tbox_description", "Ann Lee"}, {"ctl00$cph_01$dd_pcInfoType", CStr(CInt(AutoprovConsts.PcInfoTypes.User))}, {"ctl00$cph_01$tbox_pcInfo", "alee"},
+            {"ctl00$cph_01$dd_pollIndex", CStr(CInt(AutoprovConsts.Polls.HOLD))}, {"ctl00$cph_01$tbox_costUnit", "CU9"}})
         Dim where = String.Format("GUID='{0}'", ann)
         Assert.Equal("Ann Lee", Scalar(AutoprovConsts.dbTables.Accounts, "description", where))
         Assert.Equal("3|alee", Scalar(AutoprovConsts.dbTables.Accounts, "pcInfo", where))
-        Assert.Equal("2", Scalar(AutoprovConsts.dbTables.Accounts, "pollIndex", where))
+        Assert.Equal(CStr(CInt(AutoprovConsts.Polls.HOLD)), Scalar(AutoprovConsts.dbTables.Accounts, "pollIndex", where))
         Assert.Equal("pw", Scalar(AutoprovConsts.dbTables.Accounts, "intPassword", where))
 
         r = Click(b, ImageButton(r.Text, "ico16_edit.png", "Account&nbsp;0"))
