@@ -140,7 +140,7 @@ Public Class AccountsTests
         Dim sid = NewScheme()
         Dim gid = NewGroup(sid, "Imported")
         Dim b = GroupsPage(sid)
-        Dim r = Import(b, gid, ImportedAccounts)
+        Dim r = Import(b, gid, ImportedAccounts.Replace(vbLf, vbCrLf))   ' a file written on Windows
         Assert.Equal(200, r.Status)
         Assert.Equal(2, Count(AutoprovConsts.dbTables.Accounts, String.Format("GroupGUID='{0}'", gid)))
         Dim laura = Scalar(AutoprovConsts.dbTables.Accounts, "GUID", String.Format("GroupGUID='{0}' AND description='Laura Example'", gid))
@@ -270,6 +270,25 @@ Public Class AccountsTests
         Click(b, RegularExpressions.Regex.Match(r.Text, "name=""([^""]*btn_deleteAccounts_" & gid & ")""").Groups(1).Value, f)
         Assert.Equal(0, Count(AutoprovConsts.dbTables.Accounts, String.Format("GroupGUID='{0}'", gid)))
         Assert.Equal(1, Count(AutoprovConsts.dbTables.Accounts, String.Format("GroupGUID='{0}'", other)))
+    End Sub
+
+    ' J34 on the legacy page: "remove existing" replaces the group's accounts with those of the file
+    <Fact>
+    Public Sub LegacyImportReplacesTheGroupsAccounts()
+        Dim sid = NewScheme()
+        Dim gid = NewGroup(sid, "Replaced")
+        Dim old = NewAccount(sid, gid, "Old", "100")
+        Dim b = SignedIn("31;32;33;34")
+        b.Get("/editor/phone_params/accounts.aspx?sid=" & sid)
+        Dim r = b.PostBackWithFile(New Dictionary(Of String, String) From {
+            {"ctl00$cph_01$hid_AccountImportGroupGUID", gid}, {"ctl00$cph_01$cBox_removeExisting", "on"},
+            {"ctl00$cph_01$btn_import.x", "5"}, {"ctl00$cph_01$btn_import.y", "5"}},
+            "ctl00$cph_01$upl_import", "accounts.txt", Encoding.UTF8.GetBytes("1;New;;n;np;;New|500||pw" & vbCrLf))
+        Assert.Equal(200, r.Status)
+        Assert.Equal(0, Count(AutoprovConsts.dbTables.Credentials, String.Format("AccountGUID='{0}'", old)))
+        Assert.Equal("New", Scalar(AutoprovConsts.dbTables.Accounts, "description", String.Format("GroupGUID='{0}'", gid)))
+        Assert.Equal(1, Count(AutoprovConsts.dbTables.Accounts, String.Format("GroupGUID='{0}'", gid)))
+        Assert.Equal("pw", Scalar(AutoprovConsts.dbTables.Credentials, "Password", String.Format("AccountGUID IN (SELECT GUID FROM {0} WHERE GroupGUID='{1}')", TestDb.Table(AutoprovConsts.dbTables.Accounts), gid)))
     End Sub
 
     ' J33: the account's fields and one of its credentials edited on account.aspx

@@ -882,7 +882,7 @@ Public Class editor_phone_params_accounts
     Else
       Dim schemeGUID As String = hid_SchemeGUID.Value
       Dim groupGUID As String = hid_AccountImportGroupGUID.Value
-      Dim rows() As String = Split(content, Environment.NewLine)
+      Dim rows() As String = Split(Replace(content, vbCrLf, vbLf), vbLf)
       Dim nrOfStrSplits As Integer = Split(_importAccountFormat, ";").Length
       Dim errors As New StringBuilder
       Dim countStored As Integer = 0

@@ -552,7 +552,7 @@ Public Class editor_phone_params_groups_v2
 
         Dim _schemeGUID As String = hid_SchemeGUID.Value
         Dim _groupGUID As String = hid_AccountImportGroupGUID.Value
-        Dim lines() As String = Split(_file, Environment.NewLine)
+        Dim lines() As String = Split(Replace(_file, vbCrLf, vbLf), vbLf)
 
         Dim fmatLength As Integer = Split(_importAccountFormat, ";").Length
         Dim sb As New StringBuilder
