@@ -5,10 +5,11 @@ Imports Telerik.Web.UI
 Imports TelerikStyle = HelpersObnorelTelerik.Style
 Imports TelerikGrid = HelpersObnorelTelerik.RadGrid
 Imports ObnorelResources = HelpersObnorelPublic.Resources
-Imports Messages = Queries2.Messages
+Imports HelpersObnorelPublic.Resources
+Imports Messages = AutoprovLibs.v2.Queries2.Messages
 Imports AutoprovConstants = AutoprovConsts
 
-Partial Class editor_phone_params_messages
+Partial Public Class editor_phone_params_messages
     Inherits System.Web.UI.Page
 
     Protected WithEvents rGrid As RadGrid
@@ -93,7 +94,7 @@ Partial Class editor_phone_params_messages
         Dim PageNameString As String
         Dim rm As System.Resources.ResourceManager = ObnorelResources.GetResourceManager(vars.Language)
 
-        With ObnorelResources
+        With New ObnorelResources
             PageNameString = "editor_builder_phone_params_messages"
             Const grp As String = ""
 
@@ -289,6 +290,7 @@ Partial Class editor_phone_params_messages
 
                 itemMsgType = _newValues(_i_messageType)
                 itemLCID = _newValues(_i_LCID)
+                If itemLCID Is Nothing Then itemLCID = "" 'an empty cell comes as Nothing
                 itemMsgXML = _newValues(_i_messageXML)
 
                 ListMsg = New ArrayList
