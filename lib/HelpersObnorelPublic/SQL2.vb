@@ -2,7 +2,8 @@
 ' written from its callers. It runs on the current database connection through Devart.Data.Universal
 ' (UniConnection/UniCommand/UniDataAdapter). Where it builds SQL itself, the values it is handed go in
 ' as command parameters; a WHERE text or SQL handed in by the caller runs as given. Reads throw on a
-' database error; the writes that answer a Boolean answer False instead.
+' database error; the writes that answer a Boolean answer False instead. A field whose value is Nothing
+' is written as the column's DEFAULT (empty grid cells come as Nothing).
 ' With WriteDbLogs on, every write statement is logged into the table DbLogsTableName, columns
 ' GUID, CallerFunction, CommandText, CreatedDate.
 Imports System.Data.Common
@@ -333,7 +334,7 @@ Namespace HelpersObnorelPublic
                     values = New List(Of Object)
                     Dim sets As New List(Of String)
                     For Each f As FieldValue In others
-                        sets.Add(Q(f.Name) & "=" & P(values, f.Value))
+                        sets.Add(Q(f.Name) & "=" & If(f.Value Is Nothing, "DEFAULT", P(values, f.Value)))
                     Next
                     Execute(conn, tx, String.Format("UPDATE {0} SET {1} WHERE {2}={3}", tableName, String.Join(", ", sets), Q(keyField), P(values, keyValue)), values)
                     Return
@@ -349,7 +350,7 @@ Namespace HelpersObnorelPublic
             End If
             For Each f As FieldValue In others
                 names.Add(Q(f.Name))
-                params.Add(P(values, f.Value))
+                params.Add(If(f.Value Is Nothing, "DEFAULT", P(values, f.Value)))
             Next
             Execute(conn, tx, String.Format("INSERT INTO {0} ({1}) VALUES ({2})", tableName, String.Join(", ", names), String.Join(", ", params)), values)
         End Sub
