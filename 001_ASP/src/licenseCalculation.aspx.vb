@@ -397,8 +397,8 @@ Partial Class editor_licensing_licenseCalculation
 
         _license = CType(Application("AppVarName_License"), XLicense.Lic)
         With vars.agent
-            _rightShow = _license.Licensing.Enabled And PageRights.HasRight(vars.agent, AgentRights.LicenseCalculation.show)
-            _rightEdit = _license.Licensing.Enabled And PageRights.HasRight(vars.agent, AgentRights.LicenseCalculation.edit)
+            _rightShow = _license.Licensing.Enabled And PageRights.HasRight(vars.agent, AutoprovConsts.AgentRights.LicenseCalculation.show)
+            _rightEdit = _license.Licensing.Enabled And PageRights.HasRight(vars.agent, AutoprovConsts.AgentRights.LicenseCalculation.edit)
             PageRights.HasPageRights(vars.agent, _rightShow, _rightEdit, "You are not allowed to see this page!")
 
             _IsWwwMyProvisioningSuperAdmin = HelpersAutoprov.Common.IsMelvaRexSuperAdmin(_license.customerGUID, vars.agent.AgentType)
@@ -547,7 +547,7 @@ Partial Class editor_licensing_licenseCalculation
         Dim schemes As ArrayList = SQL2.GetArrayList(query)
 
         Dim errExtern As Exception = Nothing
-        Dim inOutExtern As String = InOut.ReadTextData(System.IO.Path.Combine("C:\NinjaAutoprovAppData\", "extern_scheme_definitions.xml"), errExtern)
+        Dim inOutExtern As String = InOut.ReadTextData(System.IO.Path.Combine(Consts.ConfigManager.APP_DATA_FOLDER, "extern_scheme_definitions.xml"), errExtern)
         Dim errXml As Exception = Nothing
         Dim externSchemes As AutoprovLibs.v2.Structures.ExternSchemesDefinition = HelpersObnorelPublic.Data.XMLtoGeneric(Of AutoprovLibs.v2.Structures.ExternSchemesDefinition)(inOutExtern, "extern_schemes", errXml)
 
