@@ -129,12 +129,12 @@ Public Class editor_phone_params_accounts
       vars = DirectCast(Session("SessionVariables"), SessionVars)
       If vars Is Nothing OrElse vars.agent.GUID = "" Then Response.Redirect("../../editor/builder/error.aspx")
       With vars.agent
-        _rightShowGroups = PageRights.HasRight(vars.agent, Consts.OperatorTypes.Rights.Accounts_Groups_Show) '33
-        _rightEditGroups = PageRights.HasRight(vars.agent, Consts.OperatorTypes.Rights.Accounts_Groups_Edit) '34
-        _rightShowGroupsParams = PageRights.HasRight(vars.agent, Consts.OperatorTypes.Rights.Accounts_GroupsParams_Show) '35
-        _rightEditGroupsParams = PageRights.HasRight(vars.agent, Consts.OperatorTypes.Rights.Accounts_GroupsParams_Edit) '36
-        _rightShowAccounts = PageRights.HasRight(vars.agent, Consts.OperatorTypes.Rights.Accounts_AccountsAuth_Show) '31
-        _rightEditAccounts = PageRights.HasRight(vars.agent, Consts.OperatorTypes.Rights.Accounts_AccountsAuth_Edit) '32
+        _rightShowGroups = PageRights.HasRight(vars.agent, Rights.GroupsShow) '33
+        _rightEditGroups = PageRights.HasRight(vars.agent, Rights.GroupsEdit) '34
+        _rightShowGroupsParams = PageRights.HasRight(vars.agent, Rights.GroupParamsShow) '35
+        _rightEditGroupsParams = PageRights.HasRight(vars.agent, Rights.GroupParamsEdit) '36
+        _rightShowAccounts = PageRights.HasRight(vars.agent, Rights.AccountsShow) '31
+        _rightEditAccounts = PageRights.HasRight(vars.agent, Rights.AccountsEdit) '32
         PageRights.HasPageRights(vars.agent, _rightShowGroups, _rightEditGroups, "You are not allowed to see this page!")
       End With
       _license = DirectCast(Application("AppVarName_License"), HelpersAutoprov.XLicense.Lic)

@@ -81,8 +81,8 @@ Public Class editor_system_agent
             Response.Redirect("../../editor/builder/error.aspx")
         End If
 
-        PageRights.HasPageRights(vars.agent, Enums.Rights.SystemAgentsList, Enums.Rights.SystemAgentsEdit, "You are not allowed to see this page!")
-        _rightEdit = PageRights.HasRight(vars.agent, Enums.Rights.SystemAgentsEdit)
+        PageRights.HasPageRights(vars.agent, Rights.AgentsShow, Rights.AgentsEdit, "You are not allowed to see this page!")
+        _rightEdit = PageRights.HasRight(vars.agent, Rights.AgentsEdit)
 
         'GET AGENT 
         If Request.QueryString("guid") > "" Then
@@ -463,7 +463,7 @@ Public Class editor_system_agent
         'RIGHTS
         Dim listRights As New ArrayList
         nameControl = Master.FindControl("cph_01").UniqueID
-        For Each rightType As Enums.Rights In [Enum].GetValues(GetType(Enums.Rights))
+        For Each rightType As Rights In [Enum].GetValues(GetType(Rights))
             If Request.Form(String.Format("{0}${1}{2}", nameControl, _prefix_tBox_Right, CStr(rightType))) = "on" Then
                 listRights.Add(CInt(rightType))
             End If
@@ -496,12 +496,12 @@ Public Class editor_system_agent
 
         _dtRights = Helpers.RightsTable.GetPbData(vars.Language, False)
 
-        Dim arrAgentRights As Integer() = DirectCast([Enum].GetValues(GetType(Enums.Rights)), Integer())
+        Dim arrAgentRights As Integer() = DirectCast([Enum].GetValues(GetType(Rights)), Integer())
         Dim rightValue As Integer
         Dim hasRightShow As Boolean
         Dim hasRightEdit As Boolean
-        Dim rightShow As Enums.Rights
-        Dim rightEdit As Enums.Rights
+        Dim rightShow As Rights
+        Dim rightEdit As Rights
         For Each rw As DataRow In _dtRights.Rows
             rightShow = 0
             rightEdit = 0
@@ -509,16 +509,16 @@ Public Class editor_system_agent
             If Array.IndexOf(arrAgentRights, rightValue) > -1 Then
                 If rightValue Mod 2 <> 0 Then
                     'show
-                    rightShow = CType(rightValue, Enums.Rights)
+                    rightShow = CType(rightValue, Rights)
                     If Array.IndexOf(arrAgentRights, rightValue + 1) > -1 Then
-                        rightEdit = CType(rightValue + 1, Enums.Rights)
+                        rightEdit = CType(rightValue + 1, Rights)
                     End If
                 Else
                     'Edit 
                     If Array.IndexOf(arrAgentRights, rightValue - 1) > -1 Then
-                        rightShow = CType(rightValue - 1, Enums.Rights)
+                        rightShow = CType(rightValue - 1, Rights)
                     End If
-                    rightEdit = CType(rightValue, Enums.Rights)
+                    rightEdit = CType(rightValue, Rights)
                 End If
             End If
             hasRightShow = Array.IndexOf(arrRights, CInt(rightShow).ToString) > -1
@@ -579,7 +579,7 @@ Public Class editor_system_agent
     End Sub
 
 
-    Private Sub addRightRow(ByVal labelText As String, ByVal rightShow As Enums.Rights, ByVal rightEdit As Enums.Rights, ByVal hasRightShow As Boolean, ByVal hasRightEdit As Boolean)
+    Private Sub addRightRow(ByVal labelText As String, ByVal rightShow As Rights, ByVal rightEdit As Rights, ByVal hasRightShow As Boolean, ByVal hasRightEdit As Boolean)
         Dim tRow As TableRow
         Dim tCell As TableCell
         If rightShow > 0 AndAlso HasThisControl(tbl_Rights, _prefix_tBox_Right & CStr(rightShow)) Then Exit Sub
@@ -594,7 +594,7 @@ Public Class editor_system_agent
         tRow.Cells.Add(tCell)
 
         tCell = New TableCell
-        If rightShow = Enums.Rights.NA Then
+        If rightShow = Rights.NotSet Then
             tCell.Text = "&nbsp;"
         Else
             Dim chBox As New CheckBox
@@ -609,7 +609,7 @@ Public Class editor_system_agent
         tRow.Cells.Add(tCell)
 
         tCell = New TableCell
-        If rightEdit = Enums.Rights.NA Then
+        If rightEdit = Rights.NotSet Then
             tCell.Text = "&nbsp;"
         Else
             Dim chBox As New CheckBox

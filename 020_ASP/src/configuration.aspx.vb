@@ -46,8 +46,8 @@ Public Class editor_system_configuration
         With vars.agent
             ' Both rights are read here in Init, so every later step, including LoadObjects and
             ' the click handlers, can rely on them.
-            _rightShow = HelpersObnorelPublic.PageRights.HasRight(vars.agent, CInt(Consts.Rights.ManagementConfiguration_Show))
-            _rightEdit = HelpersObnorelPublic.PageRights.HasRight(vars.agent, CInt(Consts.Rights.ManagementConfiguration_Edit))
+            _rightShow = HelpersObnorelPublic.PageRights.HasRight(vars.agent, CInt(Enums.Rights.ConfigurationShow))
+            _rightEdit = HelpersObnorelPublic.PageRights.HasRight(vars.agent, CInt(Enums.Rights.ConfigurationEdit))
             HelpersObnorelPublic.PageRights.HasPageRights(vars.agent, _rightShow, _rightEdit, "You are not allowed to see this page!")
         End With
 

@@ -99,7 +99,7 @@ Public Class editor_system_importExport
             If vars Is Nothing OrElse vars.agent.GUID = "" Then Response.Redirect("../../editor/builder/error.aspx")
 
             With vars.agent
-                _rightEdit = PageRights.HasRight(vars.agent, Rights.EditImportExport)
+                _rightEdit = PageRights.HasRight(vars.agent, Rights.ImportExportEdit)
                 _license = Application("AppVarName_License")
 
                 PageRights.HasPageRights(vars.agent, _rightEdit, _rightEdit, "You are not allowed to see this page!")
