@@ -136,6 +136,41 @@ Public Class Browser
     ''' __EVENTTARGET/__EVENTARGUMENT.
     ''' </summary>
     Public Function PostBack(Optional fields As IDictionary(Of String, String) = Nothing, Optional eventTarget As String = "", Optional eventArgument As String = "") As HostResponse
+        Dim action As String = Nothing
+        Dim form = CollectForm(fields, eventTarget, eventArgument, action)
+        Return Post(action, form)
+    End Function
+
+    ''' <summary>As PostBack, as multipart/form-data with one file in fileField (a FileUpload's name).</summary>
+    Public Function PostBackWithFile(fields As IDictionary(Of String, String), fileField As String, fileName As String, content As Byte()) As HostResponse
+        Dim action As String = Nothing
+        Dim form = CollectForm(fields, "", "", action)
+        Dim boundary = "----harness" & Guid.NewGuid().ToString("N")
+        Using ms As New MemoryStream
+            Dim write = Sub(text As String)
+                            Dim b = Encoding.UTF8.GetBytes(text)
+                            ms.Write(b, 0, b.Length)
+                        End Sub
+            For Each kv In form
+                write(String.Format("--{0}{1}Content-Disposition: form-data; name=""{2}""{1}{1}{3}{1}", boundary, vbCrLf, kv.Key, kv.Value))
+            Next
+            write(String.Format("--{0}{1}Content-Disposition: form-data; name=""{2}""; filename=""{3}""{1}Content-Type: application/octet-stream{1}{1}", boundary, vbCrLf, fileField, fileName))
+            ms.Write(content, 0, content.Length)
+            write(String.Format("{1}--{0}--{1}", boundary, vbCrLf))
+            Dim url = Resolve(action)
+            Dim req = Build("POST", url, Nothing)
+            req.Body = ms.ToArray()
+            req.Headers.Add(New String() {"Content-Type", "multipart/form-data; boundary=" & boundary})
+            Dim r = _host.Process(req)
+            KeepCookies(r)
+            Last = r
+            LastUrl = url
+            Return r
+        End Using
+    End Function
+
+    ''' <summary>The fields of the last response's form as a browser sends them, the given fields over them; action: where it posts to.</summary>
+    Private Function CollectForm(fields As IDictionary(Of String, String), eventTarget As String, eventArgument As String, ByRef actionUrl As String) As Dictionary(Of String, String)
         If Last Is Nothing Then Throw New InvalidOperationException("nothing to post back")
         Dim html = Last.Text
         Dim formMatch = Regex.Match(html, "<form\b([^>]*)>(.*?)</form>", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
@@ -179,7 +214,8 @@ Public Class Browser
                 form(kv.Key) = kv.Value
             Next
         End If
-        Return Post(If(String.IsNullOrEmpty(action), LastUrl, action), form)
+        actionUrl = If(String.IsNullOrEmpty(action), LastUrl, action)
+        Return form
     End Function
 
     ''' <summary>The value of a hidden field or other input of the last response, or Nothing.</summary>

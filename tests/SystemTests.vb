@@ -233,11 +233,11 @@ Public Class SystemTests
         Dim b = SignedIn("91;92")
         Dim r = b.Get("/editor/system/configuration.aspx")
 
-        r = b.PostBackFile(Click(NameOf_(r.Text, "btn_save")), NameOf_(r.Text, "upl_LogoBig"), "logo.png", {1, 2, 3})
+        r = b.PostBackWithFile(Click(NameOf_(r.Text, "btn_save")), NameOf_(r.Text, "upl_LogoBig"), "logo.png", {1, 2, 3})
         Assert.Contains("alert('", r.Text)
         Assert.False(File.Exists(logo))
 
-        r = b.PostBackFile(Click(NameOf_(r.Text, "btn_save")), NameOf_(r.Text, "upl_LogoBig"), "logo.jpg", {255, 216, 255, 7})
+        r = b.PostBackWithFile(Click(NameOf_(r.Text, "btn_save")), NameOf_(r.Text, "upl_LogoBig"), "logo.jpg", {255, 216, 255, 7})
         Assert.Equal({255, 216, 255, 7}, File.ReadAllBytes(logo).Select(Function(x) CInt(x)).ToArray)
         Assert.Equal("logo.jpg", CStr(SQL2.SELECT_SCALAR_FROM_TABLE(settings, "SettingValue", where, GetType(String))))
 
@@ -291,7 +291,7 @@ Public Class SystemTests
             Harness.Invoke(GetType(SystemSteps), "UseDatabase", empty)
             Dim b = SignedIn("72")
             Dim r = b.Get("/editor/system/importExport.aspx")
-            r = b.PostBackFile(Click(NameOf_(r.Text, "btn_Import")), NameOf_(r.Text, "upl_Import"), "export.bin", data)
+            r = b.PostBackWithFile(Click(NameOf_(r.Text, "btn_Import")), NameOf_(r.Text, "upl_Import"), "export.bin", data)
             Assert.Contains("inserts done", r.Text)
             OtherDb.Use(empty, Sub() Assert.Equal(1, SQL2.SELECT_COUNT_FROM_TABLE(TestDb.Table(AutoprovConsts.dbTables.Agents), String.Format("LoginName='{0}'", login))))
         Finally
@@ -304,7 +304,7 @@ Public Class SystemTests
     Public Sub ImportRefusesAFileThatIsNoBin()
         Dim b = SignedIn("72")
         Dim r = b.Get("/editor/system/importExport.aspx")
-        r = b.PostBackFile(Click(NameOf_(r.Text, "btn_Import")), NameOf_(r.Text, "upl_Import"), "export.txt", {1, 2, 3})
+        r = b.PostBackWithFile(Click(NameOf_(r.Text, "btn_Import")), NameOf_(r.Text, "upl_Import"), "export.txt", {1, 2, 3})
         Assert.DoesNotContain("inserts done", r.Text)
         Assert.Contains("Only .bin files can be imported.", r.Text)
     End Sub
@@ -380,7 +380,7 @@ Public Class SystemTests
             Assert.Equal(200, r.Status)
             Assert.Contains("License is not valid or can't be found!", r.Text)
 
-            r = b.PostBackFile(New Dictionary(Of String, String) From {{NameOf_(r.Text, "btn_Load"), "Load"}}, NameOf_(r.Text, "upl_Upload"), "mine.lic", Encoding.ASCII.GetBytes("not a licence"))
+            r = b.PostBackWithFile(New Dictionary(Of String, String) From {{NameOf_(r.Text, "btn_Load"), "Load"}}, NameOf_(r.Text, "upl_Upload"), "mine.lic", Encoding.ASCII.GetBytes("not a licence"))
             Assert.Contains("License loaded successfuly!", r.Text)
             Assert.Equal("not a licence", IO.File.ReadAllText(file))
 
@@ -400,7 +400,7 @@ Public Class SystemTests
         Dim file As String = Path.Combine(AppData(), "licence.lic")
         Dim b = SignedIn("95;96")
         Dim r = b.Get("/editor/system/license.aspx")
-        r = b.PostBackFile(New Dictionary(Of String, String) From {{NameOf_(r.Text, "btn_Load"), "Load"}}, NameOf_(r.Text, "upl_Upload"), "mine.txt", {1})
+        r = b.PostBackWithFile(New Dictionary(Of String, String) From {{NameOf_(r.Text, "btn_Load"), "Load"}}, NameOf_(r.Text, "upl_Upload"), "mine.txt", {1})
         Assert.Contains("Select a valid", r.Text)
         Assert.False(IO.File.Exists(file))
 
@@ -639,51 +639,6 @@ Public Class SystemSteps
 
     Public Shared Function SitePath() As String
         Return HttpRuntime.AppDomainAppPath
-    End Function
-
-End Class
-
-''' <summary>File uploads: the form of the last response posted back as multipart/form-data with one file.</summary>
-Partial Public Class Browser
-
-    Public Function PostBackFile(fields As IDictionary(Of String, String), fileField As String, fileName As String, content As Byte()) As HostResponse
-        Dim html = Last.Text
-        Dim formMatch = Regex.Match(html, "<form\b([^>]*)>(.*?)</form>", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
-        Dim form As New Dictionary(Of String, String)
-        For Each m As Match In Regex.Matches(formMatch.Groups(2).Value, "<input\b([^>]*)>", RegexOptions.IgnoreCase)
-            Dim name = Attr(m.Groups(1).Value, "name"), type = If(Attr(m.Groups(1).Value, "type"), "text").ToLowerInvariant()
-            If name Is Nothing OrElse {"submit", "button", "image", "reset", "file"}.Contains(type) Then Continue For
-            If (type = "checkbox" OrElse type = "radio") AndAlso Not Regex.IsMatch(m.Groups(1).Value, "\bchecked\b") Then Continue For
-            form(name) = If(Attr(m.Groups(1).Value, "value"), If(type = "checkbox", "on", ""))
-        Next
-        form("__EVENTTARGET") = ""
-        form("__EVENTARGUMENT") = ""
-        For Each kv In fields
-            form(kv.Key) = kv.Value
-        Next
-
-        Dim boundary As String = "----systemtests" & Common.NewGUID(12)
-        Dim body As New MemoryStream
-        Dim write = Sub(s As String)
-                        Dim bytes = Encoding.UTF8.GetBytes(s)
-                        body.Write(bytes, 0, bytes.Length)
-                    End Sub
-        For Each kv In form
-            write(String.Format("--{0}{3}Content-Disposition: form-data; name=""{1}""{3}{3}{2}{3}", boundary, kv.Key, kv.Value, vbCrLf))
-        Next
-        write(String.Format("--{0}{3}Content-Disposition: form-data; name=""{1}""; filename=""{2}""{3}Content-Type: application/octet-stream{3}{3}", boundary, fileField, fileName, vbCrLf))
-        body.Write(content, 0, content.Length)
-        write(String.Format("{1}--{0}--{1}", boundary, vbCrLf))
-
-        Dim url = Resolve(If(Attr(formMatch.Groups(1).Value, "action"), LastUrl))
-        Dim req = Build("POST", url, body.ToArray)
-        req.Headers.RemoveAll(Function(h) h(0) = "Content-Type")
-        req.Headers.Add(New String() {"Content-Type", "multipart/form-data; boundary=" & boundary})
-        Dim r = _host.Process(req)
-        KeepCookies(r)
-        Last = r
-        LastUrl = url
-        Return r
     End Function
 
 End Class
