@@ -67,12 +67,11 @@ Public Class GridExpandColumn
     End Sub
 End Class
 
-Public Class GridBoundColumn
+''' <summary>Common part of the columns that show DataField and edit it in one input control (text box, check box, drop-down).</summary>
+Public MustInherit Class GridEditableColumn
     Inherits GridColumn
     Public Property DataField As String = ""
-    Public Property DataFormatString As String = ""
     Public Property [ReadOnly] As Boolean
-    Public Property ConvertEmptyStringToNull As Boolean = True
 
     Friend Overrides ReadOnly Property FieldName As String
         Get
@@ -85,17 +84,24 @@ Public Class GridBoundColumn
         End Get
     End Property
 
-    Friend Overrides Function CreateEditor() As GridColumnEditorBase
-        Return New GridTextBoxColumnEditor(Me, New TextBox With {.ID = "TB_" & UniqueName})
-    End Function
-
+    ''' <summary>In items that show editors: the column's editor in the cell.</summary>
     Friend Overrides Sub InitializeCell(cell As TableCell, item As GridDataItem)
         If item.ShowsEditorFor(Me) Then
-            Dim editor As GridTextBoxColumnEditor = DirectCast(CreateEditor(), GridTextBoxColumnEditor)
-            cell.Controls.Add(editor.TextBoxControl)
+            Dim editor As GridColumnEditorBase = CreateEditor()
+            cell.Controls.Add(editor.EditorControl)
             item.RegisterEditor(UniqueName, editor)
         End If
     End Sub
+End Class
+
+Public Class GridBoundColumn
+    Inherits GridEditableColumn
+    Public Property DataFormatString As String = ""
+    Public Property ConvertEmptyStringToNull As Boolean = True
+
+    Friend Overrides Function CreateEditor() As GridColumnEditorBase
+        Return New GridTextBoxColumnEditor(Me, New TextBox With {.ID = "TB_" & UniqueName})
+    End Function
 
     Friend Overrides Sub BindCell(cell As TableCell, item As GridDataItem, dataItem As Object)
         Dim value As Object = DataFields.GetValue(dataItem, DataField)
@@ -117,20 +123,7 @@ Public Class GridBoundColumn
 End Class
 
 Public Class GridCheckBoxColumn
-    Inherits GridColumn
-    Public Property DataField As String = ""
-    Public Property [ReadOnly] As Boolean
-
-    Friend Overrides ReadOnly Property FieldName As String
-        Get
-            Return DataField
-        End Get
-    End Property
-    Friend Overrides ReadOnly Property IsEditable As Boolean
-        Get
-            Return Not [ReadOnly]
-        End Get
-    End Property
+    Inherits GridEditableColumn
 
     Friend Overrides Function CreateEditor() As GridColumnEditorBase
         Return New GridCheckBoxColumnEditor(Me, New CheckBox With {.ID = "CB_" & UniqueName})
@@ -171,35 +164,14 @@ End Class
 ''' <summary>Shows the text of a list row (ListTextField) whose ListValueField equals the item's value; edits with a drop-down of the list.
 ''' The list is the table ListDataMember of the table view's DataSet source.</summary>
 Public Class GridDropDownColumn
-    Inherits GridColumn
-    Public Property DataField As String = ""
+    Inherits GridEditableColumn
     Public Property ListDataMember As String = ""
     Public Property ListTextField As String = ""
     Public Property ListValueField As String = ""
-    Public Property [ReadOnly] As Boolean
-
-    Friend Overrides ReadOnly Property FieldName As String
-        Get
-            Return DataField
-        End Get
-    End Property
-    Friend Overrides ReadOnly Property IsEditable As Boolean
-        Get
-            Return Not [ReadOnly]
-        End Get
-    End Property
 
     Friend Overrides Function CreateEditor() As GridColumnEditorBase
         Return New GridDropDownListColumnEditor(Me, New DropDownList With {.ID = "DDL_" & UniqueName})
     End Function
-
-    Friend Overrides Sub InitializeCell(cell As TableCell, item As GridDataItem)
-        If item.ShowsEditorFor(Me) Then
-            Dim editor As GridDropDownListColumnEditor = DirectCast(CreateEditor(), GridDropDownListColumnEditor)
-            cell.Controls.Add(editor.DropDownListControl)
-            item.RegisterEditor(UniqueName, editor)
-        End If
-    End Sub
 
     Friend Overrides Sub BindCell(cell As TableCell, item As GridDataItem, dataItem As Object)
         Dim value As Object = DataFields.GetValue(dataItem, DataField)
