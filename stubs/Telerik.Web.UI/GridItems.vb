@@ -212,20 +212,38 @@ Public Class GridHeaderItem
     End Sub
 End Class
 
-''' <summary>The command row (Add new record / Refresh; in batch editing also Save changes / Cancel changes).</summary>
-Public Class GridCommandItem
+''' <summary>A row of one cell spanning all columns (command row, pager, "no records", group header).</summary>
+Public MustInherit Class GridSpanningItem
     Inherits GridItem
-    Friend ReadOnly IsTop As Boolean
-    Friend Sub New(owner As GridTableView, isTop As Boolean)
+    Private ReadOnly _css As String
+    Friend Sub New(owner As GridTableView, css As String)
         MyBase.New(owner, -1)
-        Me.IsTop = isTop
+        _css = css
     End Sub
 
     Protected Overrides ReadOnly Property DefaultCssClass As String
         Get
-            Return "rgCommandRow"
+            Return _css
         End Get
     End Property
+
+    Friend Overrides Sub InitializeCells()
+        AddCell(Nothing)
+    End Sub
+
+    Protected Overrides Sub RenderRowContents(writer As HtmlTextWriter)
+        RenderSpanningCell(writer, Cells(0))
+    End Sub
+End Class
+
+''' <summary>The command row (Add new record / Refresh; in batch editing also Save changes / Cancel changes).</summary>
+Public Class GridCommandItem
+    Inherits GridSpanningItem
+    Friend ReadOnly IsTop As Boolean
+    Friend Sub New(owner As GridTableView, isTop As Boolean)
+        MyBase.New(owner, "rgCommandRow")
+        Me.IsTop = isTop
+    End Sub
 
     Friend Overrides Sub InitializeCells()
         Dim cell As TableCell = AddCell(Nothing)
@@ -240,24 +258,14 @@ Public Class GridCommandItem
             cell.Controls.Add(New LinkButton With {.CommandName = RadGrid.RebindGridCommandName, .Text = "Refresh", .CausesValidation = False})
         End If
     End Sub
-
-    Protected Overrides Sub RenderRowContents(writer As HtmlTextWriter)
-        RenderSpanningCell(writer, Cells(0))
-    End Sub
 End Class
 
 ''' <summary>The pager row: previous/next and page number links posting back to the grid.</summary>
 Public Class GridPagerItem
-    Inherits GridItem
+    Inherits GridSpanningItem
     Friend Sub New(owner As GridTableView)
-        MyBase.New(owner, -1)
+        MyBase.New(owner, "rgPager")
     End Sub
-
-    Protected Overrides ReadOnly Property DefaultCssClass As String
-        Get
-            Return "rgPager"
-        End Get
-    End Property
 
     Friend Overrides Sub InitializeCells()
         AddCell(Nothing).CssClass = "rgPagerCell"
@@ -311,31 +319,21 @@ Public Class GridPagerItem
 End Class
 
 Public Class GridNoRecordsItem
-    Inherits GridItem
+    Inherits GridSpanningItem
     Friend Sub New(owner As GridTableView)
-        MyBase.New(owner, -1)
+        MyBase.New(owner, "rgNoRecords")
     End Sub
-
-    Protected Overrides ReadOnly Property DefaultCssClass As String
-        Get
-            Return "rgNoRecords"
-        End Get
-    End Property
 
     Friend Overrides Sub InitializeCells()
         AddCell(Nothing).Text = "No records to display."
-    End Sub
-
-    Protected Overrides Sub RenderRowContents(writer As HtmlTextWriter)
-        RenderSpanningCell(writer, Cells(0))
     End Sub
 End Class
 
 ''' <summary>A group header: DataCell shows "HeaderText: value" of the group's select fields; DataItem holds the group values.</summary>
 Public Class GridGroupHeaderItem
-    Inherits GridItem
+    Inherits GridSpanningItem
     Friend Sub New(owner As GridTableView)
-        MyBase.New(owner, -1)
+        MyBase.New(owner, "rgGroupHeader")
     End Sub
 
     Public ReadOnly Property DataCell As TableCell
@@ -343,16 +341,6 @@ Public Class GridGroupHeaderItem
             Return Cells(0)
         End Get
     End Property
-
-    Protected Overrides ReadOnly Property DefaultCssClass As String
-        Get
-            Return "rgGroupHeader"
-        End Get
-    End Property
-
-    Friend Overrides Sub InitializeCells()
-        AddCell(Nothing)
-    End Sub
 
     Friend Overrides Sub BindCells()
         Dim drv As DataRowView = TryCast(DataItem, DataRowView)
@@ -366,10 +354,6 @@ Public Class GridGroupHeaderItem
             parts.Add(head & f.HeaderValueSeparator & DataFields.ToText(drv(i)))
         Next
         DataCell.Text = String.Join("; ", parts)
-    End Sub
-
-    Protected Overrides Sub RenderRowContents(writer As HtmlTextWriter)
-        RenderSpanningCell(writer, Cells(0))
     End Sub
 End Class
 
@@ -588,23 +572,24 @@ Public Class GridDataItem
 
     Friend ReadOnly Property MarkedForDeletion As Boolean
         Get
-            For Each cell As TableCell In Cells
-                Dim cb As CheckBox = TryCast(cell.FindControl("DeleteCheckBox"), CheckBox)
-                If cb IsNot Nothing AndAlso cb.Checked Then Return True
-            Next
-            Return False
+            Return CheckBoxChecked("DeleteCheckBox")
         End Get
     End Property
 
     Friend ReadOnly Property SelectCheckBoxChecked As Boolean
         Get
-            For Each cell As TableCell In Cells
-                Dim cb As CheckBox = TryCast(cell.FindControl("SelectCheckBox"), CheckBox)
-                If cb IsNot Nothing AndAlso cb.Checked Then Return True
-            Next
-            Return False
+            Return CheckBoxChecked("SelectCheckBox")
         End Get
     End Property
+
+    ''' <summary>True when a cell holds a checked check box with this ID.</summary>
+    Private Function CheckBoxChecked(id As String) As Boolean
+        For Each cell As TableCell In Cells
+            Dim cb As CheckBox = TryCast(cell.FindControl(id), CheckBox)
+            If cb IsNot Nothing AndAlso cb.Checked Then Return True
+        Next
+        Return False
+    End Function
 
     Protected Overrides Sub RenderExpandCell(writer As HtmlTextWriter)
         writer.AddAttribute(HtmlTextWriterAttribute.Class, "rgExpandCol")
