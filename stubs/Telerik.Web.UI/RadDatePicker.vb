@@ -23,9 +23,15 @@ Public MustInherit Class RadPickerBase
     Implements IPostBackDataHandler
 
     Private ReadOnly _dateInput As New DateInputSettings
+    ''' <summary>"date" or "month".</summary>
+    Private ReadOnly _inputType As String
+    ''' <summary>Format of the input's value, min and max.</summary>
+    Private ReadOnly _inputFormat As String
 
-    Protected Sub New()
+    Protected Sub New(inputType As String, inputFormat As String)
         MyBase.New(HtmlTextWriterTag.Div)
+        _inputType = inputType
+        _inputFormat = inputFormat
     End Sub
 
     Public ReadOnly Property DateInput As DateInputSettings
@@ -46,9 +52,9 @@ Public MustInherit Class RadPickerBase
         End Set
     End Property
 
-    ''' <summary>"date" or "month".</summary>
-    Protected MustOverride ReadOnly Property InputType As String
-    Protected MustOverride Function ToInputValue(d As Date) As String
+    Private Function ToInputValue(d As Date) As String
+        Return d.ToString(_inputFormat, CultureInfo.InvariantCulture)
+    End Function
 
     Public Function LoadPostData(postDataKey As String, postCollection As NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
         Dim posted As String = postCollection(postDataKey)
@@ -82,7 +88,7 @@ Public MustInherit Class RadPickerBase
         Dim iso As String = If(SelectedDate.HasValue, SelectedDate.Value.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture), "")
         writer.AddAttribute(HtmlTextWriterAttribute.Class, "RadInput")
         writer.RenderBeginTag(HtmlTextWriterTag.Span)
-        writer.AddAttribute(HtmlTextWriterAttribute.Type, InputType)
+        writer.AddAttribute(HtmlTextWriterAttribute.Type, _inputType)
         writer.AddAttribute(HtmlTextWriterAttribute.Id, ClientID & "_dateInput")
         writer.AddAttribute(HtmlTextWriterAttribute.Class, "riTextBox")
         writer.AddAttribute(HtmlTextWriterAttribute.Value, If(SelectedDate.HasValue, ToInputValue(SelectedDate.Value), ""))
@@ -105,27 +111,17 @@ End Class
 
 Public Class RadDatePicker
     Inherits RadPickerBase
-    Protected Overrides ReadOnly Property InputType As String
-        Get
-            Return "date"
-        End Get
-    End Property
-    Protected Overrides Function ToInputValue(d As Date) As String
-        Return d.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
-    End Function
+    Public Sub New()
+        MyBase.New("date", "yyyy-MM-dd")
+    End Sub
 End Class
 
 ''' <summary>Chooses a month; the date posted is the first day of it.</summary>
 Public Class RadMonthYearPicker
     Inherits RadPickerBase
-    Protected Overrides ReadOnly Property InputType As String
-        Get
-            Return "month"
-        End Get
-    End Property
-    Protected Overrides Function ToInputValue(d As Date) As String
-        Return d.ToString("yyyy-MM", CultureInfo.InvariantCulture)
-    End Function
+    Public Sub New()
+        MyBase.New("month", "yyyy-MM")
+    End Sub
 End Class
 
 ''' <summary>A date of the calendar's selection.</summary>
