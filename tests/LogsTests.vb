@@ -153,6 +153,8 @@ Public Class LogsTests
 
         r = b.Get("/handlers/stats/polling.ashx?sid=" & scheme & "&period=6&interval=300")
         Assert.Equal({1, 1, 2}, PollCounts(r.Text))
+        ' No scheme (the "All" chart): every scheme's polls, L5 too.
+        Assert.True(PollCounts(b.Get("/handlers/stats/polling.ashx?sid=&period=1&interval=300").Text).Sum() >= 4)
     End Sub
 
     <Fact>

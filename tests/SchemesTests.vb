@@ -228,6 +228,8 @@ Public Class SchemesTests
         Dim href = WebUtility.HtmlDecode(Regex.Match(Row(b, g), "<a href=""([^""]*xwcg\.aspx[^""]*)""").Groups(1).Value)
         Assert.StartsWith(_svc.Url & "xwcg.aspx?", href)
         Assert.EndsWith("&echo", href)
+        Assert.Contains(HelpersAutoprov.HelpersNinjaTools.EncryptString(g), href) ' %%tagstr%%: the scheme
+        Assert.DoesNotContain("%%", href)
         Using wc As New WebClient
             Assert.Contains("/xwcg.aspx?", wc.DownloadString(href))
         End Using

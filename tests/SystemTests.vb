@@ -234,7 +234,7 @@ Public Class SystemTests
         Dim r = b.Get("/editor/system/configuration.aspx")
 
         r = b.PostBackWithFile(Click(NameOf_(r.Text, "btn_save")), NameOf_(r.Text, "upl_LogoBig"), "logo.png", {1, 2, 3})
-        Assert.Contains("alert('", r.Text)
+        Assert.Contains("alert('Only .jpg files can be uploaded.')", r.Text)
         Assert.False(File.Exists(logo))
 
         r = b.PostBackWithFile(Click(NameOf_(r.Text, "btn_save")), NameOf_(r.Text, "upl_LogoBig"), "logo.jpg", {255, 216, 255, 7})
@@ -307,6 +307,9 @@ Public Class SystemTests
         r = b.PostBackWithFile(Click(NameOf_(r.Text, "btn_Import")), NameOf_(r.Text, "upl_Import"), "export.txt", {1, 2, 3})
         Assert.DoesNotContain("inserts done", r.Text)
         Assert.Contains("Only .bin files can be imported.", r.Text)
+        ' J68: a damaged .bin is reported as nothing imported.
+        r = b.PostBackWithFile(Click(NameOf_(r.Text, "btn_Import")), NameOf_(r.Text, "upl_Import"), "export.bin", {1, 2, 3})
+        Assert.Contains("0 inserts done", r.Text)
     End Sub
 
     ''' <summary>Agents in a database of the service stand-in and in the site's database; the site runs on a fresh database.</summary>
@@ -348,7 +351,8 @@ Public Class SystemTests
 
     <Fact>
     Public Sub DatabaseIsCopiedFromAndToThePrimaryServer()
-        CopyBetweenServers(Primary, True, "btn_ImportFromPrimary", "btn_ExportToPrimary")
+        ' A Client licence: the agent picked one of its primary servers at login.
+        CopyBetweenServers(HelpersAutoprov.XLicense.Enums.ServerType.Client, True, "btn_ImportFromPrimary", "btn_ExportToPrimary")
     End Sub
 
     <Fact>

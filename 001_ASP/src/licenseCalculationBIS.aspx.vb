@@ -41,6 +41,7 @@ Partial Class editor_licensing_licenseCalculationBIS
         End With
 
         DoCalculation()
+        LodJS()
     End Sub
     Protected Sub Page_Init(sender As Object, e As EventArgs) Handles Me.Init
         _initPage()
@@ -163,9 +164,9 @@ Partial Class editor_licensing_licenseCalculationBIS
         End With
 
 
-        js.Append(nl & "var arrHardCopies = New Array();")
+        js.Append(nl & "var arrHardCopies = new Array();")
 
-        js.Append(nl & "var arrSchemes = New Array();")
+        js.Append(nl & "var arrSchemes = new Array();")
         For Each customer As AutoprovLibs.v2.Structures.ExternSchemesDefinition.Customer In externSchemesDefinition.Customers
             For Each scheme As AutoprovLibs.v2.Structures.ExternSchemesDefinition.Customer.ExternScheme In customer.ExternSchemes
                 js.AppendFormat(nl & "arrSchemes.push({{ cid:'{0}', sid:'{1}', sdesc:'{2}' }});", customer.CustomerGUID, scheme.SchemeGUID, scheme.Description)

@@ -491,7 +491,7 @@ Public Class editor_phone_params_schemes
         Dim _showACS As Boolean = _license.activatePollTimer
         Dim _allowDisablePolling As Boolean = _license.allowDisablePolling
         Dim _showBrandIDs As Boolean = (_license.Brands.Count > 1 AndAlso _license.Brands.Item(1).Enabled)
-        Dim _showFetchURLSequence As Boolean = ((_license.serverType = HelpersAutoprov.XLicense.Enums.ServerType.Scalable) Or (_license.fallbackAutoprovURL > ""))
+        Dim _showFetchURLSequence As Boolean = ((_license.serverType = HelpersAutoprov.XLicense.Enums.ServerType.Hosted) Or (_license.fallbackAutoprovURL > ""))
         With pGridCols
             .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(_commEdit, _rightEdit, "", 1, HorizontalAlign.NotSet, HorizontalAlign.NotSet))
             .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(_i_ShowParams, _showParams, "", 1, HorizontalAlign.NotSet, HorizontalAlign.NotSet))

@@ -406,8 +406,8 @@ Partial Public Class Queries2
                 ' Each licence counts once per slice, however often it polled in it.
                 sqlStats.Append(" COUNT(DISTINCT(LICID)) AS PollCount")
                 sqlStats.AppendFormat(" FROM {0}", tableName)
-                sqlStats.AppendFormat(" WHERE SchemeGUID='{0}'", Replace(schemeGUID, "'", "''"))
-                sqlStats.AppendFormat(" AND RoboTimeStamp>= DATE_SUB(NOW(), INTERVAL {0} HOUR)", periodHours)
+                sqlStats.AppendFormat(" WHERE RoboTimeStamp>= DATE_SUB(NOW(), INTERVAL {0} HOUR)", periodHours)
+                If schemeGUID > "" Then sqlStats.AppendFormat(" AND SchemeGUID='{0}'", Replace(schemeGUID, "'", "''"))
                 sqlStats.Append(" GROUP BY TimeSlice")
                 sqlStats.Append(" ORDER BY TimeSlice ASC")
 

@@ -58,7 +58,7 @@ Partial Class editor_wizard_wizard_fallback
         _license = CType(Application("AppVarName_License"), Lic)
 
         ''' Verifico che lo stato del server vada bene
-        If _license.serverType = XLicense.Enums.ServerType.Web2 Then
+        If _license.serverType = XLicense.Enums.ServerType.Live Then
             ''' Redirect su normale wizard
             Response.Redirect("../../editor/wizard/wizard.aspx")
         End If

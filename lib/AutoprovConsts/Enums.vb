@@ -140,16 +140,16 @@ Namespace AutoprovConsts
 
     Public Class Software
         Public Class FetchURL
-            ' Query-string names and placeholder values of a phone's fetch URL.
+            ' Query-string names of a phone's fetch URL, and their values: the placeholders the phone fills in, joined by '|'.
             Public Class Names
                 Public Const Base As String = "base"
                 Public Const SipUserData As String = "sipuser"
                 Public Const SipUserPwd As String = "sippwd"
             End Class
             Public Class Values
-                Public Const Base As String = "{base}"
-                Public Const SipUserData As String = "{sipuser}"
-                Public Const SipUserPwd As String = "{sippwd}"
+                Public Const Base As String = "%%winuser%%|%%winworkgroup%%|%%windomain%%|%%wincomputername%%|%%winlocalip%%|%%license_id%%|%%oldlicense_id%%|%%lcid%%|%%tagstr%%"
+                Public Const SipUserData As String = "%%intusername%%|%%userid%%|%%authusername%%|%%displayname%%"
+                Public Const SipUserPwd As String = "%%intpassword%%|%%password%%"
             End Class
         End Class
     End Class

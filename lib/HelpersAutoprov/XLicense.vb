@@ -11,11 +11,12 @@ Namespace HelpersAutoprov
                 Web2 = 1
                 Web2_UserHub = 2
                 Client = 3
-                Primary = 4
                 Secondary = 5
                 Scalable = 7
                 Live = Web2
                 FallBack = Web2_UserHub
+                Hosted = Scalable
+                Primary = Client
             End Enum
 
             Public Enum Modules

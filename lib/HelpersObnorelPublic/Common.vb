@@ -81,7 +81,7 @@ Namespace HelpersObnorelPublic
 
         Public Function StringToDate(text As String) As Date
             Dim d As Date
-            Dim formats() As String = {"yyyy-MM-dd HH:mm:ss", "yyyy-MM-dd", "dd.MM.yyyy HH:mm:ss", "dd.MM.yyyy HH:mm", "dd.MM.yyyy"}
+            Dim formats() As String = {"yyyy-MM-dd HH:mm:ss", "yyyy-MM-dd", "d.M.yyyy HH:mm:ss", "d.M.yyyy HH:mm", "d.M.yyyy"}
             If Date.TryParseExact(Trim(text), formats, CultureInfo.InvariantCulture, DateTimeStyles.None, d) Then Return d
             If Date.TryParse(text, CultureInfo.InvariantCulture, DateTimeStyles.None, d) Then Return d
             Return New Date(1899, 12, 31)

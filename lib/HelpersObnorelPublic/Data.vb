@@ -131,12 +131,16 @@ Namespace HelpersObnorelPublic
             End Using
         End Function
 
-        ''' <summary>Reads a data set written by SerializeDataset with the same password; a wrong password or damaged data throws.</summary>
+        ''' <summary>Reads a data set written by SerializeDataset with the same password; Nothing for a wrong password or damaged data.</summary>
         Public Shared Function DeserializeDataset(data As Byte(), compress As Boolean, password As String) As DataSet
             Dim ds As New DataSet
-            Using s = Unpack(data, compress, password)
-                ds.ReadXml(s, XmlReadMode.ReadSchema)
-            End Using
+            Try
+                Using s = Unpack(data, compress, password)
+                    ds.ReadXml(s, XmlReadMode.ReadSchema)
+                End Using
+            Catch ex As Exception
+                Return Nothing
+            End Try
             Return ds
         End Function
 

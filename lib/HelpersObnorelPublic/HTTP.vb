@@ -40,7 +40,7 @@ Namespace HelpersObnorelPublic
             If TypeOf data IsNot Byte() Then response.Charset = If(encoding, Text.Encoding.UTF8).WebName
             response.AddHeader("Content-Disposition", String.Format("{0}; filename=""{1}""", If(inline, "inline", "attachment"), fileName))
             If noCache Then response.Cache.SetCacheability(HttpCacheability.NoCache)
-            response.BinaryWrite(bytes)
+            If bytes.Length > 0 Then response.BinaryWrite(bytes)
             response.End()
         End Sub
 
