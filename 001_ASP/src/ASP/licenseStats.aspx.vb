@@ -180,8 +180,6 @@ Namespace ASP
       BuildControlTree(Me)
       ' The dependency paths are registered after the tree is built.
       AddWrappedFileDependencies(pFileDependencies)
-      ' Posted values reach this page without ASP.NET request validation, matching
-      ' ValidateRequestMode="Disabled" in the markup.
     End Sub
 
     Public Overrides Function GetTypeHashCode() As Integer

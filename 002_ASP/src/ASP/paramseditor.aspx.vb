@@ -242,8 +242,6 @@ Namespace ASP
             MyBase.FrameworkInitialize()
             __BuildControlTree(Me)
             AddWrappedFileDependencies(__fileDependencies)
-            ' Matches validaterequest="false": posted values containing markup reach the page
-            ' without a request validation error.
         End Sub
 
         ''' <summary>
