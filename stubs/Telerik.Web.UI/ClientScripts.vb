@@ -157,8 +157,6 @@ Friend Module ClientScripts
     if (this._box) this._box.style.display = 'none';
     if (this._overlay) this._overlay.style.display = 'none';
     this._visible = false;
-    var after = T.fn(this.cfg.onClose);
-    if (after) after(this, T.args({ get_argument: function () { return arg; } }));
     if (this.cfg.destroyOnClose && this._box) {
       this._box.parentNode.removeChild(this._box);
       if (this._overlay) this._overlay.parentNode.removeChild(this._overlay);

@@ -32,9 +32,8 @@ Friend Module DataFields
     End Function
 
     ''' <summary>Text of a value as a bound cell shows it; empty for Nothing/DBNull.</summary>
-    Friend Function ToText(value As Object, Optional format As String = "") As String
+    Friend Function ToText(value As Object) As String
         If value Is Nothing OrElse TypeOf value Is DBNull Then Return ""
-        If Not String.IsNullOrEmpty(format) Then Return String.Format(format, value)
         Return Convert.ToString(value)
     End Function
 

@@ -96,8 +96,6 @@ End Class
 
 Public Class GridBoundColumn
     Inherits GridEditableColumn
-    Public Property DataFormatString As String = ""
-    Public Property ConvertEmptyStringToNull As Boolean = True
 
     Friend Overrides Function CreateEditor() As GridColumnEditorBase
         Return New GridTextBoxColumnEditor(Me, New TextBox With {.ID = "TB_" & UniqueName})
@@ -109,7 +107,7 @@ Public Class GridBoundColumn
         If editor IsNot Nothing AndAlso editor.TextBoxControl.Parent Is cell Then
             editor.TextBoxControl.Text = DataFields.ToText(value)
         Else
-            Dim text As String = DataFields.ToText(value, DataFormatString)
+            Dim text As String = DataFields.ToText(value)
             cell.Text = If(text = "", "&nbsp;", text)
         End If
     End Sub
@@ -118,7 +116,7 @@ Public Class GridBoundColumn
         Dim editor As GridTextBoxColumnEditor = TryCast(item.FindEditor(UniqueName), GridTextBoxColumnEditor)
         If editor Is Nothing Then Return
         Dim text As String = editor.TextBoxControl.Text
-        values(KeyName()) = If(text = "" AndAlso ConvertEmptyStringToNull, Nothing, text)
+        values(KeyName()) = If(text = "", Nothing, text)
     End Sub
 End Class
 
@@ -333,9 +331,6 @@ Public Class GridEditCommandColumn
     Inherits GridColumn
     Public Property ButtonType As GridButtonColumnType = GridButtonColumnType.LinkButton
     Public Property EditText As String = "Edit"
-    Public Property UpdateText As String = "Update"
-    Public Property InsertText As String = "Insert"
-    Public Property CancelText As String = "Cancel"
     Public Property EditImageUrl As String = ""
     Public Property UpdateImageUrl As String = ""
     Public Property InsertImageUrl As String = ""
@@ -356,11 +351,11 @@ Public Class GridEditCommandColumn
     Friend Function CreateEditButtons(insert As Boolean) As List(Of WebControl)
         Dim list As New List(Of WebControl)
         If insert Then
-            list.Add(GridButtonColumn.CreateButton(ButtonType, RadGrid.PerformInsertCommandName, "", InsertText, If(InsertImageUrl > "", InsertImageUrl, UpdateImageUrl), "", True))
+            list.Add(GridButtonColumn.CreateButton(ButtonType, RadGrid.PerformInsertCommandName, "", "Insert", If(InsertImageUrl > "", InsertImageUrl, UpdateImageUrl), "", True))
         Else
-            list.Add(GridButtonColumn.CreateButton(ButtonType, RadGrid.UpdateCommandName, "", UpdateText, UpdateImageUrl, "", True))
+            list.Add(GridButtonColumn.CreateButton(ButtonType, RadGrid.UpdateCommandName, "", "Update", UpdateImageUrl, "", True))
         End If
-        list.Add(GridButtonColumn.CreateButton(ButtonType, RadGrid.CancelCommandName, "", CancelText, CancelImageUrl, "", False))
+        list.Add(GridButtonColumn.CreateButton(ButtonType, RadGrid.CancelCommandName, "", "Cancel", CancelImageUrl, "", False))
         Return list
     End Function
 End Class

@@ -71,18 +71,16 @@ End Class
 
 ''' <summary>One change of a batch-edited table: an inserted, updated or deleted row.</summary>
 Public Class GridBatchEditingCommand
-    Friend Sub New(type As GridBatchEditingCommandType, ownerTableView As GridTableView, item As GridDataItem, newValues As Hashtable, oldValues As Hashtable)
+    Friend Sub New(type As GridBatchEditingCommandType, ownerTableView As GridTableView, item As GridDataItem, newValues As Hashtable)
         Me.Type = type
         Me.OwnerTableView = ownerTableView
         Me.Item = item
         Me.NewValues = newValues
-        Me.OldValues = oldValues
     End Sub
     Public ReadOnly Property Type As GridBatchEditingCommandType
     Public ReadOnly Property OwnerTableView As GridTableView
     Public ReadOnly Property Item As GridDataItem
     Public ReadOnly Property NewValues As Hashtable
-    Public ReadOnly Property OldValues As Hashtable
 End Class
 
 Public Class GridBatchEditingEventArgs

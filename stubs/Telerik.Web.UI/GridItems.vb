@@ -374,12 +374,6 @@ Public Class GridNestedViewItem
         End Get
     End Property
 
-    Public ReadOnly Property NestedTableViews As GridTableView()
-        Get
-            Return Views.ToArray()
-        End Get
-    End Property
-
     Protected Overrides ReadOnly Property DefaultCssClass As String
         Get
             Return "rgNestedViewRow"
@@ -494,13 +488,6 @@ Public Class GridDataItem
             Return _inEdit AndAlso OwnerTableView.EditFormSettings.EditFormType <> GridEditFormType.WebUserControl
         End Get
     End Property
-
-    ''' <summary>The data key value of this item (OwnerTableView.DataKeyValues(ItemIndex)(keyName)).</summary>
-    Public Function GetDataKeyValue(keyName As String) As Object
-        Dim keys As Hashtable = OwnerTableView.KeysOf(ItemIndex)
-        If keys Is Nothing Then Return Nothing
-        Return keys(keyName)
-    End Function
 
     Protected Overrides ReadOnly Property DefaultCssClass As String
         Get

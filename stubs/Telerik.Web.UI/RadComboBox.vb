@@ -31,16 +31,12 @@ End Class
 
 Public Class RadComboBoxSelectedIndexChangedEventArgs
     Inherits EventArgs
-    Public Sub New(text As String, value As String, oldText As String, oldValue As String)
+    Public Sub New(text As String, value As String)
         Me.Text = text
         Me.Value = value
-        Me.OldText = oldText
-        Me.OldValue = oldValue
     End Sub
     Public ReadOnly Property Text As String
     Public ReadOnly Property Value As String
-    Public ReadOnly Property OldText As String
-    Public ReadOnly Property OldValue As String
 End Class
 
 Public Class RadComboBox
@@ -116,10 +112,6 @@ Public Class RadComboBox
         Return _items.FirstOrDefault(Function(i) i.Value = value)
     End Function
 
-    Public Function FindItemByText(text As String) As RadComboBoxItem
-        Return _items.FirstOrDefault(Function(i) i.Text = text)
-    End Function
-
     ''' <summary>Replaces the items with the rows of DataSource (DataTextField/DataValueField).</summary>
     Public Overrides Sub DataBind()
         OnDataBinding(EventArgs.Empty)
@@ -152,8 +144,6 @@ Public Class RadComboBox
         Next
     End Sub
 
-    Private _oldText, _oldValue As String
-
     Public Function LoadPostData(postDataKey As String, postCollection As NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
         Dim posted As String = postCollection(postDataKey)
         If posted Is Nothing Then Return False
@@ -165,14 +155,12 @@ Public Class RadComboBox
             End If
         Next
         If index < 0 OrElse index = SelectedIndex Then Return False
-        _oldText = Text
-        _oldValue = SelectedValue
         SelectedIndex = index
         Return True
     End Function
 
     Public Sub RaisePostDataChangedEvent() Implements IPostBackDataHandler.RaisePostDataChangedEvent
-        RaiseEvent SelectedIndexChanged(Me, New RadComboBoxSelectedIndexChangedEventArgs(Text, SelectedValue, _oldText, _oldValue))
+        RaiseEvent SelectedIndexChanged(Me, New RadComboBoxSelectedIndexChangedEventArgs(Text, SelectedValue))
     End Sub
 
     Protected Overrides Sub OnPreRender(e As EventArgs)

@@ -13,7 +13,6 @@ Public Class DateInputSettings
     Public Property DateFormat As String = "d"
     Public Property DisplayDateFormat As String = "d"
     Public Property MinDate As Date = New Date(1980, 1, 1)
-    Public Property MaxDate As Date = New Date(2099, 12, 31)
     Public Property Enabled As Boolean = True
 End Class
 
@@ -93,7 +92,6 @@ Public MustInherit Class RadPickerBase
         writer.AddAttribute(HtmlTextWriterAttribute.Class, "riTextBox")
         writer.AddAttribute(HtmlTextWriterAttribute.Value, If(SelectedDate.HasValue, ToInputValue(SelectedDate.Value), ""))
         writer.AddAttribute("min", ToInputValue(_dateInput.MinDate))
-        writer.AddAttribute("max", ToInputValue(_dateInput.MaxDate))
         If Not Width.IsEmpty Then writer.AddStyleAttribute(HtmlTextWriterStyle.Width, "100%")
         If Not IsEnabled Then writer.AddAttribute(HtmlTextWriterAttribute.Disabled, "disabled")
         writer.AddAttribute("onchange", "var v=this.value; document.getElementById('" & hiddenId & "').value = (v.length==7 ? v + '-01' : v);")

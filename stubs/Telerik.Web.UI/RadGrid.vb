@@ -35,9 +35,6 @@ Public Class RadGrid
     Public Event ItemCreated As EventHandler(Of GridItemEventArgs)
     Public Event ItemDataBound As EventHandler(Of GridItemEventArgs)
     Public Event ItemCommand As EventHandler(Of GridCommandEventArgs)
-    Public Event UpdateCommand As EventHandler(Of GridCommandEventArgs)
-    Public Event InsertCommand As EventHandler(Of GridCommandEventArgs)
-    Public Event DeleteCommand As EventHandler(Of GridCommandEventArgs)
     Public Event PageIndexChanged As EventHandler(Of GridPageChangedEventArgs)
     Public Event PageSizeChanged As EventHandler(Of GridPageSizeChangedEventArgs)
     Public Event DetailTableDataBind As EventHandler(Of GridDetailTableDataBindEventArgs)
@@ -290,24 +287,18 @@ Public Class RadGrid
                 view.IsItemInserted = True
                 RequestRebind(GridRebindReason.PostBackEvent)
             Case PerformInsertCommandName
-                RaiseEvent InsertCommand(Me, e)
-                If e.Canceled Then Return
                 view.IsItemInserted = False
                 RequestRebind(GridRebindReason.PostBackEvent)
             Case EditCommandName
                 If Not _editIndexes.Contains(path) Then _editIndexes.Add(path)
                 RequestRebind(GridRebindReason.PostBackEvent)
             Case UpdateCommandName
-                RaiseEvent UpdateCommand(Me, e)
-                If e.Canceled Then Return
                 _editIndexes.Remove(path)
                 RequestRebind(GridRebindReason.PostBackEvent)
             Case CancelCommandName
                 If TypeOf e.Item Is GridDataInsertItem Then view.IsItemInserted = False Else _editIndexes.Remove(path)
                 RequestRebind(GridRebindReason.PostBackEvent)
             Case DeleteCommandName
-                RaiseEvent DeleteCommand(Me, e)
-                If e.Canceled Then Return
                 RequestRebind(GridRebindReason.PostBackEvent)
             Case SortCommandName
                 view.ToggleSort(CStr(e.CommandArgument))
@@ -352,7 +343,7 @@ Public Class RadGrid
                 If dataItem.IsInsertItem Then
                     Dim values As New Hashtable
                     dataItem.ExtractValues(values)
-                    commands.Add(New GridBatchEditingCommand(GridBatchEditingCommandType.Insert, view, dataItem, values, Nothing))
+                    commands.Add(New GridBatchEditingCommand(GridBatchEditingCommandType.Insert, view, dataItem, values))
                     Continue For
                 End If
                 Dim original As Hashtable = If(dataItem.OriginalValues, New Hashtable)
@@ -362,7 +353,7 @@ Public Class RadGrid
                     If Not newValues.ContainsKey(k.Key) Then newValues(k.Key) = k.Value
                 Next
                 If dataItem.MarkedForDeletion Then
-                    commands.Add(New GridBatchEditingCommand(GridBatchEditingCommandType.Delete, view, dataItem, newValues, original))
+                    commands.Add(New GridBatchEditingCommand(GridBatchEditingCommandType.Delete, view, dataItem, newValues))
                     Continue For
                 End If
                 Dim current As New Hashtable
@@ -372,7 +363,7 @@ Public Class RadGrid
                     If Not DataFields.SameValue(k.Value, original(k.Key)) Then changed = True
                     newValues(k.Key) = k.Value
                 Next
-                If changed Then commands.Add(New GridBatchEditingCommand(GridBatchEditingCommandType.Update, view, dataItem, newValues, original))
+                If changed Then commands.Add(New GridBatchEditingCommand(GridBatchEditingCommandType.Update, view, dataItem, newValues))
             ElseIf TypeOf item Is GridNestedViewItem Then
                 For Each v As GridTableView In DirectCast(item, GridNestedViewItem).Views
                     CollectBatchCommands(v, commands)

@@ -76,13 +76,6 @@ Public Class RadTabStrip
         End Set
     End Property
 
-    Public ReadOnly Property SelectedTab As RadTab
-        Get
-            Dim i As Integer = SelectedIndex
-            Return If(i >= 0, _tabs(i), Nothing)
-        End Get
-    End Property
-
     Private Function FindMultiPage() As RadMultiPage
         If MultiPageID = "" Then Return Nothing
         Dim c As Control = Nothing

@@ -20,7 +20,6 @@ Public Class RadWindow
     Public Property EnableEmbeddedSkins As Boolean = True
     Public Property Modal As Boolean
     Public Property OnClientBeforeClose As String = ""
-    Public Property OnClientClose As String = ""
     Public Property ReloadOnShow As Boolean
     Public Property ShowContentDuringLoad As Boolean = True
     Public Property Skin As String = "Default"
@@ -38,7 +37,7 @@ Public Class RadWindow
             {"destroyOnClose", DestroyOnClose},
             {"width", If(Width.IsEmpty OrElse Width.Type <> UnitType.Pixel, 0, CInt(Width.Value))},
             {"height", If(Height.IsEmpty OrElse Height.Type <> UnitType.Pixel, 0, CInt(Height.Value))},
-            {"onBeforeClose", OnClientBeforeClose}, {"onClose", OnClientClose},
+            {"onBeforeClose", OnClientBeforeClose},
             {"url", NavigateUrl}, {"visibleOnPageLoad", VisibleOnPageLoad}}
     End Function
 
