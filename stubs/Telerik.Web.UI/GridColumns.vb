@@ -49,6 +49,15 @@ Public MustInherit Class GridColumn
     Friend Function KeyName() As String
         Return If(FieldName > "", FieldName, UniqueName)
     End Function
+
+    ''' <summary>The value of an input control: a list's selected value, a check box's state, a text box's text.</summary>
+    Friend Shared Function InputValue(c As Control) As Object
+        If TypeOf c Is RadDropDownList Then Return DirectCast(c, RadDropDownList).SelectedValue
+        If TypeOf c Is ListControl Then Return DirectCast(c, ListControl).SelectedValue
+        If TypeOf c Is ICheckBoxControl Then Return DirectCast(c, ICheckBoxControl).Checked
+        If TypeOf c Is ITextControl Then Return DirectCast(c, ITextControl).Text
+        Return Nothing
+    End Function
 End Class
 
 ''' <summary>Structural column raised through ColumnCreated whenever a table view creates its columns.</summary>
@@ -67,7 +76,7 @@ Public Class GridExpandColumn
     End Sub
 End Class
 
-''' <summary>Common part of the columns that show DataField and edit it in one input control (text box, check box, drop-down).</summary>
+''' <summary>Common part of the columns that show DataField and edit it (in one input control: text box, check box, drop-down; or in a template).</summary>
 Public MustInherit Class GridEditableColumn
     Inherits GridColumn
     Public Property DataField As String = ""
@@ -92,13 +101,21 @@ Public MustInherit Class GridEditableColumn
             item.RegisterEditor(UniqueName, editor)
         End If
     End Sub
+
+    ''' <summary>The value of the column's editor; an empty text or selection is Nothing.</summary>
+    Friend Overrides Sub ExtractValues(values As IDictionary, cell As TableCell, item As GridDataItem)
+        Dim editor As GridColumnEditorBase = item.FindEditor(UniqueName)
+        If editor Is Nothing Then Return
+        Dim value As Object = InputValue(editor.EditorControl)
+        values(KeyName()) = If(TypeOf value Is String AndAlso CStr(value) = "", Nothing, value)
+    End Sub
 End Class
 
 Public Class GridBoundColumn
     Inherits GridEditableColumn
 
     Friend Overrides Function CreateEditor() As GridColumnEditorBase
-        Return New GridTextBoxColumnEditor(Me, New TextBox With {.ID = "TB_" & UniqueName})
+        Return New GridTextBoxColumnEditor With {.InputID = "TB_" & UniqueName}
     End Function
 
     Friend Overrides Sub BindCell(cell As TableCell, item As GridDataItem, dataItem As Object)
@@ -111,22 +128,12 @@ Public Class GridBoundColumn
             cell.Text = If(text = "", "&nbsp;", text)
         End If
     End Sub
-
-    Friend Overrides Sub ExtractValues(values As IDictionary, cell As TableCell, item As GridDataItem)
-        Dim editor As GridTextBoxColumnEditor = TryCast(item.FindEditor(UniqueName), GridTextBoxColumnEditor)
-        If editor Is Nothing Then Return
-        Dim text As String = editor.TextBoxControl.Text
-        values(KeyName()) = If(text = "", Nothing, text)
-    End Sub
 End Class
 
 Public Class GridCheckBoxColumn
     Inherits GridEditableColumn
 
-    Friend Overrides Function CreateEditor() As GridColumnEditorBase
-        Return New GridCheckBoxColumnEditor(Me, New CheckBox With {.ID = "CB_" & UniqueName})
-    End Function
-
+    ''' <summary>The check box shows the value in every item; it is enabled where the item is edited.</summary>
     Friend Overrides Sub InitializeCell(cell As TableCell, item As GridDataItem)
         Dim editor As GridCheckBoxColumnEditor = DirectCast(CreateEditor(), GridCheckBoxColumnEditor)
         Dim editing As Boolean = item.ShowsEditorFor(Me)
@@ -135,16 +142,14 @@ Public Class GridCheckBoxColumn
         If editing Then item.RegisterEditor(UniqueName, editor)
     End Sub
 
+    Friend Overrides Function CreateEditor() As GridColumnEditorBase
+        Return New GridCheckBoxColumnEditor With {.InputID = "CB_" & UniqueName}
+    End Function
+
     Friend Overrides Sub BindCell(cell As TableCell, item As GridDataItem, dataItem As Object)
         For Each c As Control In cell.Controls
             If TypeOf c Is CheckBox Then DirectCast(c, CheckBox).Checked = ToBoolean(DataFields.GetValue(dataItem, DataField))
         Next
-    End Sub
-
-    Friend Overrides Sub ExtractValues(values As IDictionary, cell As TableCell, item As GridDataItem)
-        Dim editor As GridCheckBoxColumnEditor = TryCast(item.FindEditor(UniqueName), GridCheckBoxColumnEditor)
-        If editor Is Nothing Then Return
-        values(KeyName()) = editor.CheckBoxControl.Checked
     End Sub
 
     Friend Shared Function ToBoolean(value As Object) As Boolean
@@ -168,7 +173,7 @@ Public Class GridDropDownColumn
     Public Property ListValueField As String = ""
 
     Friend Overrides Function CreateEditor() As GridColumnEditorBase
-        Return New GridDropDownListColumnEditor(Me, New DropDownList With {.ID = "DDL_" & UniqueName})
+        Return New GridDropDownListColumnEditor With {.InputID = "DDL_" & UniqueName}
     End Function
 
     Friend Overrides Sub BindCell(cell As TableCell, item As GridDataItem, dataItem As Object)
@@ -204,26 +209,14 @@ Public Class GridDropDownColumn
         Return ""
     End Function
 
-    Friend Overrides Sub ExtractValues(values As IDictionary, cell As TableCell, item As GridDataItem)
-        Dim editor As GridDropDownListColumnEditor = TryCast(item.FindEditor(UniqueName), GridDropDownListColumnEditor)
-        If editor Is Nothing Then Return
-        Dim v As String = editor.DropDownListControl.SelectedValue
-        values(KeyName()) = If(v = "", Nothing, v)
-    End Sub
 End Class
 
 ''' <summary>Cells from an ItemTemplate; edited items (and batch-edited rows) from the EditItemTemplate.</summary>
 Public Class GridTemplateColumn
-    Inherits GridColumn
+    Inherits GridEditableColumn
     Public Property ItemTemplate As ITemplate
     Public Property EditItemTemplate As ITemplate
-    Public Property DataField As String = ""
 
-    Friend Overrides ReadOnly Property FieldName As String
-        Get
-            Return DataField
-        End Get
-    End Property
     Friend Overrides ReadOnly Property IsEditable As Boolean
         Get
             Return EditItemTemplate IsNot Nothing
@@ -233,7 +226,7 @@ Public Class GridTemplateColumn
     Friend Overrides Sub InitializeCell(cell As TableCell, item As GridDataItem)
         If item.ShowsEditorFor(Me) Then
             EditItemTemplate.InstantiateIn(cell)
-            item.RegisterEditor(UniqueName, New GridTemplateColumnEditor(Me, cell))
+            item.RegisterEditor(UniqueName, New GridTemplateColumnEditor)
         ElseIf ItemTemplate IsNot Nothing Then
             ItemTemplate.InstantiateIn(cell)
         End If
@@ -270,15 +263,7 @@ Public Class GridTemplateColumn
         End If
         If values.Contains(KeyName()) Then Return
         Dim c As Control = FindValueControl(cell)
-        If TypeOf c Is RadDropDownList Then
-            values(KeyName()) = DirectCast(c, RadDropDownList).SelectedValue
-        ElseIf TypeOf c Is ListControl Then
-            values(KeyName()) = DirectCast(c, ListControl).SelectedValue
-        ElseIf TypeOf c Is ICheckBoxControl Then
-            values(KeyName()) = DirectCast(c, ICheckBoxControl).Checked
-        ElseIf TypeOf c Is ITextControl Then
-            values(KeyName()) = DirectCast(c, ITextControl).Text
-        End If
+        If c IsNot Nothing Then values(KeyName()) = InputValue(c)
     End Sub
 
     ''' <summary>The first input control of an instantiated template (drop-down, list, check box or text box).</summary>
@@ -422,10 +407,6 @@ End Class
 ' ---- column editors -------------------------------------------------------------------------------
 
 Public MustInherit Class GridColumnEditorBase
-    Protected Sub New(column As GridColumn)
-        Me.Column = column
-    End Sub
-    Public ReadOnly Property Column As GridColumn
     ''' <summary>The input control of the editor (Nothing for template editors).</summary>
     Friend Overridable ReadOnly Property EditorControl As Control
         Get
@@ -434,69 +415,39 @@ Public MustInherit Class GridColumnEditorBase
     End Property
 End Class
 
-Public MustInherit Class GridTextColumnEditor
+''' <summary>An editor that edits in one input control, named by InputID when the editor is made.</summary>
+Public MustInherit Class GridInputColumnEditor(Of TInput As {Control, New})
     Inherits GridColumnEditorBase
-    Protected Sub New(column As GridColumn)
-        MyBase.New(column)
-    End Sub
-End Class
-
-Public Class GridTextBoxColumnEditor
-    Inherits GridTextColumnEditor
-    Friend Sub New(column As GridColumn, textBox As TextBox)
-        MyBase.New(column)
-        TextBoxControl = textBox
-    End Sub
-    Public ReadOnly Property TextBoxControl As TextBox
-    Friend Overrides ReadOnly Property EditorControl As Control
-        Get
-            Return TextBoxControl
-        End Get
+    Protected ReadOnly Input As New TInput
+    Friend WriteOnly Property InputID As String
+        Set(value As String)
+            Input.ID = value
+        End Set
     End Property
-End Class
-
-Public MustInherit Class GridDropDownColumnEditor
-    Inherits GridColumnEditorBase
-    Protected Sub New(column As GridColumn)
-        MyBase.New(column)
-    End Sub
-End Class
-
-Public Class GridDropDownListColumnEditor
-    Inherits GridDropDownColumnEditor
-    Friend Sub New(column As GridColumn, ddl As DropDownList)
-        MyBase.New(column)
-        DropDownListControl = ddl
-    End Sub
-    Public ReadOnly Property DropDownListControl As DropDownList
     Friend Overrides ReadOnly Property EditorControl As Control
         Get
-            Return DropDownListControl
+            Return Input
         End Get
     End Property
 End Class
 
 Public Class GridCheckBoxColumnEditor
-    Inherits GridColumnEditorBase
-    Friend Sub New(column As GridColumn, checkBox As CheckBox)
-        MyBase.New(column)
-        CheckBoxControl = checkBox
-    End Sub
-    Public ReadOnly Property CheckBoxControl As CheckBox
-    Friend Overrides ReadOnly Property EditorControl As Control
-        Get
-            Return CheckBoxControl
-        End Get
-    End Property
+    Inherits GridInputColumnEditor(Of CheckBox)
+    Public ReadOnly Property CheckBoxControl As CheckBox = Input
+End Class
+
+Public Class GridTextBoxColumnEditor
+    Inherits GridInputColumnEditor(Of TextBox)
+    Public ReadOnly Property TextBoxControl As TextBox = Input
 End Class
 
 Public Class GridTemplateColumnEditor
     Inherits GridColumnEditorBase
-    Friend Sub New(column As GridColumn, container As Control)
-        MyBase.New(column)
-        Me.ContainerControl = container
-    End Sub
-    Public ReadOnly Property ContainerControl As Control
+End Class
+
+Public Class GridDropDownListColumnEditor
+    Inherits GridInputColumnEditor(Of DropDownList)
+    Public ReadOnly Property DropDownListControl As DropDownList = Input
 End Class
 
 ''' <summary>The editors of an edited item, by column UniqueName.</summary>

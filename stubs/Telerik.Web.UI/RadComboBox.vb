@@ -2,31 +2,23 @@
 ' (added or bound from DataSource), the selected item read back on postback, SelectedIndexChanged raised
 ' when it changed, and an optional postback on change. The client object ($find) offers get_value,
 ' get_text, findItemByValue and the OnClientSelectedIndexChanging/Changed handlers.
-Imports System.Collections.ObjectModel
-Imports System.Collections.Specialized
 Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 
 Public Class RadComboBoxItem
+    Inherits ControlItem
     Public Sub New()
-    End Sub
-    Public Sub New(text As String)
-        Me.Text = text
-        Me.Value = text
     End Sub
     Public Sub New(text As String, value As String)
         Me.Text = text
         Me.Value = value
     End Sub
-    Public Property Text As String = ""
-    Public Property Value As String = ""
-    Public Property Selected As Boolean
     Public Property Enabled As Boolean = True
 End Class
 
 Public Class RadComboBoxItemCollection
-    Inherits Collection(Of RadComboBoxItem)
+    Inherits ControlItemCollection(Of RadComboBoxItem)
 End Class
 
 Public Class RadComboBoxSelectedIndexChangedEventArgs
@@ -39,23 +31,91 @@ Public Class RadComboBoxSelectedIndexChangedEventArgs
     Public ReadOnly Property Value As String
 End Class
 
-Public Class RadComboBox
-    Inherits WebControl
-    Implements IPostBackDataHandler
+''' <summary>Common part of the combo box and the drop-down list: the items, kept in the view state, and the one the posted value selects.</summary>
+Public MustInherit Class RadListControl(Of T As {ControlItem, New}, TCollection As {ControlItemCollection(Of T), New})
+    Inherits RadWebControl
 
-    Private ReadOnly _items As New RadComboBoxItemCollection
+    Private ReadOnly _itemList As New TCollection
+
+    Protected Sub New(tag As HtmlTextWriterTag)
+        MyBase.New(tag)
+    End Sub
+
+    Public ReadOnly Property Items As TCollection
+        Get
+            Return _itemList
+        End Get
+    End Property
+
+    ''' <summary>Index of the selected item; the first item when none was selected (as the browser posts it).</summary>
+    Public Property SelectedIndex As Integer
+        Get
+            Dim i As Integer = _itemList.SelectedIndex
+            Return If(i < 0 AndAlso _itemList.Count > 0, 0, i)
+        End Get
+        Set(value As Integer)
+            _itemList.SelectedIndex = value
+        End Set
+    End Property
+
+    Public ReadOnly Property SelectedItem As T
+        Get
+            Dim i As Integer = SelectedIndex
+            Return If(i >= 0, _itemList(i), Nothing)
+        End Get
+    End Property
+
+    Public Property SelectedValue As String
+        Get
+            Dim item As T = SelectedItem
+            Return If(item Is Nothing, "", item.Value)
+        End Get
+        Set(value As String)
+            Dim item As T = FindItemByValue(value)
+            If item IsNot Nothing Then SelectedIndex = _itemList.IndexOf(item)
+        End Set
+    End Property
+
+    Public Function FindItemByValue(value As String) As T
+        Return _itemList.FirstOrDefault(Function(i) i.Value = value)
+    End Function
+
+    Protected Overrides Function SaveViewState() As Object
+        Return New Pair(MyBase.SaveViewState(), _itemList.SaveState())
+    End Function
+
+    Protected Overrides Sub LoadViewState(savedState As Object)
+        Dim p As Pair = TryCast(savedState, Pair)
+        If p Is Nothing Then
+            MyBase.LoadViewState(savedState)
+            Return
+        End If
+        MyBase.LoadViewState(p.First)
+        LoadItems(DirectCast(p.Second, ArrayList))
+    End Sub
+
+    ''' <summary>Takes the items of the view state in place of those made before it was loaded.</summary>
+    Protected Overridable Sub LoadItems(state As ArrayList)
+        _itemList.LoadState(state)
+    End Sub
+
+    ''' <summary>Selects the item of the posted value; True when that changed the selection.</summary>
+    Protected Overrides Function LoadPostedValue(posted As String) As Boolean
+        Dim item As T = FindItemByValue(posted)
+        If item Is Nothing OrElse item Is SelectedItem Then Return False
+        SelectedIndex = _itemList.IndexOf(item)
+        Return True
+    End Function
+End Class
+
+Public Class RadComboBox
+    Inherits RadListControl(Of RadComboBoxItem, RadComboBoxItemCollection)
 
     Public Event SelectedIndexChanged As EventHandler(Of RadComboBoxSelectedIndexChangedEventArgs)
 
     Public Sub New()
         MyBase.New(HtmlTextWriterTag.Div)
     End Sub
-
-    Public ReadOnly Property Items As RadComboBoxItemCollection
-        Get
-            Return _items
-        End Get
-    End Property
 
     Public Property DataSource As Object
     Public Property DataTextField As String = ""
@@ -68,39 +128,6 @@ Public Class RadComboBox
     Public Property OnClientSelectedIndexChanged As String = ""
     Public Property OnClientSelectedIndexChanging As String = ""
 
-    ''' <summary>Index of the selected item; the first item when none was selected (as the browser posts it).</summary>
-    Public Property SelectedIndex As Integer
-        Get
-            For i As Integer = 0 To _items.Count - 1
-                If _items(i).Selected Then Return i
-            Next
-            Return If(_items.Count > 0, 0, -1)
-        End Get
-        Set(value As Integer)
-            For i As Integer = 0 To _items.Count - 1
-                _items(i).Selected = (i = value)
-            Next
-        End Set
-    End Property
-
-    Public ReadOnly Property SelectedItem As RadComboBoxItem
-        Get
-            Dim i As Integer = SelectedIndex
-            Return If(i >= 0, _items(i), Nothing)
-        End Get
-    End Property
-
-    Public Property SelectedValue As String
-        Get
-            Dim item As RadComboBoxItem = SelectedItem
-            Return If(item Is Nothing, "", item.Value)
-        End Get
-        Set(value As String)
-            Dim item As RadComboBoxItem = FindItemByValue(value)
-            If item IsNot Nothing Then SelectedIndex = _items.IndexOf(item)
-        End Set
-    End Property
-
     Public ReadOnly Property Text As String
         Get
             Dim item As RadComboBoxItem = SelectedItem
@@ -108,65 +135,24 @@ Public Class RadComboBox
         End Get
     End Property
 
-    Public Function FindItemByValue(value As String) As RadComboBoxItem
-        Return _items.FirstOrDefault(Function(i) i.Value = value)
-    End Function
-
     ''' <summary>Replaces the items with the rows of DataSource (DataTextField/DataValueField).</summary>
     Public Overrides Sub DataBind()
         OnDataBinding(EventArgs.Empty)
-        _items.Clear()
+        Items.Clear()
         For Each row As Object In DataFields.GetRows(DataSource, "")
             Dim text As String = If(DataTextField > "", DataFields.ToText(DataFields.GetValue(row, DataTextField)), Convert.ToString(row))
             Dim value As String = If(DataValueField > "", DataFields.ToText(DataFields.GetValue(row, DataValueField)), text)
-            _items.Add(New RadComboBoxItem(text, value))
+            Items.Add(New RadComboBoxItem(text, value))
         Next
     End Sub
 
-    Protected Overrides Function SaveViewState() As Object
-        Dim list As New ArrayList
-        For Each item As RadComboBoxItem In _items
-            list.Add(New Triplet(item.Text, item.Value, item.Selected))
-        Next
-        Return New Pair(MyBase.SaveViewState(), list)
-    End Function
-
-    Protected Overrides Sub LoadViewState(savedState As Object)
-        Dim p As Pair = TryCast(savedState, Pair)
-        If p Is Nothing Then
-            MyBase.LoadViewState(savedState)
-            Return
-        End If
-        MyBase.LoadViewState(p.First)
-        _items.Clear()
-        For Each t As Triplet In DirectCast(p.Second, ArrayList)
-            _items.Add(New RadComboBoxItem(CStr(t.First), CStr(t.Second)) With {.Selected = CBool(t.Third)})
-        Next
-    End Sub
-
-    Public Function LoadPostData(postDataKey As String, postCollection As NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
-        Dim posted As String = postCollection(postDataKey)
-        If posted Is Nothing Then Return False
-        Dim index As Integer = -1
-        For i As Integer = 0 To _items.Count - 1
-            If _items(i).Value = posted Then
-                index = i
-                Exit For
-            End If
-        Next
-        If index < 0 OrElse index = SelectedIndex Then Return False
-        SelectedIndex = index
-        Return True
-    End Function
-
-    Public Sub RaisePostDataChangedEvent() Implements IPostBackDataHandler.RaisePostDataChangedEvent
+    Public Overrides Sub RaisePostDataChangedEvent()
         RaiseEvent SelectedIndexChanged(Me, New RadComboBoxSelectedIndexChangedEventArgs(Text, SelectedValue))
     End Sub
 
     Protected Overrides Sub OnPreRender(e As EventArgs)
         MyBase.OnPreRender(e)
         If Page Is Nothing Then Return
-        Page.RegisterRequiresPostBack(Me)
         Dim cfg As New Dictionary(Of String, Object) From {
             {"id", ClientID}, {"selectId", ClientID & "_Input"}, {"uniqueId", UniqueID}, {"autoPostBack", AutoPostBack},
             {"changing", OnClientSelectedIndexChanging}, {"changed", OnClientSelectedIndexChanged}}
@@ -205,94 +191,38 @@ Public Class RadComboBox
         If Not IsEnabled Then writer.AddAttribute(HtmlTextWriterAttribute.Disabled, "disabled")
         writer.RenderBeginTag(HtmlTextWriterTag.Select)
         Dim selected As Integer = SelectedIndex
-        For i As Integer = 0 To _items.Count - 1
-            WriteOption(writer, _items(i).Value, _items(i).Text, i = selected)
+        For i As Integer = 0 To Items.Count - 1
+            WriteOption(writer, Items(i).Value, Items(i).Text, i = selected)
         Next
         writer.RenderEndTag()
     End Sub
 End Class
 
 Public Class DropDownListItem
+    Inherits ControlItem
     Public Sub New()
     End Sub
     Public Sub New(text As String, value As String)
         Me.Text = text
         Me.Value = value
     End Sub
-    Public Property Text As String = ""
-    Public Property Value As String = ""
-    Public Property Selected As Boolean
 End Class
 
 Public Class DropDownListItemCollection
-    Inherits Collection(Of DropDownListItem)
+    Inherits ControlItemCollection(Of DropDownListItem)
 End Class
 
 ''' <summary>Stand-in for Telerik's RadDropDownList: a select element whose selected value is read back on postback.</summary>
 Public Class RadDropDownList
-    Inherits WebControl
-    Implements IPostBackDataHandler
-
-    Private ReadOnly _items As New DropDownListItemCollection
+    Inherits RadListControl(Of DropDownListItem, DropDownListItemCollection)
 
     Public Sub New()
         MyBase.New(HtmlTextWriterTag.Select)
     End Sub
 
-    Public ReadOnly Property Items As DropDownListItemCollection
-        Get
-            Return _items
-        End Get
-    End Property
-
-    Public Property SelectedValue As String
-        Get
-            Dim item As DropDownListItem = _items.FirstOrDefault(Function(i) i.Selected)
-            If item Is Nothing AndAlso _items.Count > 0 Then item = _items(0)
-            Return If(item Is Nothing, "", item.Value)
-        End Get
-        Set(value As String)
-            For Each i As DropDownListItem In _items
-                i.Selected = (i.Value = value)
-            Next
-        End Set
-    End Property
-
-    Protected Overrides Function SaveViewState() As Object
-        Dim list As New ArrayList
-        For Each item As DropDownListItem In _items
-            list.Add(New Triplet(item.Text, item.Value, item.Selected))
-        Next
-        Return New Pair(MyBase.SaveViewState(), list)
-    End Function
-
-    Protected Overrides Sub LoadViewState(savedState As Object)
-        Dim p As Pair = TryCast(savedState, Pair)
-        If p Is Nothing Then
-            MyBase.LoadViewState(savedState)
-            Return
-        End If
-        MyBase.LoadViewState(p.First)
-        If _items.Count = 0 Then
-            For Each t As Triplet In DirectCast(p.Second, ArrayList)
-                _items.Add(New DropDownListItem(CStr(t.First), CStr(t.Second)) With {.Selected = CBool(t.Third)})
-            Next
-        End If
-    End Sub
-
-    Public Function LoadPostData(postDataKey As String, postCollection As NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
-        Dim posted As String = postCollection(postDataKey)
-        If posted Is Nothing OrElse posted = SelectedValue Then Return False
-        If _items.Any(Function(i) i.Value = posted) Then SelectedValue = posted
-        Return False
-    End Function
-
-    Public Sub RaisePostDataChangedEvent() Implements IPostBackDataHandler.RaisePostDataChangedEvent
-    End Sub
-
-    Protected Overrides Sub OnPreRender(e As EventArgs)
-        MyBase.OnPreRender(e)
-        If Page IsNot Nothing Then Page.RegisterRequiresPostBack(Me)
+    ''' <summary>Items made before the view state is loaded (by an edit template, from the data) stay.</summary>
+    Protected Overrides Sub LoadItems(state As ArrayList)
+        If Items.Count = 0 Then MyBase.LoadItems(state)
     End Sub
 
     Protected Overrides Sub AddAttributesToRender(writer As HtmlTextWriter)
@@ -302,7 +232,7 @@ Public Class RadDropDownList
 
     Protected Overrides Sub RenderContents(writer As HtmlTextWriter)
         Dim selected As String = SelectedValue
-        For Each item As DropDownListItem In _items
+        For Each item As DropDownListItem In Items
             RadComboBox.WriteOption(writer, item.Value, item.Text, item.Value = selected)
         Next
     End Sub

@@ -4,7 +4,6 @@
 ' ($find(id).selectDates/set_autoPostBack, OnDateClick); a day click with AutoPostBack on posts back and
 ' raises SelectionChanged.
 Imports System.Collections.ObjectModel
-Imports System.Collections.Specialized
 Imports System.Globalization
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
@@ -18,8 +17,7 @@ End Class
 
 ''' <summary>Common part of the two pickers: the posted yyyy-MM-dd value and the rendering.</summary>
 Public MustInherit Class RadPickerBase
-    Inherits WebControl
-    Implements IPostBackDataHandler
+    Inherits RadWebControl
 
     Private ReadOnly _dateInput As New DateInputSettings
     ''' <summary>"date" or "month".</summary>
@@ -55,9 +53,7 @@ Public MustInherit Class RadPickerBase
         Return d.ToString(_inputFormat, CultureInfo.InvariantCulture)
     End Function
 
-    Public Function LoadPostData(postDataKey As String, postCollection As NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
-        Dim posted As String = postCollection(postDataKey)
-        If posted Is Nothing Then Return False
+    Protected Overrides Function LoadPostedValue(posted As String) As Boolean
         Dim d As Date
         If posted.Trim() = "" Then
             SelectedDate = Nothing
@@ -66,14 +62,6 @@ Public MustInherit Class RadPickerBase
         End If
         Return False
     End Function
-
-    Public Sub RaisePostDataChangedEvent() Implements IPostBackDataHandler.RaisePostDataChangedEvent
-    End Sub
-
-    Protected Overrides Sub OnPreRender(e As EventArgs)
-        MyBase.OnPreRender(e)
-        If Page IsNot Nothing Then Page.RegisterRequiresPostBack(Me)
-    End Sub
 
     Protected Overrides Sub AddAttributesToRender(writer As HtmlTextWriter)
         writer.AddAttribute(HtmlTextWriterAttribute.Id, ClientID)

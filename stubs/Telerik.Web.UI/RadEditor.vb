@@ -2,7 +2,6 @@
 ' it is posted URI-encoded in a hidden field named after the control (so that request validation lets it
 ' through) and read back into Content. Tool groups and modules are kept as values.
 Imports System.Collections.ObjectModel
-Imports System.Collections.Specialized
 Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
@@ -33,8 +32,7 @@ Public Class EditorModuleCollection
 End Class
 
 Public Class RadEditor
-    Inherits WebControl
-    Implements IPostBackDataHandler
+    Inherits RadWebControl
 
     Public Sub New()
         MyBase.New(HtmlTextWriterTag.Div)
@@ -56,19 +54,10 @@ Public Class RadEditor
     Public ReadOnly Property Modules As New EditorModuleCollection
     Public ReadOnly Property Tools As New EditorToolGroupCollection
 
-    Public Function LoadPostData(postDataKey As String, postCollection As NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
-        Dim posted As String = postCollection(postDataKey)
-        If posted IsNot Nothing Then Content = Uri.UnescapeDataString(posted)
+    Protected Overrides Function LoadPostedValue(posted As String) As Boolean
+        Content = Uri.UnescapeDataString(posted)
         Return False
     End Function
-
-    Public Sub RaisePostDataChangedEvent() Implements IPostBackDataHandler.RaisePostDataChangedEvent
-    End Sub
-
-    Protected Overrides Sub OnPreRender(e As EventArgs)
-        MyBase.OnPreRender(e)
-        If Page IsNot Nothing Then Page.RegisterRequiresPostBack(Me)
-    End Sub
 
     Protected Overrides Sub AddAttributesToRender(writer As HtmlTextWriter)
         writer.AddAttribute(HtmlTextWriterAttribute.Id, ClientID)

@@ -1,47 +1,33 @@
 ' Stand-in for Telerik UI for ASP.NET AJAX's RadTabStrip, RadTab, RadMultiPage and RadPageView: tab links that
 ' show one page view of the multi page (by the tab's PageViewID, else by position) on the client; the
 ' selected tab index goes back to the server in a hidden field. Tabs can be declared in markup (<Tabs>).
-Imports System.Collections.ObjectModel
-Imports System.Collections.Specialized
 Imports System.ComponentModel
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-
-''' <summary>Base of the items of Telerik's navigation controls.</summary>
-Public MustInherit Class ControlItem
-    Inherits Control
-End Class
 
 Public Class RadTab
     Inherits ControlItem
 
     Public Sub New()
     End Sub
-    Public Sub New(text As String)
-        Me.Text = text
-    End Sub
     Public Sub New(text As String, value As String)
         Me.Text = text
         Me.Value = value
     End Sub
 
-    Public Property Text As String = ""
-    Public Property Value As String = ""
     Public Property PageViewID As String = ""
-    Public Property Selected As Boolean
     ''' <summary>The next tab starts a new row.</summary>
     Public Property IsBreak As Boolean
 End Class
 
 Public Class RadTabCollection
-    Inherits Collection(Of RadTab)
+    Inherits ControlItemCollection(Of RadTab)
 End Class
 
 <ParseChildren(True)>
 <PersistChildren(False)>
 Public Class RadTabStrip
-    Inherits WebControl
-    Implements IPostBackDataHandler
+    Inherits RadWebControl
 
     Private ReadOnly _tabs As New RadTabCollection
 
@@ -64,15 +50,10 @@ Public Class RadTabStrip
 
     Public Property SelectedIndex As Integer
         Get
-            For i As Integer = 0 To _tabs.Count - 1
-                If _tabs(i).Selected Then Return i
-            Next
-            Return -1
+            Return _tabs.SelectedIndex
         End Get
         Set(value As Integer)
-            For i As Integer = 0 To _tabs.Count - 1
-                _tabs(i).Selected = (i = value)
-            Next
+            _tabs.SelectedIndex = value
         End Set
     End Property
 
@@ -93,19 +74,15 @@ Public Class RadTabStrip
         Return Nothing
     End Function
 
-    Public Function LoadPostData(postDataKey As String, postCollection As NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
+    Protected Overrides Function LoadPostedValue(posted As String) As Boolean
         Dim n As Integer
-        If Integer.TryParse(postCollection(postDataKey), n) AndAlso n >= 0 AndAlso n < _tabs.Count Then SelectedIndex = n
+        If Integer.TryParse(posted, n) AndAlso n >= 0 AndAlso n < _tabs.Count Then SelectedIndex = n
         Return False
     End Function
-
-    Public Sub RaisePostDataChangedEvent() Implements IPostBackDataHandler.RaisePostDataChangedEvent
-    End Sub
 
     Protected Overrides Sub OnPreRender(e As EventArgs)
         MyBase.OnPreRender(e)
         If Page Is Nothing Then Return
-        Page.RegisterRequiresPostBack(Me)
         If SelectedIndex < 0 AndAlso _tabs.Count > 0 Then SelectedIndex = 0
         Dim multiPage As RadMultiPage = FindMultiPage()
         Dim views As New List(Of String)

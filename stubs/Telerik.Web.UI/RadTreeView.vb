@@ -12,18 +12,10 @@ Public Class RadTreeNode
 
     Private ReadOnly _attributes As New AttributeCollection(New StateBag(True))
 
-    Public Sub New()
-    End Sub
     Public Sub New(text As String)
         Me.Text = text
     End Sub
-    Public Sub New(text As String, value As String)
-        Me.Text = text
-        Me.Value = value
-    End Sub
 
-    Public Property Text As String = ""
-    Public Property Value As String = ""
     Public Property Expanded As Boolean
     Public ReadOnly Property Nodes As New RadTreeNodeCollection
     ''' <summary>Custom attributes the client reads with get_attributes().getAttribute(name).</summary>
