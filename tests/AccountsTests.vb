@@ -20,13 +20,6 @@ Public Class AccountsTests
         Harness.Invoke(GetType(Site), "PlaceLicence", HelpersAutoprov.XLicense.Enums.ServerType.Web2, False, False, "http://127.0.0.1:9/")
     End Sub
 
-    ''' <summary>A browser whose session is an admin agent with the given rights.</summary>
-    Private Shared Function SignedIn(rights As String) As Browser
-        Dim b = Harness.Browser()
-        b.Invoke(GetType(Site), "SignIn", Common.NewGUID(32), HelpersObnorelPublic.Enums.AgentType.Admin, rights, "")
-        Return b
-    End Function
-
     Private Shared Function NewScheme() As String
         Dim sid = Common.NewGUID(32)
         Assert.True(Queries2.Schemes.Save(sid, "Scheme " & sid.Substring(0, 6), 1, 0, "", 0, 30, 0, AutoprovConsts.Polls.None, 1, "", 0, "", 0, New Date(1899, 12, 31), 0, 0, 0, 0, 0, AutoprovConsts.fetchUrlSequence.PrimaryServer, 0, True))
@@ -55,17 +48,6 @@ Public Class AccountsTests
         Throw New Xunit.Sdk.XunitException("no button " & title & " in a row with " & rowText)
     End Function
 
-    ''' <summary>Clicks an image button: posts the form back with its click coordinates and the given fields.</summary>
-    Private Shared Function Click(b As Browser, name As String, Optional fields As Dictionary(Of String, String) = Nothing) As HostResponse
-        Dim all As New Dictionary(Of String, String) From {{name & ".x", "5"}, {name & ".y", "5"}}
-        If fields IsNot Nothing Then
-            For Each kv In fields
-                all(kv.Key) = kv.Value
-            Next
-        End If
-        Return b.PostBack(all)
-    End Function
-
     Private Shared Function NewGroup(sid As String, description As String) As String
         Dim gid = Common.NewGUID(32)
         Assert.True(Queries2.Groups.Save(gid, sid, 1, description, 0, AutoprovConsts.Polls.None, "", 0, True))
@@ -81,7 +63,7 @@ Public Class AccountsTests
     End Function
 
     Private Shared Function GroupsPage(sid As String) As Browser
-        Dim b = SignedIn("33;34;35;36")
+        Dim b = SignedIn(HelpersObnorelPublic.Enums.AgentType.Admin, "33;34;35;36")
         Assert.Equal(200, b.Get("/editor/phone_params/groups.v2.aspx?sid=" & sid).Status)
         Return b
     End Function
@@ -92,13 +74,13 @@ Public Class AccountsTests
         Dim sid = NewScheme()
         Dim b = GroupsPage(sid)
         Dim r = b.PostBack(Nothing, LinkTarget(b.Last.Text, "Add new group"))
-        r = Click(b, ImageButton(r.Text, "Insert"), New Dictionary(Of String, String) From {{FieldNames(r.Text, "TB_description")(0), "Support"}})
+        r = b.PostBack(Click(ImageButton(r.Text, "Insert"), New Dictionary(Of String, String) From {{FieldNames(r.Text, "TB_description")(0), "Support"}}))
         Assert.Contains("Support", r.Text)
         Dim gid = Scalar(AutoprovConsts.dbTables.Groups, "GUID", String.Format("SchemeGUID='{0}' AND description='Support'", sid))
         Assert.False(String.IsNullOrEmpty(gid))
 
-        r = Click(b, ImageButton(r.Text, "Edit group", "Support"))
-        r = Click(b, ImageButton(r.Text, "Update"), New Dictionary(Of String, String) From {{FieldNames(r.Text, "TB_description")(0), "Support desk"}})
+        r = b.PostBack(Click(ImageButton(r.Text, "Edit group", "Support")))
+        r = b.PostBack(Click(ImageButton(r.Text, "Update"), New Dictionary(Of String, String) From {{FieldNames(r.Text, "TB_description")(0), "Support desk"}}))
         Assert.Contains("Support desk", r.Text)
         Assert.Equal("Support desk", Scalar(AutoprovConsts.dbTables.Groups, "description", String.Format("GUID='{0}'", gid)))
         Assert.Equal(1, Count(AutoprovConsts.dbTables.Groups, String.Format("SchemeGUID='{0}'", sid)))
@@ -114,11 +96,11 @@ Public Class AccountsTests
         Assert.True(Queries2.Accounts.SaveCredentials(Common.NewGUID(32), aid, 0, "Ann", "200", "", "secret"))
         Dim b = GroupsPage(sid)
 
-        Dim r = Click(b, ImageButton(b.Last.Text, "Duplicate group", "Field staff"))
+        Dim r = b.PostBack(Click(ImageButton(b.Last.Text, "Duplicate group", "Field staff")))
         Assert.Equal(2, Count(AutoprovConsts.dbTables.Groups, String.Format("SchemeGUID='{0}'", sid)))
         Assert.Equal(2, Count(AutoprovConsts.dbTables.Accounts, String.Format("SchemeGUID='{0}'", sid)))
 
-        r = Click(b, ImageButton(r.Text, "Delete group", ">Field staff<"))
+        r = b.PostBack(Click(ImageButton(r.Text, "Delete group", ">Field staff<")))
         Assert.Equal(0, Count(AutoprovConsts.dbTables.Groups, String.Format("GUID='{0}'", gid)))
         Assert.Equal(0, Count(AutoprovConsts.dbTables.Accounts, String.Format("GroupGUID='{0}'", gid)))
         Assert.Equal(0, Count(AutoprovConsts.dbTables.Credentials, String.Format("AccountGUID='{0}'", aid)))
@@ -147,7 +129,7 @@ Public Class AccountsTests
         Assert.Equal("2454a", Scalar(AutoprovConsts.dbTables.Credentials, "AuthUsername", String.Format("AccountGUID='{0}' AND CredentialsIndex=0", laura)))
         Assert.Equal("Laura 2", Scalar(AutoprovConsts.dbTables.Credentials, "DisplayName", String.Format("AccountGUID='{0}' AND CredentialsIndex=1", laura)))
 
-        r = Click(b, ImageButton(r.Text, "Export accounts", "Imported"))
+        r = b.PostBack(Click(ImageButton(r.Text, "Export accounts", "Imported")))
         Assert.Equal("text/plain", r.Header("Content-Type").Split(";"c)(0))
         Assert.Contains("accounts.csv", r.Header("Content-Disposition"))
         Dim lines = ImportedAccounts.Split(ControlChars.Lf)
@@ -207,7 +189,7 @@ Public Class AccountsTests
         Dim sid = NewScheme()
         Dim gid = NewGroup(sid, "Batch")
         Dim ann = NewAccount(sid, gid, "Ann", "200"), bob = NewAccount(sid, gid, "Bob", "300")
-        Dim b = SignedIn("31;32;33;34")
+        Dim b = SignedIn(HelpersObnorelPublic.Enums.AgentType.Admin, "31;32;33;34")
         Assert.Contains("Bob", b.Get("/editor/phone_params/accounts.v2.aspx?sid=" & sid & "&gid=" & gid).Text)
         BatchEdit(b, "ctl00$cph_01$rGrid")
         AssertBatchEdited(sid, gid, ann, bob)
@@ -244,20 +226,20 @@ Public Class AccountsTests
         Dim sid = NewScheme()
         Dim gid = NewGroup(sid, "Legacy"), other = NewGroup(sid, "Other")
         Dim ann = NewAccount(sid, gid, "Ann", "200"), bob = NewAccount(sid, gid, "Bob", "300"), cid = NewAccount(sid, gid, "Cid", "400")
-        Dim b = SignedIn("31;32;33;34;35;36")
+        Dim b = SignedIn(HelpersObnorelPublic.Enums.AgentType.Admin, "31;32;33;34;35;36")
         Assert.Equal(200, b.Get("/editor/phone_params/accounts.aspx?sid=" & sid).Status)
 
-        Click(b, "ctl00$cph_01$btn_ReassignAccount", New Dictionary(Of String, String) From {{"ctl00$cph_01$hid_AccountGUID", ann}, {"ctl00$cph_01$dd_Groups", other}})
+        b.PostBack(Click("ctl00$cph_01$btn_ReassignAccount", New Dictionary(Of String, String) From {{"ctl00$cph_01$hid_AccountGUID", ann}, {"ctl00$cph_01$dd_Groups", other}}))
         Assert.Equal(other, Scalar(AutoprovConsts.dbTables.Accounts, "GroupGUID", String.Format("GUID='{0}'", ann)))
 
         Dim r = Expand(b, "ctl00$cph_01$rGrid", ">Legacy<")
         Assert.Contains(">Bob<", r.Text)
-        r = Click(b, ImageButton(r.Text, "ico16_duplicate.png", ">Bob<"))
+        r = b.PostBack(Click(ImageButton(r.Text, "ico16_duplicate.png", ">Bob<")))
         Assert.Equal(2, Count(AutoprovConsts.dbTables.Accounts, String.Format("GroupGUID='{0}' AND description LIKE 'Bob%'", gid)))
         Assert.Equal(2, Count(AutoprovConsts.dbTables.Credentials, String.Format("Username='300' AND AccountGUID IN (SELECT GUID FROM {0} WHERE GroupGUID='{1}')", TestDb.Table(AutoprovConsts.dbTables.Accounts), gid)))
 
         r = Expand(b, "ctl00$cph_01$rGrid", ">Legacy<")
-        r = Click(b, ImageButton(r.Text, "ico16_delete.png", ">Cid<"))
+        r = b.PostBack(Click(ImageButton(r.Text, "ico16_delete.png", ">Cid<")))
         Assert.Equal(0, Count(AutoprovConsts.dbTables.Accounts, String.Format("GUID='{0}'", cid)))
         Assert.Equal(0, Count(AutoprovConsts.dbTables.Credentials, String.Format("AccountGUID='{0}'", cid)))
 
@@ -267,7 +249,7 @@ Public Class AccountsTests
             Where(Function(m) m.Value.Contains(">Bob")).Select(Function(m) RegularExpressions.Regex.Match(m.Value, "name=""([^""]*SelectCheckBox)""").Groups(1).Value).ToList()
         Assert.Equal(2, selected.Count)
         Dim f = selected.ToDictionary(Function(n) n, Function(n) "on")
-        Click(b, RegularExpressions.Regex.Match(r.Text, "name=""([^""]*btn_deleteAccounts_" & gid & ")""").Groups(1).Value, f)
+        b.PostBack(Click(RegularExpressions.Regex.Match(r.Text, "name=""([^""]*btn_deleteAccounts_" & gid & ")""").Groups(1).Value, f))
         Assert.Equal(0, Count(AutoprovConsts.dbTables.Accounts, String.Format("GroupGUID='{0}'", gid)))
         Assert.Equal(1, Count(AutoprovConsts.dbTables.Accounts, String.Format("GroupGUID='{0}'", other)))
     End Sub
@@ -278,7 +260,7 @@ Public Class AccountsTests
         Dim sid = NewScheme()
         Dim gid = NewGroup(sid, "Replaced")
         Dim old = NewAccount(sid, gid, "Old", "100")
-        Dim b = SignedIn("31;32;33;34")
+        Dim b = SignedIn(HelpersObnorelPublic.Enums.AgentType.Admin, "31;32;33;34")
         b.Get("/editor/phone_params/accounts.aspx?sid=" & sid)
         Dim r = b.PostBackWithFile(New Dictionary(Of String, String) From {
             {"ctl00$cph_01$hid_AccountImportGroupGUID", gid}, {"ctl00$cph_01$cBox_removeExisting", "on"},
@@ -297,21 +279,21 @@ Public Class AccountsTests
         Dim sid = NewScheme()
         Dim gid = NewGroup(sid, "Single")
         Dim ann = NewAccount(sid, gid, "Ann", "200")
-        Dim b = SignedIn("31;32")
+        Dim b = SignedIn(HelpersObnorelPublic.Enums.AgentType.Admin, "31;32")
         Dim r = b.Get("/editor/phone_params/account.aspx?guid=" & ann & "&group=" & gid & "&scheme=" & sid)
         Assert.Contains("value=""Ann""", r.Text)
-        r = Click(b, "ctl00$cph_01$btn_Save", New Dictionary(Of String, String) From {
+        r = b.PostBack(Click("ctl00$cph_01$btn_Save", New Dictionary(Of String, String) From {
             {"ctl00$cph_01$tbox_description", "Ann Lee"}, {"ctl00$cph_01$dd_pcInfoType", CStr(CInt(AutoprovConsts.PcInfoTypes.User))}, {"ctl00$cph_01$tbox_pcInfo", "alee"},
-            {"ctl00$cph_01$dd_pollIndex", CStr(CInt(AutoprovConsts.Polls.HOLD))}, {"ctl00$cph_01$tbox_costUnit", "CU9"}})
+            {"ctl00$cph_01$dd_pollIndex", CStr(CInt(AutoprovConsts.Polls.HOLD))}, {"ctl00$cph_01$tbox_costUnit", "CU9"}}))
         Dim where = String.Format("GUID='{0}'", ann)
         Assert.Equal("Ann Lee", Scalar(AutoprovConsts.dbTables.Accounts, "description", where))
         Assert.Equal("3|alee", Scalar(AutoprovConsts.dbTables.Accounts, "pcInfo", where))
         Assert.Equal(CStr(CInt(AutoprovConsts.Polls.HOLD)), Scalar(AutoprovConsts.dbTables.Accounts, "pollIndex", where))
         Assert.Equal("pw", Scalar(AutoprovConsts.dbTables.Accounts, "intPassword", where))
 
-        r = Click(b, ImageButton(r.Text, "ico16_edit.png", "Account&nbsp;0"))
-        r = Click(b, ImageButton(r.Text, "Update"), New Dictionary(Of String, String) From {
-            {FieldNames(r.Text, "TB_DisplayName")(0), "Ann Lee"}, {FieldNames(r.Text, "TB_Username")(0), "201"}, {FieldNames(r.Text, "TB_Password")(0), ""}})
+        r = b.PostBack(Click(ImageButton(r.Text, "ico16_edit.png", "Account&nbsp;0")))
+        r = b.PostBack(Click(ImageButton(r.Text, "Update"), New Dictionary(Of String, String) From {
+            {FieldNames(r.Text, "TB_DisplayName")(0), "Ann Lee"}, {FieldNames(r.Text, "TB_Username")(0), "201"}, {FieldNames(r.Text, "TB_Password")(0), ""}}))
         where = String.Format("AccountGUID='{0}' AND CredentialsIndex=0", ann)
         Assert.Equal("201", Scalar(AutoprovConsts.dbTables.Credentials, "Username", where))
         Assert.Equal("", Scalar(AutoprovConsts.dbTables.Credentials, "Password", where))
@@ -323,16 +305,16 @@ Public Class AccountsTests
     Public Sub NewAccountIsStoredOnItsFirstSave()
         Dim sid = NewScheme()
         Dim gid = NewGroup(sid, "Fresh")
-        Dim b = SignedIn("31;32")
+        Dim b = SignedIn(HelpersObnorelPublic.Enums.AgentType.Admin, "31;32")
         b.Get("/editor/phone_params/account.aspx?guid=&group=" & gid & "&scheme=" & sid)
-        Dim r = Click(b, "ctl00$cph_01$btn_Save", New Dictionary(Of String, String) From {{"ctl00$cph_01$tbox_description", "Dora"}, {"ctl00$cph_01$tbox_intUsername", "dora"}})
+        Dim r = b.PostBack(Click("ctl00$cph_01$btn_Save", New Dictionary(Of String, String) From {{"ctl00$cph_01$tbox_description", "Dora"}, {"ctl00$cph_01$tbox_intUsername", "dora"}}))
         Dim aid = Scalar(AutoprovConsts.dbTables.Accounts, "GUID", String.Format("GroupGUID='{0}' AND SchemeGUID='{1}' AND description='Dora'", gid, sid))
         Assert.False(String.IsNullOrEmpty(aid))
         Assert.Equal(aid, b.Field("ctl00$cph_01$hid_GUID"))
     End Sub
 
     Private Shared Function ContactsPage(sid As String) As Browser
-        Dim b = SignedIn("25;26")
+        Dim b = SignedIn(HelpersObnorelPublic.Enums.AgentType.Admin, "25;26")
         Assert.Equal(200, b.Get("/editor/phone_params/contacts.aspx?sid=" & sid).Status)
         Return b
     End Function
@@ -346,16 +328,16 @@ Public Class AccountsTests
             Assert.Contains("<td>" & g & "</td>", b.Last.Text)
         Next
         Dim r = b.PostBack(Nothing, LinkTarget(b.Last.Text, "Add new group"))
-        r = Click(b, ImageButton(r.Text, "Insert"), New Dictionary(Of String, String) From {{FieldNames(r.Text, "TB_Designation")(0), "Colleagues"}})
+        r = b.PostBack(Click(ImageButton(r.Text, "Insert"), New Dictionary(Of String, String) From {{FieldNames(r.Text, "TB_Designation")(0), "Colleagues"}}))
         Dim where = String.Format("SchemeGUID='{0}' AND Designation='Colleagues'", sid)
         Assert.Equal(1, Count(AutoprovConsts.dbTables.Contact_groups, where))
         Dim gid = Scalar(AutoprovConsts.dbTables.Contact_groups, "GUID", where)
 
-        r = Click(b, ImageButton(r.Text, "ico16_edit.png", ">Colleagues<"))
-        r = Click(b, ImageButton(r.Text, "Update"), New Dictionary(Of String, String) From {{FieldNames(r.Text, "TB_Designation")(0), "Team"}})
+        r = b.PostBack(Click(ImageButton(r.Text, "ico16_edit.png", ">Colleagues<")))
+        r = b.PostBack(Click(ImageButton(r.Text, "Update"), New Dictionary(Of String, String) From {{FieldNames(r.Text, "TB_Designation")(0), "Team"}}))
         Assert.Equal("Team", Scalar(AutoprovConsts.dbTables.Contact_groups, "Designation", String.Format("GUID='{0}'", gid)))
 
-        r = Click(b, ImageButton(r.Text, "ico16_delete.png", ">Team<"))
+        r = b.PostBack(Click(ImageButton(r.Text, "ico16_delete.png", ">Team<")))
         Assert.Equal(0, Count(AutoprovConsts.dbTables.Contact_groups, String.Format("GUID='{0}'", gid)))
         Assert.Equal(6, Count(AutoprovConsts.dbTables.Contact_groups, String.Format("SchemeGUID='{0}'", sid)))
     End Sub
@@ -368,10 +350,10 @@ Public Class AccountsTests
         Dim business = RegularExpressions.Regex.Match(b.Last.Text, "<option value=""(\w+)"">Business</option>").Groups(1).Value
         Dim r = b.PostBack(Nothing, LinkTarget(b.Last.Text, "Add new contact"))
         Dim form = FieldNames(r.Text, "EditFormControl$tBox_Firstname")(0).Replace("tBox_Firstname", "")
-        Click(b, form & "btn_save", New Dictionary(Of String, String) From {
+        b.PostBack(Click(form & "btn_save", New Dictionary(Of String, String) From {
             {form & "dd_GroupGUID", business}, {form & "tBox_Firstname", "Eva"}, {form & "tBox_Lastname", "Berg"}, {form & "tBox_Company", "ACME"},
             {form & "tBox_Position", ""}, {form & "tBox_Phone1", ""}, {form & "tBox_Phone2", "0301234"}, {form & "rad_SDI", "rad_sdiPhone2"},
-            {form & "tBox_Phone3", ""}, {form & "tBox_Phone4", ""}, {form & "cBox_isPresenceRelevant", "on"}, {form & "tBox_Entity", "eva@acme"}})
+            {form & "tBox_Phone3", ""}, {form & "tBox_Phone4", ""}, {form & "cBox_isPresenceRelevant", "on"}, {form & "tBox_Entity", "eva@acme"}}))
         Dim where = String.Format("SchemeGUID='{0}' AND Lastname='Berg'", sid)
         Assert.Equal(business, Scalar(AutoprovConsts.dbTables.Contacts, "GroupGUID", where))
         Assert.Equal("1", Scalar(AutoprovConsts.dbTables.Contacts, "SDI", where))
@@ -379,7 +361,7 @@ Public Class AccountsTests
         Assert.Equal("eva@acme", Scalar(AutoprovConsts.dbTables.Contacts, "Entity", where))
 
         r = b.Get("/editor/phone_params/contacts.aspx?sid=" & sid)
-        Click(b, ImageButton(r.Text, "ico16_delete.png", ">Berg<"))
+        b.PostBack(Click(ImageButton(r.Text, "ico16_delete.png", ">Berg<")))
         Assert.Equal(0, Count(AutoprovConsts.dbTables.Contacts, where))
     End Sub
 
@@ -398,7 +380,7 @@ Public Class AccountsTests
         NewContact(sid, "{00000000-0000-0000-0001-000000000004}", "Eva", "Berg", "0301234")
         NewContact(sid, "{0A0B0C0D-0000-0000-0000-000000000001}", "Finn", "Holm", "0405678")
         Dim b = ContactsPage(sid)
-        Dim r = Click(b, "ctl00$cph_01$btn_export")
+        Dim r = b.PostBack(Click("ctl00$cph_01$btn_export"))
         Assert.Contains("contacts.xml", r.Header("Content-Disposition"))
         Dim xml = XDocument.Parse(r.Text)
         Dim eva = xml.Descendants("ContactItem").Single(Function(c) c.@LastName = "Berg")
@@ -446,7 +428,7 @@ Public Class AccountsTests
     <Fact>
     Public Sub BrandFileUploadedDownloadedAndDeleted()
         Dim sid = NewScheme()
-        Dim b = SignedIn("81;82")
+        Dim b = SignedIn(HelpersObnorelPublic.Enums.AgentType.Admin, "81;82")
         b.Get("/editor/phone_params/brandFiles.aspx?sid=" & sid)
         Dim bytes = Enumerable.Range(0, 3000).Select(Function(i) CByte(i Mod 251)).ToArray()
         Dim upload = New Dictionary(Of String, String) From {{"ctl00$cph_01$btn_Upload.x", "5"}, {"ctl00$cph_01$btn_Upload.y", "5"}}
@@ -458,12 +440,12 @@ Public Class AccountsTests
         Assert.Contains("exists already", r.Text)
         Assert.Equal(1, Count(AutoprovConsts.dbTables.Files, String.Format("SchemeGUID='{0}'", sid)))
 
-        r = Click(b, ImageButton(r.Text, "ico16_download.png", ">logo.png<"))
+        r = b.PostBack(Click(ImageButton(r.Text, "ico16_download.png", ">logo.png<")))
         Assert.Contains("logo.png", r.Header("Content-Disposition"))
         Assert.Equal(bytes, r.Body)
 
         r = b.Get("/editor/phone_params/brandFiles.aspx?sid=" & sid)
-        Click(b, ImageButton(r.Text, "ico16_delete.png", ">logo.png<"))
+        b.PostBack(Click(ImageButton(r.Text, "ico16_delete.png", ">logo.png<")))
         Assert.Equal(0, Count(AutoprovConsts.dbTables.Files, String.Format("SchemeGUID='{0}'", sid)))
     End Sub
 
@@ -497,11 +479,11 @@ Public Class AccountsTests
         RemoveTemplates()
         Dim template = WriteTemplate("9.1.0", "9001")
         Dim sid = NewScheme()
-        Dim b = SignedIn("81;82")
+        Dim b = SignedIn(HelpersObnorelPublic.Enums.AgentType.Admin, "81;82")
         Dim r = b.Get("/editor/phone_params/setup.aspx?sid=" & sid)
         Assert.Contains("<option value=""9.1.0/9001"">", r.Text)
 
-        r = Click(b, "ctl00$cph_01$btn_directSetupEXE", New Dictionary(Of String, String) From {{"ctl00$cph_01$dd_directSetupTemplates", "9.1.0/9001"}})
+        r = b.PostBack(Click("ctl00$cph_01$btn_directSetupEXE", New Dictionary(Of String, String) From {{"ctl00$cph_01$dd_directSetupTemplates", "9.1.0/9001"}}))
         Assert.Contains("Brand1.zip", r.Header("Content-Disposition"))
         Using zip As New IO.Compression.ZipArchive(New IO.MemoryStream(r.Body))
             Dim entry = zip.Entries.Single()
@@ -519,7 +501,7 @@ Public Class AccountsTests
         End Using
 
         r = b.Get("/editor/phone_params/setup.aspx?sid=" & sid)
-        r = Click(b, "ctl00$cph_01$btn_buildIt")
+        r = b.PostBack(Click("ctl00$cph_01$btn_buildIt"))
         Assert.Contains("EXE software pack generated successfully", r.Text)
         Assert.Contains("MSI packages are built by the vendor", r.Text)
         Assert.True(IO.File.Exists(IO.Path.Combine(Harness.Shared.AppData, "Templates", "Setups", sid, "Brand1.exe")))   ' the software folder of web.config
@@ -531,10 +513,10 @@ Public Class AccountsTests
     Public Sub SetupWithoutATemplateSaysSo()
         RemoveTemplates()
         Dim sid = NewScheme()
-        Dim b = SignedIn("81;82")
+        Dim b = SignedIn(HelpersObnorelPublic.Enums.AgentType.Admin, "81;82")
         Dim r = b.Get("/editor/phone_params/setup.aspx?sid=" & sid)
         Assert.DoesNotContain("<option", RegularExpressions.Regex.Match(r.Text, "dd_directSetupTemplates"".*?</select>", RegularExpressions.RegexOptions.Singleline).Value)
-        r = Click(b, "ctl00$cph_01$btn_buildIt")
+        r = b.PostBack(Click("ctl00$cph_01$btn_buildIt"))
         Assert.Contains("No setup template of brand \u0027Brand1\u0027", r.Text)
         Assert.False(IO.Directory.Exists(IO.Path.Combine(Harness.Shared.AppData, "Templates", "Setups", sid)))
     End Sub
@@ -542,7 +524,7 @@ Public Class AccountsTests
     ' J43: the shipped templates are listed; a new message template saved and read back; one without XML refused
     <Fact>
     Public Sub MessageTemplateSavedAndReadBack()
-        Dim b = SignedIn("51;52")
+        Dim b = SignedIn(HelpersObnorelPublic.Enums.AgentType.Admin, "51;52")
         Dim r = b.Get("/editor/phone_params/messages.aspx")
         Assert.Contains("<b>Welcome</b>Your phone has been set up.", r.Text)
         Dim lcid = (2000 + New Random().Next(7000)).ToString()
@@ -551,14 +533,14 @@ Public Class AccountsTests
         Dim f As New Dictionary(Of String, String) From {
             {FieldNames(r.Text, "CB_boolActive")(0), "on"}, {FieldNames(r.Text, "DDL_messageType")(0), "3"}, {FieldNames(r.Text, "TB_LCID")(0), lcid},
             {FieldNames(r.Text, "TB_messageXML")(0), ""}}
-        r = Click(b, ImageButton(r.Text, "Insert"), f)
+        r = b.PostBack(Click(ImageButton(r.Text, "Insert"), f))
         Assert.Contains("Please check your input", r.Text)
         Assert.Equal(0, Count(AutoprovConsts.dbTables.Messages, "LCID='" & lcid & "'"))
 
         ' an empty LCID is accepted
         f(FieldNames(r.Text, "TB_LCID")(0)) = ""
         f(FieldNames(r.Text, "TB_messageXML")(0)) = "<Message><MsgTitle Value=""Achtung " & lcid & """ /><MsgBody Value=""Bitte Admin anrufen."" /></Message>"
-        r = Click(b, ImageButton(r.Text, "Insert"), f)
+        r = b.PostBack(Click(ImageButton(r.Text, "Insert"), f))
         Assert.Equal("3", Scalar(AutoprovConsts.dbTables.Messages, "messageType", "LCID='' AND messageXML LIKE '%Achtung " & lcid & "%'"))
         r = b.Get("/editor/phone_params/messages.aspx")
         Assert.Contains("<b>Achtung " & lcid & "</b>Bitte Admin anrufen.", r.Text)
@@ -572,14 +554,14 @@ Public Class AccountsTests
         Assert.Contains("error.aspx?is_popup_window=true", anonymous.Get("/editor/phone_params/groups.v2.aspx?sid=" & sid).Location)
         Assert.Contains("error.aspx", anonymous.Get("/editor/phone_params/contacts.aspx?sid=" & sid).Location)
 
-        Dim b = SignedIn("21;22")
+        Dim b = SignedIn(HelpersObnorelPublic.Enums.AgentType.Admin, "21;22")
         For Each page In {"groups.v2.aspx?sid=", "accounts.aspx?sid=", "contacts.aspx?sid=", "brandFiles.aspx?sid=", "setup.aspx?sid="}
             Dim r = b.Get("/editor/phone_params/" & page & sid)
             Assert.Contains("You are not allowed to see this page!", r.Text)
         Next
 
         ' brand files: shown with 81, but neither uploaded nor deleted without 82
-        b = SignedIn("81")
+        b = SignedIn(HelpersObnorelPublic.Enums.AgentType.Admin, "81")
         Dim html = b.Get("/editor/phone_params/brandFiles.aspx?sid=" & sid).Text
         Assert.DoesNotContain("upl_file", html)
         b.PostBackWithFile(New Dictionary(Of String, String) From {{"ctl00$cph_01$btn_Upload.x", "5"}, {"ctl00$cph_01$btn_Upload.y", "5"}},
@@ -593,9 +575,9 @@ Public Class AccountsTests
         Dim sid = NewScheme()
         Dim gid = NewGroup(sid, "Toggle")
         Dim b = GroupsPage(sid)
-        Dim r = Click(b, ImageButton(b.Last.Text, "Deactivate group", "Toggle"))
+        Dim r = b.PostBack(Click(ImageButton(b.Last.Text, "Deactivate group", "Toggle")))
         Assert.Equal("0", Scalar(AutoprovConsts.dbTables.Groups, "active", String.Format("GUID='{0}'", gid)))
-        Click(b, ImageButton(r.Text, "Activate group", "Toggle"))
+        b.PostBack(Click(ImageButton(r.Text, "Activate group", "Toggle")))
         Assert.Equal("1", Scalar(AutoprovConsts.dbTables.Groups, "active", String.Format("GUID='{0}'", gid)))
     End Sub
 

@@ -48,14 +48,11 @@ Public Class LicensingTests
         TestDb.Ready()
     End Sub
 
-    ''' <summary>A browser signed in as an agent of the given type, on a licensing licence (the vendor's when asked).</summary>
-    Private Shared Function SignedIn(vendor As Boolean, agentType As Enums.AgentType, Optional rights As String = "") As Browser
+    ''' <summary>Places a licensing licence (the vendor's when asked) and the test database.</summary>
+    Private Shared Sub Licensed(vendor As Boolean)
         Harness.Invoke(GetType(Site), "PlaceLicence", HelpersAutoprov.XLicense.Enums.ServerType.Web2, True, vendor, "")
         Harness.Invoke(GetType(Site), "UseTestDatabase")
-        Dim b = Harness.Browser()
-        b.Invoke(GetType(Site), "SignIn", LicensingData.NewGuid(), agentType, rights, "")
-        Return b
-    End Function
+    End Sub
 
     ''' <summary>A customer with one New request of 3 licences on 11 June 2020 and a unit price of 1.5 from 01/2020.</summary>
     Private Shared Sub BillingData(ByRef customerGUID As String, ByRef schemeGUID As String)
@@ -109,11 +106,6 @@ Public Class LicensingTests
         Return Regex.Matches(html, "<input type=""image"" name=""([^""]+)""").Cast(Of Match).Select(Function(m) m.Groups(1).Value).ToList
     End Function
 
-    Private Shared Function Click(b As Browser, imageButton As String, Optional fields As Dictionary(Of String, String) = Nothing) As HostResponse
-        Dim all As New Dictionary(Of String, String)(If(fields, New Dictionary(Of String, String))) From {{imageButton & ".x", "1"}, {imageButton & ".y", "1"}}
-        Return b.PostBack(all)
-    End Function
-
     ''' <summary>Follows a __doPostBack link of the last page (found by a piece of its postback argument or its class).</summary>
     Private Shared Function PostBackLink(b As Browser, part As String) As HostResponse
         Dim m = Regex.Matches(b.Last.Text, "__doPostBack\((?:&#39;|')([^&']+)(?:&#39;|'),(?:&#39;|')([^&']*)(?:&#39;|')\)[^>]*>").Cast(Of Match).FirstOrDefault(Function(x) x.Value.Contains(part))
@@ -125,17 +117,10 @@ Public Class LicensingTests
 
     Private Shared Function SetKeyFilter(b As Browser, Optional scheme As String = "", Optional customerNumber As String = "", Optional licenseKey As String = "",
                                          Optional trials As String = "0", Optional deleted As String = "0") As HostResponse
-        Return Click(b, Filter & "btn_FilterSet", New Dictionary(Of String, String) From {
+        Return b.PostBack(Click(Filter & "btn_FilterSet", New Dictionary(Of String, String) From {
             {Filter & "dd_FilterSchemes", scheme}, {Filter & "tBox_FilterCustomerNumber", customerNumber}, {Filter & "tBox_FilterInvoiceNumber", ""},
             {Filter & "tBox_FilterLicenseKey", licenseKey}, {Filter & "tBox_FilterPhoneID", ""},
-            {Filter & "dd_FilterTrialKeys", trials}, {Filter & "dd_FilterDeleted", deleted}})
-    End Function
-
-    ''' <summary>The full name of the last page's form field whose name ends with $suffix.</summary>
-    Private Shared Function FieldName(b As Browser, suffix As String) As String
-        Dim m = Regex.Match(b.Last.Text, "name=""([^""]*\$" & Regex.Escape(suffix) & ")""")
-        Assert.True(m.Success, "no field " & suffix)
-        Return m.Groups(1).Value
+            {Filter & "dd_FilterTrialKeys", trials}, {Filter & "dd_FilterDeleted", deleted}}))
     End Function
 
     ''' <summary>Follows the __doPostBack link of the last page that shows the text.</summary>
@@ -160,7 +145,8 @@ Public Class LicensingTests
 
     <Fact>
     Public Sub LicenceStatsGiveEachSchemesCountersPerDayOverTheRange()
-        Dim b = SignedIn(False, Enums.AgentType.Admin)
+        Licensed(False)
+        Dim b = SignedIn(Enums.AgentType.Admin)
         Dim s1 = LicensingData.Scheme("Stats A"), s2 = LicensingData.Scheme("Stats B")
         LicensingData.Save(dbTables.LicenseKeys, LicensingData.NewGuid(), "SchemeGUID", s1, "LicenseCounter", 2, "LicenseDate", New Date(2021, 3, 2, 9, 0, 0))
         LicensingData.Save(dbTables.LicenseKeys, LicensingData.NewGuid(), "SchemeGUID", s1, "LicenseCounter", 3, "LicenseDate", New Date(2021, 3, 2, 15, 0, 0))
@@ -190,7 +176,8 @@ Public Class LicensingTests
     Public Sub MonthIsCalculatedListedDownloadedAsPdfAndRemoved()
         Dim customerGUID As String = Nothing, schemeGUID As String = Nothing
         BillingData(customerGUID, schemeGUID)
-        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+        Licensed(True)
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin)
 
         ' J58: the month is calculated and its hard copy stored; asked again, the same hard copy is given.
         Dim guid As String = CalculateJune2020(b, customerGUID, schemeGUID).Text
@@ -228,7 +215,8 @@ Public Class LicensingTests
         Dim customerGUID As String = Nothing, schemeGUID As String = Nothing
         BillingData(customerGUID, schemeGUID)
         ' A super-admin, but the licence is not the vendor's.
-        Dim b = SignedIn(False, Enums.AgentType.SuperAdmin)
+        Licensed(False)
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin)
         Assert.Equal("", CalculateJune2020(b, customerGUID, schemeGUID).Text)
         Assert.Equal(0, LicensingData.Count(dbTables.RequestCalculationHardcopy, "CustomerGUID", customerGUID))
         Assert.Equal("", b.Get(String.Format("/handlers/licensing/licenseCalcHardCopies.ashx?cid={0}&sid={1}", customerGUID, schemeGUID)).Text)
@@ -274,7 +262,8 @@ Public Class LicensingTests
         Next
         Dim trial = KeyRow(scheme, customer, trial:=1), deleted = KeyRow(scheme, customer, deleted:=1)
         Dim other = KeyRow(LicensingData.Scheme("Other"), customer)
-        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+        Licensed(True)
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin)
         Assert.Equal(200, b.Get("/editor/licensing/licenseKeys.aspx").Status)
 
         ' J48: the scheme's keys without trials and deleted ones, newest first, 20 a page.
@@ -302,15 +291,16 @@ Public Class LicensingTests
         Dim customer As String = "CN" & Common.NewGUID(6)
         Dim key = KeyRow(LicensingData.Scheme("Toggle"), customer, guid:=guid)
         Assert.True(SQL2.SaveRow(TestDb.Table(dbTables.LicenseKeys), New List(Of SQL2.FieldValue) From {New SQL2.FieldValue("ValidUntil", New Date(2027, 1, 31))}, "GUID", guid))
-        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+        Licensed(True)
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin)
         b.Get("/editor/licensing/licenseKeys.aspx")
         Dim r = SetKeyFilter(b, customerNumber:=customer)
 
         ' The first button of the key's row toggles IsActive, the second Billing.
-        Click(b, ImageButtons(RowWith(r.Text, Formatted(key)))(0))
+        b.PostBack(Click(ImageButtons(RowWith(r.Text, Formatted(key)))(0)))
         Dim row = SQL2.SELECT_ROW_FROM_TABLE(TestDb.Table(dbTables.LicenseKeys), guid, "GUID")
         Assert.Equal(0, CInt(row("IsActive")))
-        Click(b, ImageButtons(RowWith(b.Last.Text, Formatted(key)))(1))
+        b.PostBack(Click(ImageButtons(RowWith(b.Last.Text, Formatted(key)))(1)))
         row = SQL2.SELECT_ROW_FROM_TABLE(TestDb.Table(dbTables.LicenseKeys), guid, "GUID")
         Assert.Equal(1, CInt(row("Billing")))
         Assert.Equal(0, CInt(row("IsActive")))
@@ -329,7 +319,8 @@ Public Class LicensingTests
         Dim phoneId As String = "PHONE-" & Common.NewGUID(8)
         Dim phoneGUID = LicensingData.Save(dbTables.LicensePhoneIDs, LicensingData.NewGuid(), "LicenseKey", key, "PhoneID", phoneId, "MD5", "md5", "PhoneStatus", 1)
         LicensingData.Save(dbTables.keysLicenseCodesLogs, LicensingData.NewGuid(), "LicenseKey", key, "PhoneID", phoneId, "PhoneStatus", 1, "Reason", 1)
-        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+        Licensed(True)
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin)
         b.Get("/editor/licensing/licenseKeys.aspx")
         SetKeyFilter(b, customerNumber:=customer)
         PostBackLink(b, "ExpandCollapse||0")
@@ -337,10 +328,10 @@ Public Class LicensingTests
         Assert.Contains("PhoneRequest", Shown(r))     ' the reason of the phone's log
 
         ' The phone row's buttons: register/unregister, then delete.
-        Click(b, ImageButtons(RowWith(r.Text, phoneId.Replace("-", "&#45;")))(0))
+        b.PostBack(Click(ImageButtons(RowWith(r.Text, phoneId.Replace("-", "&#45;")))(0)))
         Assert.Equal(0, CInt(SQL2.SELECT_ROW_FROM_TABLE(TestDb.Table(dbTables.LicensePhoneIDs), phoneGUID, "GUID")("PhoneStatus")))
         r = If(b.Last.Text.Contains(phoneId.Replace("-", "&#45;")), b.Last, PostBackLink(b, "ExpandCollapse||0"))
-        Click(b, ImageButtons(RowWith(r.Text, phoneId.Replace("-", "&#45;")))(1))
+        b.PostBack(Click(ImageButtons(RowWith(r.Text, phoneId.Replace("-", "&#45;")))(1)))
         Assert.Equal(0, LicensingData.Count(dbTables.LicensePhoneIDs, "GUID", phoneGUID))
         Dim sync = SQL2.SELECT_ROW_FROM_TABLE(TestDb.Table(dbTables.syncPhoneIdsDeletes), phoneGUID, "GUID")
         Assert.Equal(key, CStr(sync("LicenseKey")))
@@ -351,18 +342,19 @@ Public Class LicensingTests
     Public Sub NewKeyIsGeneratedAndSavedWithDateCounterAndParams()
         Dim guid As String = Nothing
         Dim key = KeyRow(LicensingData.Scheme("Edit"), "CN-EDIT", guid:=guid)
-        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+        Licensed(True)
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin)
         Dim r = b.Get("/editor/licensing/licenseKey.aspx?guid=" & guid)
         Assert.Contains(Formatted(key), r.Text)
         Assert.Contains("CN-EDIT", r.Text)
 
         ' J49: a new key is made, then saved with a date, a counter and params.
         Dim p As String = "ctl00$cph_01$"
-        r = Click(b, p & "btn_generateCode")
+        r = b.PostBack(Click(p & "btn_generateCode"))
         Dim newKey = Regex.Match(Shown(r), "[0-9A-F]{5}-[0-9A-F]{5}-[0-9A-F]{5}-[0-9A-F]{5}").Value
         Assert.NotEqual("", newKey)
         Assert.NotEqual(Formatted(key), newKey)
-        Click(b, p & "btn_save", New Dictionary(Of String, String) From {{p & "tbox_licenseDate", "01.02.2023"}, {p & "tbox_licenseCounter", "3"}, {p & "tbox_params", "seats=3"}})
+        b.PostBack(Click(p & "btn_save", New Dictionary(Of String, String) From {{p & "tbox_licenseDate", "01.02.2023"}, {p & "tbox_licenseCounter", "3"}, {p & "tbox_params", "seats=3"}}))
         Dim row = SQL2.SELECT_ROW_FROM_TABLE(TestDb.Table(dbTables.LicenseKeys), guid, "GUID")
         Assert.Equal(newKey.Replace("-", ""), CStr(row("LicenseKey")))
         Assert.Equal(3, CInt(row("LicenseCounter")))
@@ -371,7 +363,7 @@ Public Class LicensingTests
         Assert.Equal("seats=3", AutoprovLibs.v2.Queries2.Licensing.GetLicenseKeyParams(guid))
 
         ' Saved with no params, the key's params are removed.
-        Click(b, p & "btn_save", New Dictionary(Of String, String) From {{p & "tbox_licenseDate", "01.02.2023"}, {p & "tbox_licenseCounter", "3"}, {p & "tbox_params", ""}})
+        b.PostBack(Click(p & "btn_save", New Dictionary(Of String, String) From {{p & "tbox_licenseDate", "01.02.2023"}, {p & "tbox_licenseCounter", "3"}, {p & "tbox_params", ""}}))
         Assert.Equal(0, LicensingData.Count(dbTables.keysLicenseCodesParams, "LicenseCodeGUID", guid))
     End Sub
 
@@ -379,7 +371,8 @@ Public Class LicensingTests
     Public Sub KeyEditIsEmptyForAnAgentWhoIsNotTheVendorsSuperAdmin()
         Dim guid As String = Nothing
         Dim key = KeyRow(LicensingData.Scheme("Edit"), "CN-NOT", guid:=guid)
-        Dim b = SignedIn(False, Enums.AgentType.SuperAdmin)
+        Licensed(False)
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin)
         Dim r = b.Get("/editor/licensing/licenseKey.aspx?guid=" & guid)
         Assert.DoesNotContain(Formatted(key), r.Text)
         Assert.DoesNotContain("btn_save", r.Text)
@@ -391,7 +384,8 @@ Public Class LicensingTests
         Dim key = NewKey()
         LicensingData.Save(dbTables.keysLicenseErrorLogs, LicensingData.NewGuid(), "LicenseKey", key, "SchemeGUID", scheme, "ErrorString", "seat limit reached", "CreatedDate", Now)
         LicensingData.Save(dbTables.keysLicenseErrorLogs, LicensingData.NewGuid(), "LicenseKey", NewKey(), "SchemeGUID", scheme, "ErrorString", "another key", "CreatedDate", Now)
-        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+        Licensed(True)
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin)
 
         ' J50: the logs of the key asked for.
         Dim r = Shown(b.Get("/editor/licensing/licenseErrorLogs.aspx?key=" & key))
@@ -405,14 +399,15 @@ Public Class LicensingTests
         Dim scheme = LicensingData.Scheme("API " & Common.NewGUID(4))
         Dim description As String = "Office " & Common.NewGUID(6)
         Dim table As String = TestDb.Table(dbTables.ninja_keys_license_API_IP_restrictions)
-        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+        Licensed(True)
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin)
         Dim r = b.Get("/editor/licensing/API_IP_Restrictions.aspx")
 
         ' J54: added through the edit form (its lists as the form's script leaves them).
-        Click(b, Regex.Match(r.Text, "name=""([^""]+)""[^>]*class=""rgAdd""").Groups(1).Value)
+        b.PostBack(Click(Regex.Match(r.Text, "name=""([^""]+)""[^>]*class=""rgAdd""").Groups(1).Value))
         b.PostBack(New Dictionary(Of String, String) From {
-            {FieldName(b, "tbox_Description"), description}, {FieldName(b, "hid_ipAddresses"), ";10.0.0.1;10.0.0.2"},
-            {FieldName(b, "hid_schemes"), ";" & scheme}, {FieldName(b, "btn_save"), "Save"}})
+            {FieldName(b.Last.Text, "tbox_Description"), description}, {FieldName(b.Last.Text, "hid_ipAddresses"), ";10.0.0.1;10.0.0.2"},
+            {FieldName(b.Last.Text, "hid_schemes"), ";" & scheme}, {FieldName(b.Last.Text, "btn_save"), "Save"}})
         Dim row = SQL2.SELECT_ROW_FROM_TABLE(table, description, "Description")
         Assert.Equal("10.0.0.1;10.0.0.2", CStr(row("IPAddresses")))
         Assert.Equal(scheme, CStr(row("SchemeGUIDs")))
@@ -420,17 +415,17 @@ Public Class LicensingTests
         Assert.Contains("API ", RowWith(r.Text, description))     ' the scheme by its description
 
         ' Edited: the form shows the stored values; one address removed.
-        Click(b, ImageButtons(RowWith(r.Text, description))(0))
-        Assert.Equal(description, b.Field(FieldName(b, "tbox_Description")))
+        b.PostBack(Click(ImageButtons(RowWith(r.Text, description))(0)))
+        Assert.Equal(description, b.Field(FieldName(b.Last.Text, "tbox_Description")))
         b.PostBack(New Dictionary(Of String, String) From {
-            {FieldName(b, "tbox_Description"), description & " B"}, {FieldName(b, "hid_ipAddresses"), "10.0.0.2"}, {FieldName(b, "btn_save"), "Save"}})
+            {FieldName(b.Last.Text, "tbox_Description"), description & " B"}, {FieldName(b.Last.Text, "hid_ipAddresses"), "10.0.0.2"}, {FieldName(b.Last.Text, "btn_save"), "Save"}})
         row = SQL2.SELECT_ROW_FROM_TABLE(table, CStr(row("GUID")), "GUID")
         Assert.Equal(description & " B", CStr(row("Description")))
         Assert.Equal("10.0.0.2", CStr(row("IPAddresses")))
 
         ' Deleted by the row's last button.
         r = b.Get("/editor/licensing/API_IP_Restrictions.aspx")
-        Click(b, ImageButtons(RowWith(r.Text, description & " B")).Last)
+        b.PostBack(Click(ImageButtons(RowWith(r.Text, description & " B")).Last))
         Assert.Equal(0, LicensingData.Count(dbTables.ninja_keys_license_API_IP_restrictions, "GUID", CStr(row("GUID"))))
     End Sub
 
@@ -439,30 +434,31 @@ Public Class LicensingTests
         Dim customerGUID As String = Nothing, schemeGUID As String = Nothing
         BillingData(customerGUID, schemeGUID)
         LicensingData.WriteExternSchemes(customerGUID, schemeGUID, "Article " & schemeGUID.Substring(0, 6))
-        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+        Licensed(True)
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin)
         Dim r = b.Get("/editor/licensing/licensePricing.aspx")
 
         ' J55: the customer's scheme as the billing definitions name it; picked, its prices are shown.
         Assert.Contains("Article " & schemeGUID.Substring(0, 6), RowWith(r.Text, String.Format("schemeGUID=""{0}""", schemeGUID)))
-        b.PostBack(New Dictionary(Of String, String) From {{FieldName(b, "hid_customerGUID"), customerGUID}, {FieldName(b, "hid_schemeGUID"), schemeGUID}, {FieldName(b, "btn_dummy"), "x"}})
+        b.PostBack(New Dictionary(Of String, String) From {{FieldName(b.Last.Text, "hid_customerGUID"), customerGUID}, {FieldName(b.Last.Text, "hid_schemeGUID"), schemeGUID}, {FieldName(b.Last.Text, "btn_dummy"), "x"}})
         Assert.Contains("1.500", RowWith(b.Last.Text, "01/2020"))
 
         ' Added: the month picked (kept as its first day) and the unit price.
         r = PostBackLinkText(b, "Add new record")
         Dim insertRow = RowWith(r.Text, "TB_UnitPrice")
-        Click(b, ImageButtons(insertRow)(0), New Dictionary(Of String, String) From {{FieldName(b, "CalculationStart"), "2024-03-15"}, {FieldName(b, "TB_UnitPrice"), "0,75"}})
+        b.PostBack(Click(ImageButtons(insertRow)(0), New Dictionary(Of String, String) From {{FieldName(b.Last.Text, "CalculationStart"), "2024-03-15"}, {FieldName(b.Last.Text, "TB_UnitPrice"), "0,75"}}))
         Dim price = AutoprovLibs.v2.Queries2.Licensing.GetLicensePricing(schemeGUID).Single(Function(x) x.CalculationStart.Year = 2024)
         Assert.Equal(New Date(2024, 3, 1), price.CalculationStart)
         Assert.Equal(0.75, price.UnitPrice, 3)
         Assert.Equal(customerGUID, price.CustomerGUID)
 
         ' Edited in place, then deleted.
-        Click(b, ImageButtons(RowWith(b.Last.Text, "03/2024"))(0))
-        Click(b, ImageButtons(RowWith(b.Last.Text, "TB_UnitPrice"))(0), New Dictionary(Of String, String) From {{FieldName(b, "CalculationStart"), "2024-04-01"}, {FieldName(b, "TB_UnitPrice"), "0.8"}})
+        b.PostBack(Click(ImageButtons(RowWith(b.Last.Text, "03/2024"))(0)))
+        b.PostBack(Click(ImageButtons(RowWith(b.Last.Text, "TB_UnitPrice"))(0), New Dictionary(Of String, String) From {{FieldName(b.Last.Text, "CalculationStart"), "2024-04-01"}, {FieldName(b.Last.Text, "TB_UnitPrice"), "0.8"}}))
         price = AutoprovLibs.v2.Queries2.Licensing.GetLicensePricing(schemeGUID).Single(Function(x) x.GUID = price.GUID)
         Assert.Equal(New Date(2024, 4, 1), price.CalculationStart)
         Assert.Equal(0.8, price.UnitPrice, 3)
-        Click(b, ImageButtons(RowWith(b.Last.Text, "04/2024")).Last)
+        b.PostBack(Click(ImageButtons(RowWith(b.Last.Text, "04/2024")).Last))
         Assert.Equal(0, LicensingData.Count(dbTables.LicensePrice, "GUID", price.GUID))
     End Sub
 
@@ -479,15 +475,16 @@ Public Class LicensingTests
         ' Priced from last month on only.
         LicensingData.Save(dbTables.Pricing, LicensingData.NewGuid(), "CustomerGUID", customerGUID, "SchemeGUID", schemeGUID, "CalculationStart", lastMonth, "UnitPrice", 2.0)
         LicensingData.WriteExternSchemes(customerGUID, schemeGUID, "Article T")
-        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+        Licensed(True)
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin)
 
         ' J56: the menu's page leads to the monthly billing; the customer picked offers its scheme.
         Assert.Equal("/editor/licensing/licenseCalculationTER.aspx", b.Get("/editor/licensing/licenseCalculation.aspx").Location)
         Dim r = b.Get("/editor/licensing/licenseCalculationTER.aspx")
-        Dim customers As String = FieldName(b, "cmb_customers"), schemes As String = FieldName(b, "cmb_schemes")
+        Dim customers As String = FieldName(b.Last.Text, "cmb_customers"), schemes As String = FieldName(b.Last.Text, "cmb_schemes")
         r = b.PostBack(New Dictionary(Of String, String) From {{customers, customerGUID}})
         Assert.Contains("Article T", r.Text)
-        r = b.PostBack(New Dictionary(Of String, String) From {{schemes, schemeGUID}, {FieldName(b, "btn_get"), "Abrechnung"}})
+        r = b.PostBack(New Dictionary(Of String, String) From {{schemes, schemeGUID}, {FieldName(b.Last.Text, "btn_get"), "Abrechnung"}})
 
         ' The month without a price is reported; last month is billed and gets its hard copy.
         Assert.Contains(String.Format("{0:00}/{1}. No pricing found", lastMonth.AddMonths(-1).Month, lastMonth.AddMonths(-1).Year), Shown(r))
@@ -509,7 +506,7 @@ Public Class LicensingTests
         ' Asked again, the month keeps its hard copy.
         b.Get("/editor/licensing/licenseCalculationTER.aspx")
         b.PostBack(New Dictionary(Of String, String) From {{customers, customerGUID}})
-        r = b.PostBack(New Dictionary(Of String, String) From {{schemes, schemeGUID}, {FieldName(b, "btn_get"), "Abrechnung"}})
+        r = b.PostBack(New Dictionary(Of String, String) From {{schemes, schemeGUID}, {FieldName(b.Last.Text, "btn_get"), "Abrechnung"}})
         Assert.Contains("?pdf=" & link.Groups(2).Value, r.Text)
         Assert.Equal(1, LicensingData.Count(dbTables.RequestCalculationHardcopy, "CustomerGUID", customerGUID))
     End Sub
@@ -519,7 +516,8 @@ Public Class LicensingTests
         Dim brand = LicensingData.Scheme("Brand stats " & Common.NewGUID(4), isBrand:=1)
         Dim noKeys = LicensingData.Scheme("Brand without keys " & Common.NewGUID(4), isBrand:=1)
         KeyRow(brand, "CN-STATS")
-        Dim b = SignedIn(True, Enums.AgentType.SuperAdmin)
+        Licensed(True)
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin)
 
         ' J51: the chart page; its schemes to pick, its data from the stats handler.
         Dim r = b.Get("/editor/licensing/licenseStats.aspx")
@@ -535,7 +533,8 @@ Public Class LicensingTests
         Dim key = NewKey()
         LicensingData.Save(dbTables.logs_poll_force_demo, LicensingData.NewGuid(), "LicenseKey", key, "PhoneId", "DEMO-PHONE", "Counter", 7,
                            "Reason", AutoprovLibs.v2.Enums.ForceDemoReason.KeyExpired, "SchemeGUID", scheme, "ParentTagStr", "tag")
-        Dim b = SignedIn(False, Enums.AgentType.Admin)
+        Licensed(False)
+        Dim b = SignedIn(Enums.AgentType.Admin)
 
         ' J53: a page of the logs with the counter, the reason's name and the scheme.
         Dim row = RowWith(b.Get("/editor/licensing/logsPoll.aspx").Text, key)
@@ -547,11 +546,12 @@ Public Class LicensingTests
     <Fact>
     Public Sub BrowserDrivenBillingPageOpensForTheRightsItNeeds()
         ' J57: the work-in-progress page opens with the calculation rights, and is refused without them.
-        Dim b = SignedIn(False, Enums.AgentType.Admin, "131;132")
+        Licensed(False)
+        Dim b = SignedIn(Enums.AgentType.Admin, "131;132")
         Dim r = b.Get("/editor/licensing/licenseCalculationBIS.aspx")
         Assert.Equal(200, r.Status)
         Assert.DoesNotContain("You are not allowed to see this page!", r.Text)
-        Assert.Contains("You are not allowed to see this page!", SignedIn(False, Enums.AgentType.Admin, "121").Get("/editor/licensing/licenseCalculationBIS.aspx").Text)
+        Assert.Contains("You are not allowed to see this page!", SignedIn(Enums.AgentType.Admin, "121").Get("/editor/licensing/licenseCalculationBIS.aspx").Text)
     End Sub
 
     <Theory>
@@ -562,14 +562,13 @@ Public Class LicensingTests
     <InlineData("/editor/licensing/licenseErrorLogs.aspx?key=x", "121")>
     Public Sub LicensingPagesNeedTheirRightAndLicensingInTheLicence(page As String, right As String)
         Dim refused As String = "You are not allowed to see this page!"
-        Assert.DoesNotContain(refused, SignedIn(False, Enums.AgentType.Admin, right).Get(page).Text)
-        Assert.Contains(refused, SignedIn(False, Enums.AgentType.Admin, "21;22").Get(page).Text)
+        Licensed(False)
+        Assert.DoesNotContain(refused, SignedIn(Enums.AgentType.Admin, right).Get(page).Text)
+        Assert.Contains(refused, SignedIn(Enums.AgentType.Admin, "21;22").Get(page).Text)
         If page.Contains("ErrorLogs") Then Return     ' the error logs check the right alone
         ' With licensing off in the licence the right does not open the page.
         Harness.Invoke(GetType(Site), "PlaceLicence", HelpersAutoprov.XLicense.Enums.ServerType.Web2, False, False, "")
-        Dim b = Harness.Browser()
-        b.Invoke(GetType(Site), "SignIn", LicensingData.NewGuid(), Enums.AgentType.Admin, right, "")
-        Assert.Contains(refused, b.Get(page).Text)
+        Assert.Contains(refused, SignedIn(Enums.AgentType.Admin, right).Get(page).Text)
     End Sub
 
 End Class

@@ -8,20 +8,12 @@ Public Class LogsTests
 
     Public Sub New()
         TestDb.Ready()
+        Harness.Invoke(GetType(Site), "PlaceLicence", HelpersAutoprov.XLicense.Enums.ServerType.Web2, False, False, "")
+        Harness.Invoke(GetType(Site), "UseTestDatabase")
     End Sub
 
     Private Shared Function NewGuid() As String
         Return Common.NewGUID(32)
-    End Function
-
-    ''' <summary>A browser on the site with a test-built licence and the test database, signed in as an agent
-    ''' of the given type holding the given rights.</summary>
-    Private Shared Function SignedIn(agentType As Enums.AgentType, rights As String, schemes As String) As Browser
-        Harness.Invoke(GetType(Site), "PlaceLicence", HelpersAutoprov.XLicense.Enums.ServerType.Web2, False, False, "")
-        Harness.Invoke(GetType(Site), "UseTestDatabase")
-        Dim b = Harness.Browser()
-        b.Invoke(GetType(Site), "SignIn", NewGuid(), agentType, rights, schemes)
-        Return b
     End Function
 
     ''' <summary>A poll of the licence for the scheme, minutesAgo by the database's clock.</summary>

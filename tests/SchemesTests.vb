@@ -1,6 +1,4 @@
-Imports System.IO
 Imports System.Net
-Imports System.Net.Sockets
 Imports System.Text.RegularExpressions
 Imports System.Web
 Imports HelpersObnorelPublic
@@ -23,36 +21,6 @@ Public Class SchemesSite
     End Sub
 End Class
 
-''' <summary>The autoprovisioning service stand-in (stubs/AutoprovService) on a free 127.0.0.1 port, on the test database.</summary>
-Public Class ServiceStandIn
-    Implements IDisposable
-
-    Public ReadOnly Url As String
-    Private ReadOnly _process As Process
-
-    Public Sub New()
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        Dim port As Integer = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-        Dim testDir = Path.GetDirectoryName(New Uri(GetType(Harness).Assembly.CodeBase).LocalPath)
-        Dim rel = testDir.Substring(Path.Combine(Harness.Shared.Root, "tests").Length).TrimStart(Path.DirectorySeparatorChar)
-        Dim exe = Path.Combine(Harness.Shared.Root, "stubs", "AutoprovService", rel, "AutoprovService.exe")
-        _process = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" {2}", exe, Site.TestConnectionString(), port)) With {
-            .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
-        Dim up = Stopwatch.StartNew()
-        Do Until _process.StandardOutput.ReadLine() Like "*listening*" OrElse up.Elapsed.TotalSeconds > 30
-        Loop
-        Url = String.Format("http://127.0.0.1:{0}/", port)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If Not _process.HasExited Then _process.Kill()
-        _process.WaitForExit()
-        _process.Dispose()
-    End Sub
-End Class
-
 ''' <summary>Schemes, params and phone commands (issue 5, J13–J29), through the real pages with a test-built licence.</summary>
 Public Class SchemesTests
     Implements IClassFixture(Of ServiceStandIn)
@@ -70,12 +38,6 @@ Public Class SchemesTests
         Dim guid As String = Common.NewGUID(32)
         Assert.True(AutoprovLibs.v2.Queries2.Schemes.Save(New AutoprovLibs.v2.Structures.DB.Scheme With {.GUID = guid, .Description = description, .active = 1, .phoneId = Common.NewGUID(32), .brandId = 1, .pollTimer = 60}))
         Return guid
-    End Function
-
-    Private Shared Function SignedIn(agentType As Enums.AgentType, rights As String, schemes As String) As Browser
-        Dim b = Harness.Browser()
-        b.Invoke(GetType(Site), "SignIn", Common.NewGUID(32), agentType, rights, schemes)
-        Return b
     End Function
 
     Private Shared Function Scheme(guid As String) As DataRow
@@ -312,17 +274,7 @@ Public Class SchemesTests
     Private Shared Function Press(b As Browser, title As String, Optional fields As Dictionary(Of String, String) = Nothing) As HostResponse
         Dim m = Regex.Match(b.Last.Text, "<input type=""image"" name=""([^""]+)"" (?:id=""[^""]*"" )?title=""" & Regex.Escape(title) & """")
         Assert.True(m.Success, title & " button not found")
-        Dim f = If(fields, New Dictionary(Of String, String))
-        f(m.Groups(1).Value & ".x") = "1"
-        f(m.Groups(1).Value & ".y") = "1"
-        Return b.PostBack(f)
-    End Function
-
-    ''' <summary>The name of the last response's input or textarea whose name ends with the suffix.</summary>
-    Private Shared Function NameOf_(b As Browser, suffix As String) As String
-        Dim m = Regex.Match(b.Last.Text, "name=""([^""]*" & Regex.Escape(suffix) & ")""")
-        Assert.True(m.Success, suffix & " not found")
-        Return m.Groups(1).Value
+        Return b.PostBack(Click(m.Groups(1).Value, fields))
     End Function
 
     ' --- J25 ---
@@ -333,11 +285,11 @@ Public Class SchemesTests
         Dim b = SignedIn(Enums.AgentType.Admin, "41;42", "")
         b.Get("/editor/phone_params/params.aspx?sid=" & g)
         Press(b, "Add new parameter set")
-        Press(b, "Insert", New Dictionary(Of String, String) From {{NameOf_(b, "$CB_boolActive"), "on"}, {NameOf_(b, "$TB_params"), "\System\PhoneName=first::" & vbCrLf & "\System\AutoStart=1"}})
+        Press(b, "Insert", New Dictionary(Of String, String) From {{FieldName(b.Last.Text, "CB_boolActive"), "on"}, {FieldName(b.Last.Text, "TB_params"), "\System\PhoneName=first::" & vbCrLf & "\System\AutoStart=1"}})
         Assert.Equal("\System\PhoneName=first::\System\AutoStart=1", AutoprovLibs.v2.Queries2.Params.getParams(g, AutoprovConsts.ParamsTypes.none))
 
         Press(b, "Edit parameter set")
-        Press(b, "Update", New Dictionary(Of String, String) From {{NameOf_(b, "$TB_params"), "\System\PhoneName=second"}})
+        Press(b, "Update", New Dictionary(Of String, String) From {{FieldName(b.Last.Text, "TB_params"), "\System\PhoneName=second"}})
         Assert.Equal("\System\PhoneName=second", AutoprovLibs.v2.Queries2.Params.getParams(g, AutoprovConsts.ParamsTypes.none))
 
         Press(b, "Delete parameter set")
@@ -359,7 +311,7 @@ Public Class SchemesTests
             Dim m = Regex.Match(Row(b, guid), "<input type=""image"" name=""([^""]+)"" title=""Edit")
             Assert.True(m.Success)
             b.PostBack(New Dictionary(Of String, String) From {{m.Groups(1).Value & ".x", "1"}, {m.Groups(1).Value & ".y", "1"}})
-            Press(b, "Update", New Dictionary(Of String, String) From {{NameOf_(b, "$TB_params"), text & "::" & vbCrLf & "\Errors\Shown=1"}})
+            Press(b, "Update", New Dictionary(Of String, String) From {{FieldName(b.Last.Text, "TB_params"), text & "::" & vbCrLf & "\Errors\Shown=1"}})
             Assert.Equal(text & "::\Errors\Shown=1", CStr(SQL2.SELECT_SCALAR_FROM_TABLE(table, "params", "GUID='" & guid & "'", GetType(String))))
         Finally
             SQL2.DELETE_FROM_TABLE(table, guid, "GUID")

@@ -1,6 +1,4 @@
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.Web
 Imports HelpersObnorelPublic
 Imports Xunit
@@ -56,7 +54,7 @@ Public Class ShellTests
         Return name
     End Function
 
-    Private Shared Function SignedIn(b As Browser) As Boolean
+    Private Shared Function EditorOpens(b As Browser) As Boolean
         Return b.Get("/editor/builder/editor.aspx").Status = 200
     End Function
 
@@ -70,7 +68,7 @@ Public Class ShellTests
         Dim r = LogIn(b, "admin", "admin")
         Assert.Equal(302, r.Status)
         Assert.EndsWith("/editor/phone_params/schemes.aspx", r.Location) ' a super-admin may see every page
-        Assert.True(SignedIn(b))
+        Assert.True(EditorOpens(b))
         Assert.Equal("", CStr(b.Invoke(GetType(ShellTests), "LoginCaptcha")))
     End Sub
 
@@ -81,12 +79,12 @@ Public Class ShellTests
         Dim r = LogIn(b, name, "pw", "????")
         Assert.Equal(200, r.Status)
         Assert.Null(r.Location)
-        Assert.False(SignedIn(b))
+        Assert.False(EditorOpens(b))
 
         r = LogIn(b, name, "wrong")
         Assert.Equal(200, r.Status)
         Assert.Null(r.Location)
-        Assert.False(SignedIn(b))
+        Assert.False(EditorOpens(b))
 
         r = LogIn(b, name, "pw")
         Assert.EndsWith("/editor/phone_params/schemes.aspx", r.Location)
@@ -150,13 +148,12 @@ Public Class ShellTests
 
     <Fact>
     Public Sub ErrorPageClearsTheSessionAndShowsTheMessageEncoded()
-        Dim b = Harness.Browser()
-        b.Invoke(GetType(Site), "SignIn", Common.NewGUID(32), Enums.AgentType.Admin, "21", "")
-        Assert.True(SignedIn(b))
+        Dim b = SignedIn(Enums.AgentType.Admin, "21")
+        Assert.True(EditorOpens(b))
         Dim r = b.Get("/editor/builder/error.aspx")
         Assert.Equal(200, r.Status)
         Assert.Contains("top.location.href='../../editor/builder/login.aspx'", r.Text)
-        Assert.False(SignedIn(b))
+        Assert.False(EditorOpens(b))
         Assert.Equal("/editor/builder/error.aspx", b.Last.Location)
 
         Dim e = Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("<b>Stop</b>")).TrimEnd("="c).Replace("+"c, "-"c).Replace("/"c, "_"c)
@@ -170,8 +167,7 @@ Public Class ShellTests
 
     <Fact>
     Public Sub EditorFrameShowsOnlyTheMenuEntriesTheRightsAllow()
-        Dim b = Harness.Browser()
-        b.Invoke(GetType(Site), "SignIn", Common.NewGUID(32), Enums.AgentType.Admin, "21;61", "")
+        Dim b = SignedIn(Enums.AgentType.Admin, "21;61")
         Dim r = b.Get("/editor/builder/editor.aspx")
         Assert.Equal(200, r.Status)
         Assert.Contains("editor/phone_params/schemes.aspx", r.Text)
@@ -187,8 +183,7 @@ Public Class ShellTests
     <Fact>
     Public Sub EditorFrameListsThePrimaryServersWithTheSessionsOneInGreen()
         Harness.Invoke(GetType(ShellTests), "PlaceClientLicence")
-        Dim b = Harness.Browser()
-        b.Invoke(GetType(Site), "SignIn", Common.NewGUID(32), Enums.AgentType.Admin, "21", "")
+        Dim b = SignedIn(Enums.AgentType.Admin, "21")
         Dim r = b.Get("/editor/builder/editor.aspx")
         Assert.Equal(200, r.Status)
         Assert.Contains("autoprov url: http://127.0.0.1:1/<br><span style='color:gray'>Primary server: ""<b><a href='http://127.0.0.1:1/A/?echo'", r.Text)
@@ -221,8 +216,7 @@ Public Class ShellTests
     <Fact>
     Public Sub CmdPageIsRefusedToAnAgentBelowSuperAdmin()
         Harness.Invoke(GetType(Site), "PlaceLicence", HelpersAutoprov.XLicense.Enums.ServerType.Web2, False, True, "http://127.0.0.1:1/")
-        Dim b = Harness.Browser()
-        b.Invoke(GetType(Site), "SignIn", Common.NewGUID(32), Enums.AgentType.Admin, "21", "")
+        Dim b = SignedIn(Enums.AgentType.Admin, "21")
         Dim r = b.Get("/editor/builder/cmd.aspx")
         Assert.Equal(200, r.Status)
         Assert.DoesNotContain("tbox_cmd", r.Text)
@@ -231,35 +225,18 @@ Public Class ShellTests
 
     <Fact>
     Public Sub CmdPageShowsTheServiceBufferToTheVendorsSuperAdmin()
-        Dim port As Integer
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start() : port = CType(l.LocalEndpoint, IPEndPoint).Port : l.Stop()
-        Dim testDir = Path.GetDirectoryName(New Uri(GetType(Harness).Assembly.CodeBase).LocalPath)
-        Dim rel = testDir.Substring(Path.Combine(Harness.Shared.Root, "tests").Length).TrimStart(Path.DirectorySeparatorChar)
-        Dim exe = Path.Combine(Harness.Shared.Root, "stubs", "AutoprovService", rel, "AutoprovService.exe")
-        Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" {2}", exe, Site.TestConnectionString(), port)) With {
-            .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
-        Using svc = Process.Start(psi)
-            Try
-                Dim up = Stopwatch.StartNew()
-                Do Until svc.StandardOutput.ReadLine() Like "*listening*" OrElse up.Elapsed.TotalSeconds > 30
-                Loop
-                Harness.Invoke(GetType(Site), "PlaceLicence", HelpersAutoprov.XLicense.Enums.ServerType.Web2, False, True, "http://127.0.0.1:" & port & "/")
-                Dim b = Harness.Browser()
-                b.Invoke(GetType(Site), "SignIn", Common.NewGUID(32), Enums.AgentType.SuperAdmin, "", "")
-                Assert.Contains("href=""cmd.aspx"" target=""_blank""", b.Get("/editor/builder/editor.aspx").Text)
+        Using svc As New ServiceStandIn()
+            Harness.Invoke(GetType(Site), "PlaceLicence", HelpersAutoprov.XLicense.Enums.ServerType.Web2, False, True, svc.Url)
+            Dim b = SignedIn(Enums.AgentType.SuperAdmin, "")
+            Assert.Contains("href=""cmd.aspx"" target=""_blank""", b.Get("/editor/builder/editor.aspx").Text)
 
-                Dim r = b.Get("/editor/builder/cmd.aspx")
-                Assert.Equal(200, r.Status)
-                Assert.Contains("tbox_cmd", r.Text)
-                r = b.PostBack(New Dictionary(Of String, String) From {{"tbox_cmd", "ShowBufferHttpIncomingRequests"}, {"btn_cmd", "execute"}})
-                Assert.Equal(200, r.Status)
-                Assert.Contains("<span>/svc.aspx?cmd=ShowBufferHttpIncomingRequests</span>", r.Text)
-                Assert.Matches("<span>\d{4}-\d\d-\d\d \d\d:\d\d:\d\d</span>", r.Text)
-            Finally
-                svc.Kill()
-                svc.WaitForExit()
-            End Try
+            Dim r = b.Get("/editor/builder/cmd.aspx")
+            Assert.Equal(200, r.Status)
+            Assert.Contains("tbox_cmd", r.Text)
+            r = b.PostBack(New Dictionary(Of String, String) From {{"tbox_cmd", "ShowBufferHttpIncomingRequests"}, {"btn_cmd", "execute"}})
+            Assert.Equal(200, r.Status)
+            Assert.Contains("<span>/svc.aspx?cmd=ShowBufferHttpIncomingRequests</span>", r.Text)
+            Assert.Matches("<span>\d{4}-\d\d-\d\d \d\d:\d\d:\d\d</span>", r.Text)
         End Using
     End Sub
 

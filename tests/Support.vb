@@ -1,5 +1,10 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Text.RegularExpressions
 Imports System.Web
 Imports HelpersAutoprov
+Imports Xunit
 
 ''' <summary>
 ''' Steps the page tests share, each run inside the host through Harness.Invoke (application state) or
@@ -46,6 +51,74 @@ Public Class Site
         Dim vars As New AutoprovLibs.v2.SessionVars
         vars.agent = New HelpersObnorelPublic.Structures.Agent(agentGUID, agentType, rights, schemes, "Test", "Agent", "", New Date(1899, 12, 31))
         HttpContext.Current.Session("SessionVariables") = vars
+    End Sub
+
+End Class
+
+''' <summary>Steps of the page tests run outside the host: a signed-in browser, the full names of form fields, clicks.</summary>
+Public Module Pages
+
+    ''' <summary>A new browser whose session is signed in as an agent of that type (rights and schemes as ';'-lists).</summary>
+    Public Function SignedIn(agentType As HelpersObnorelPublic.Enums.AgentType, Optional rights As String = "", Optional schemes As String = "",
+                             Optional agentGUID As String = Nothing) As Browser
+        Dim b = Harness.Browser()
+        b.Invoke(GetType(Site), "SignIn", If(agentGUID, HelpersObnorelPublic.Common.NewGUID(32)), agentType, rights, schemes)
+        Return b
+    End Function
+
+    ''' <summary>The full name of the form field of the html whose name ends with "$" &amp; id.</summary>
+    Public Function FieldName(html As String, id As String) As String
+        Dim m = Regex.Match(html, "name=""([^""]*\$" & Regex.Escape(id) & ")""")
+        Assert.True(m.Success, "no field " & id)
+        Return m.Groups(1).Value
+    End Function
+
+    ''' <summary>The fields an image button posts when it is clicked, with the others given.</summary>
+    Public Function Click(name As String, Optional fields As IDictionary(Of String, String) = Nothing) As Dictionary(Of String, String)
+        Dim all As New Dictionary(Of String, String)(If(fields, New Dictionary(Of String, String)))
+        all(name & ".x") = "1"
+        all(name & ".y") = "1"
+        Return all
+    End Function
+
+End Module
+
+''' <summary>The autoprovisioning service stand-in (stubs/AutoprovService) on a free 127.0.0.1 port, on the given database
+''' (the test database when none is given); stopped by SIGTERM when disposed.</summary>
+Public NotInheritable Class ServiceStandIn
+    Implements IDisposable
+
+    Public ReadOnly Url As String
+    Private ReadOnly _process As Process
+
+    Public Sub New()
+        Me.New(Site.TestConnectionString())
+    End Sub
+
+    Public Sub New(connectionString As String)
+        Dim port As Integer = FreePort()
+        Url = String.Format("http://127.0.0.1:{0}/", port)
+        Dim root = Harness.Shared.Root
+        Dim testDir = Path.GetDirectoryName(New Uri(GetType(Harness).Assembly.CodeBase).LocalPath)
+        Dim exe = Path.Combine(root, "stubs", "AutoprovService", testDir.Substring(Path.Combine(root, "tests").Length).TrimStart(Path.DirectorySeparatorChar), "AutoprovService.exe")
+        Assert.True(File.Exists(exe), exe)
+        _process = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" {2}", exe, connectionString, port)) With {
+                                 .UseShellExecute = False, .RedirectStandardOutput = True})
+        Assert.Contains("listening", _process.StandardOutput.ReadLine())
+    End Sub
+
+    Public Shared Function FreePort() As Integer
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        Dim port As Integer = DirectCast(l.LocalEndpoint, IPEndPoint).Port
+        l.Stop()
+        Return port
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Process.Start("kill", "-TERM " & _process.Id).WaitForExit()
+        If Not _process.WaitForExit(10000) Then _process.Kill()
+        _process.Dispose()
     End Sub
 
 End Class

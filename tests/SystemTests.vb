@@ -20,12 +20,6 @@ Public Class SystemTests
     End Sub
 
 #Region "Helpers"
-    Private Shared Function SignedIn(rights As String, Optional agentType As Enums.AgentType = Enums.AgentType.SuperAdmin) As Browser
-        Dim b = Harness.Browser()
-        b.Invoke(GetType(Site), "SignIn", Me_, agentType, rights, "")
-        Return b
-    End Function
-
     Private Shared Function Tag() As String
         Return "t" & Common.NewGUID(7).ToLower
     End Function
@@ -39,18 +33,6 @@ Public Class SystemTests
     Private Shared Function AgentField(guid As String, field As String) As String
         Dim v = SQL2.SELECT_SCALAR_FROM_TABLE(TestDb.Table(AutoprovConsts.dbTables.Agents), field, String.Format("GUID='{0}'", guid), GetType(String))
         Return If(v Is Nothing OrElse IsDBNull(v), Nothing, CStr(v))
-    End Function
-
-    ''' <summary>The fields an image button sends when it is clicked.</summary>
-    Private Shared Function Click(name As String) As Dictionary(Of String, String)
-        Return New Dictionary(Of String, String) From {{name & ".x", "4"}, {name & ".y", "4"}}
-    End Function
-
-    ''' <summary>The name of the form element whose name ends with "$" &amp; id.</summary>
-    Private Shared Function NameOf_(html As String, id As String) As String
-        Dim m = Regex.Match(html, "name=""([^""]*\$" & Regex.Escape(id) & ")""")
-        Assert.True(m.Success, "no element " & id)
-        Return m.Groups(1).Value
     End Function
 
     ''' <summary>The name of the image button titled title in the grid row that shows text.</summary>
@@ -73,7 +55,7 @@ Public Class SystemTests
     Public Sub AgentsAreListedAndOneIsDeactivatedAndDeletedThroughGridCommands()
         Dim login As String = Tag()
         Dim guid As String = NewAgent(login, False)
-        Dim b = SignedIn("11;12")
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin, "11;12", agentGUID:=Me_)
 
         Dim r = b.Get("/editor/system/agents.aspx")
         Assert.Equal(200, r.Status)
@@ -93,11 +75,11 @@ Public Class SystemTests
     Public Sub AgentsListMasksPasswordsUntilASuperAdminShowsThem()
         Dim login As String = Tag()
         NewAgent(login, False)
-        Dim b = SignedIn("11;12")
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin, "11;12", agentGUID:=Me_)
         Dim r = b.Get("/editor/system/agents.aspx")
         Assert.DoesNotContain("pw_" & login, r.Text)
 
-        r = b.PostBack(Click(NameOf_(r.Text, "btn_showPasswords")))
+        r = b.PostBack(Click(FieldName(r.Text, "btn_showPasswords")))
         Assert.Contains(">pw_" & login & "<", r.Text)
     End Sub
 
@@ -106,7 +88,7 @@ Public Class SystemTests
         Dim superLogin As String = Tag(), plainLogin As String = Tag()
         NewAgent(superLogin, True)
         NewAgent(plainLogin, False)
-        Dim r = SignedIn("11;12", Enums.AgentType.Admin).Get("/editor/system/agents.aspx")
+        Dim r = SignedIn(Enums.AgentType.Admin, "11;12", agentGUID:=Me_).Get("/editor/system/agents.aspx")
 
         Assert.Null(RowButton(r.Text, superLogin, "Delete agent"))
         Assert.Null(RowButton(r.Text, superLogin, "Deactivate agent"))
@@ -116,19 +98,19 @@ Public Class SystemTests
 
 #Region "J64 agent.aspx"
     Private Shared Function AgentForm(html As String, login As String, lastname As String, agentType As Enums.AgentType, ParamArray rights As Integer()) As Dictionary(Of String, String)
-        Dim f = Click(NameOf_(html, "btn_Save"))
+        Dim f = Click(FieldName(html, "btn_Save"))
         For Each m As Match In Regex.Matches(html, "name=""([^""]*tBoxRight_\d+)""")
             f(m.Groups(1).Value) = ""
         Next
-        f(NameOf_(html, "tBox_LoginName")) = login
-        f(NameOf_(html, "tBox_LoginPsw")) = "secret"
-        f(NameOf_(html, "tBox_Firstname")) = "Ann"
-        f(NameOf_(html, "tBox_Lastname")) = lastname
-        f(NameOf_(html, "tBox_Email")) = "ann@example.com"
-        f(NameOf_(html, "cBox_Active")) = "on"
-        f(NameOf_(html, "cmb_agentType")) = CStr(CInt(agentType))
+        f(FieldName(html, "tBox_LoginName")) = login
+        f(FieldName(html, "tBox_LoginPsw")) = "secret"
+        f(FieldName(html, "tBox_Firstname")) = "Ann"
+        f(FieldName(html, "tBox_Lastname")) = lastname
+        f(FieldName(html, "tBox_Email")) = "ann@example.com"
+        f(FieldName(html, "cBox_Active")) = "on"
+        f(FieldName(html, "cmb_agentType")) = CStr(CInt(agentType))
         For Each n In rights
-            f(NameOf_(html, "tBoxRight_" & n)) = "on"
+            f(FieldName(html, "tBoxRight_" & n)) = "on"
         Next
         Return f
     End Function
@@ -136,7 +118,7 @@ Public Class SystemTests
     <Fact>
     Public Sub AgentIsCreatedWithRightsAndEditedAfterwards()
         Dim login As String = Tag()
-        Dim b = SignedIn("11;12")
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin, "11;12", agentGUID:=Me_)
         Dim r = b.Get("/editor/system/agent.aspx?guid=")
         Assert.Equal(200, r.Status)
 
@@ -144,7 +126,7 @@ Public Class SystemTests
         Dim row As DataRow = AutoprovLibs.v2.Queries2.Agents.GetAgent(login, "secret")
         Assert.NotNull(row)
         Dim guid As String = CStr(row("GUID"))
-        Assert.Equal(guid, b.Field(NameOf_(r.Text, "hid_GUID")))
+        Assert.Equal(guid, b.Field(FieldName(r.Text, "hid_GUID")))
         Assert.Equal("21;22;61", CStr(row("Rights")))
         Assert.Equal("0", CStr(row("IsSuperAdmin")))
         Assert.Equal("Lee", CStr(row("Lastname")))
@@ -161,17 +143,17 @@ Public Class SystemTests
     Public Sub AgentWithALoginNameInUseIsNotSaved()
         Dim login As String = Tag()
         NewAgent(login, False)
-        Dim b = SignedIn("11;12")
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin, "11;12", agentGUID:=Me_)
         Dim r = b.Get("/editor/system/agent.aspx?guid=")
         r = b.PostBack(AgentForm(r.Text, login, "Other", Enums.AgentType.AdminAgency, 21))
         Assert.Equal(1, SQL2.SELECT_COUNT_FROM_TABLE(TestDb.Table(AutoprovConsts.dbTables.Agents), String.Format("LoginName='{0}'", login)))
-        Assert.Equal("", b.Field(NameOf_(r.Text, "hid_GUID")))
+        Assert.Equal("", b.Field(FieldName(r.Text, "hid_GUID")))
     End Sub
 
     <Fact>
     Public Sub AgentIsNotSavedWithoutTheEditRight()
         Dim login As String = Tag()
-        Dim b = SignedIn("11", Enums.AgentType.Admin)
+        Dim b = SignedIn(Enums.AgentType.Admin, "11", agentGUID:=Me_)
         Dim r = b.Get("/editor/system/agent.aspx?guid=")
         Assert.Contains("ico48_save_.png", r.Text)
         b.PostBack(AgentForm(r.Text, login, "Lee", Enums.AgentType.AdminAgency, 21))
@@ -183,16 +165,16 @@ Public Class SystemTests
     <Fact>
     Public Sub ConfigurationIsSavedAndReadBack()
         Dim path As String = "/templates/" & Tag() & ".apr"
-        Dim b = SignedIn("91;92")
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin, "91;92", agentGUID:=Me_)
         Dim r = b.Get("/editor/system/configuration.aspx")
         Assert.Equal(200, r.Status)
         Assert.DoesNotMatch("name=""[^""]*tBox_autobackup""", r.Text)
 
-        Dim f = Click(NameOf_(r.Text, "btn_save"))
-        f(NameOf_(r.Text, "tBox_AprTemplatePath")) = path
-        f(NameOf_(r.Text, "tBox_DownloadContentType")) = "application/x-apr"
-        f(NameOf_(r.Text, "tBox_DownloadFileName")) = "setup.apr"
-        f(NameOf_(r.Text, "cBox_UseCryptedParams")) = "on"
+        Dim f = Click(FieldName(r.Text, "btn_save"))
+        f(FieldName(r.Text, "tBox_AprTemplatePath")) = path
+        f(FieldName(r.Text, "tBox_DownloadContentType")) = "application/x-apr"
+        f(FieldName(r.Text, "tBox_DownloadFileName")) = "setup.apr"
+        f(FieldName(r.Text, "cBox_UseCryptedParams")) = "on"
         r = b.PostBack(f)
         Assert.Contains("The configuration has been saved.", r.Text)
 
@@ -201,7 +183,7 @@ Public Class SystemTests
         Assert.Equal("setup.apr", CStr(row("DownloadFileName")))
         Assert.True(CBool(row("UseCryptedParams")))
 
-        r = SignedIn("91").Get("/editor/system/configuration.aspx")
+        r = SignedIn(Enums.AgentType.SuperAdmin, "91", agentGUID:=Me_).Get("/editor/system/configuration.aspx")
         Assert.Contains("value=""" & path & """", r.Text)
         Assert.Contains("value=""application/x-apr""", r.Text)
     End Sub
@@ -209,18 +191,18 @@ Public Class SystemTests
     <Fact>
     Public Sub AutoBackupIsSavedOnAFallbackServerAndAWrongIntervalTurnsItOff()
         Harness.Invoke(GetType(SystemSteps), "PlaceLicence", CInt(HelpersAutoprov.XLicense.Enums.ServerType.FallBack), "", "", "")
-        Dim b = SignedIn("91;92")
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin, "91;92", agentGUID:=Me_)
         Dim r = b.Get("/editor/system/configuration.aspx")
-        Dim f = Click(NameOf_(r.Text, "btn_save"))
-        f(NameOf_(r.Text, "cBox_autobackup")) = "on"
-        f(NameOf_(r.Text, "tBox_autobackup")) = "45"
+        Dim f = Click(FieldName(r.Text, "btn_save"))
+        f(FieldName(r.Text, "cBox_autobackup")) = "on"
+        f(FieldName(r.Text, "tBox_autobackup")) = "45"
         b.PostBack(f)
         Assert.Equal("True;45", Harness.Invoke(GetType(SystemSteps), "AutoBackup"))
         r = b.Get("/editor/system/configuration.aspx")
         Assert.Contains("value=""45""", r.Text)
 
-        f = Click(NameOf_(r.Text, "btn_save"))
-        f(NameOf_(r.Text, "tBox_autobackup")) = "soon"
+        f = Click(FieldName(r.Text, "btn_save"))
+        f(FieldName(r.Text, "tBox_autobackup")) = "soon"
         b.PostBack(f)
         Assert.Equal("False;0", Harness.Invoke(GetType(SystemSteps), "AutoBackup"))
     End Sub
@@ -230,25 +212,25 @@ Public Class SystemTests
         Dim logo As String = Path.Combine(CStr(Harness.Invoke(GetType(SystemSteps), "SitePath")), "skins", "default", "images", "LogoBig.jpg")
         Dim settings As String = TestDb.Table(AutoprovConsts.dbTables.Settings)
         Dim where As String = String.Format("SettingType={0}", CInt(AutoprovConsts.Intern.SettingType.LOGO_BIG))
-        Dim b = SignedIn("91;92")
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin, "91;92", agentGUID:=Me_)
         Dim r = b.Get("/editor/system/configuration.aspx")
 
-        r = b.PostBackWithFile(Click(NameOf_(r.Text, "btn_save")), NameOf_(r.Text, "upl_LogoBig"), "logo.png", {1, 2, 3})
+        r = b.PostBackWithFile(Click(FieldName(r.Text, "btn_save")), FieldName(r.Text, "upl_LogoBig"), "logo.png", {1, 2, 3})
         Assert.Contains("alert('", r.Text)
         Assert.False(File.Exists(logo))
 
-        r = b.PostBackWithFile(Click(NameOf_(r.Text, "btn_save")), NameOf_(r.Text, "upl_LogoBig"), "logo.jpg", {255, 216, 255, 7})
+        r = b.PostBackWithFile(Click(FieldName(r.Text, "btn_save")), FieldName(r.Text, "upl_LogoBig"), "logo.jpg", {255, 216, 255, 7})
         Assert.Equal({255, 216, 255, 7}, File.ReadAllBytes(logo).Select(Function(x) CInt(x)).ToArray)
         Assert.Equal("logo.jpg", CStr(SQL2.SELECT_SCALAR_FROM_TABLE(settings, "SettingValue", where, GetType(String))))
 
-        b.PostBack(Click(NameOf_(r.Text, "img_RemoveLogoBig")))
+        b.PostBack(Click(FieldName(r.Text, "img_RemoveLogoBig")))
         Assert.False(File.Exists(logo))
         Assert.Equal(0, SQL2.SELECT_COUNT_FROM_TABLE(settings, where))
     End Sub
 
     <Fact>
     Public Sub SettingsShowTheDatabaseConnection()
-        Dim r = SignedIn("").Get("/editor/system/settings.aspx")
+        Dim r = SignedIn(Enums.AgentType.SuperAdmin, "", agentGUID:=Me_).Get("/editor/system/settings.aspx")
         Assert.Equal(200, r.Status)
         Assert.Contains("value=""" & Harness.DbName & """", r.Text)
         Assert.Contains("value=""" & Harness.DbHost & """", r.Text)
@@ -259,8 +241,8 @@ Public Class SystemTests
 #Region "J67–J71 importExport.aspx"
     Private Shared Function Export(b As Browser, withAgents As Boolean) As Byte()
         Dim r = b.Get("/editor/system/importExport.aspx")
-        Dim f = Click(NameOf_(r.Text, "btn_Export"))
-        If withAgents Then f(NameOf_(r.Text, "cBox_Agents")) = "on"
+        Dim f = Click(FieldName(r.Text, "btn_Export"))
+        If withAgents Then f(FieldName(r.Text, "cBox_Agents")) = "on"
         r = b.PostBack(f)
         Assert.Matches("attachment; filename=""export_ninja_autoprov_\d{8}_\d{6}\.bin""", r.Header("Content-Disposition"))
         Return r.Body
@@ -270,14 +252,14 @@ Public Class SystemTests
     Public Sub ConfigurationIsExportedToABinFile()
         Dim login As String = Tag()
         NewAgent(login, False)
-        Dim data As Byte() = Export(SignedIn("72"), True)
+        Dim data As Byte() = Export(SignedIn(Enums.AgentType.SuperAdmin, "72", agentGUID:=Me_), True)
 
         Dim ds As DataSet = HelpersObnorelPublic.Data.DeserializeDataset(data, True, "<dataset-password>")
         Dim agents As DataTable = ds.Tables(TestDb.Table(AutoprovConsts.dbTables.Agents))
         Assert.Single(agents.Select(String.Format("LoginName='{0}'", login)))
         Assert.True(ds.Tables.Contains(TestDb.Table(AutoprovConsts.dbTables.Groups)))
 
-        ds = HelpersObnorelPublic.Data.DeserializeDataset(Export(SignedIn("72"), False), True, "<dataset-password>")
+        ds = HelpersObnorelPublic.Data.DeserializeDataset(Export(SignedIn(Enums.AgentType.SuperAdmin, "72", agentGUID:=Me_), False), True, "<dataset-password>")
         Assert.False(ds.Tables.Contains(TestDb.Table(AutoprovConsts.dbTables.Agents)))
     End Sub
 
@@ -285,13 +267,13 @@ Public Class SystemTests
     Public Sub ExportedConfigurationIsImportedIntoAnEmptyDatabase()
         Dim login As String = Tag()
         NewAgent(login, False)
-        Dim data As Byte() = Export(SignedIn("72"), True)
+        Dim data As Byte() = Export(SignedIn(Enums.AgentType.SuperAdmin, "72", agentGUID:=Me_), True)
         Dim empty As String = OtherDb.Fresh("empty")
         Try
             Harness.Invoke(GetType(SystemSteps), "UseDatabase", empty)
-            Dim b = SignedIn("72")
+            Dim b = SignedIn(Enums.AgentType.SuperAdmin, "72", agentGUID:=Me_)
             Dim r = b.Get("/editor/system/importExport.aspx")
-            r = b.PostBackWithFile(Click(NameOf_(r.Text, "btn_Import")), NameOf_(r.Text, "upl_Import"), "export.bin", data)
+            r = b.PostBackWithFile(Click(FieldName(r.Text, "btn_Import")), FieldName(r.Text, "upl_Import"), "export.bin", data)
             Assert.Contains("inserts done", r.Text)
             OtherDb.Use(empty, Sub() Assert.Equal(1, SQL2.SELECT_COUNT_FROM_TABLE(TestDb.Table(AutoprovConsts.dbTables.Agents), String.Format("LoginName='{0}'", login))))
         Finally
@@ -302,9 +284,9 @@ Public Class SystemTests
 
     <Fact>
     Public Sub ImportRefusesAFileThatIsNoBin()
-        Dim b = SignedIn("72")
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin, "72", agentGUID:=Me_)
         Dim r = b.Get("/editor/system/importExport.aspx")
-        r = b.PostBackWithFile(Click(NameOf_(r.Text, "btn_Import")), NameOf_(r.Text, "upl_Import"), "export.txt", {1, 2, 3})
+        r = b.PostBackWithFile(Click(FieldName(r.Text, "btn_Import")), FieldName(r.Text, "upl_Import"), "export.txt", {1, 2, 3})
         Assert.DoesNotContain("inserts done", r.Text)
         Assert.Contains("Only .bin files can be imported.", r.Text)
     End Sub
@@ -315,16 +297,16 @@ Public Class SystemTests
         Dim remote As String = OtherDb.Fresh("svc"), local As String = OtherDb.Fresh("site")
         OtherDb.Use(remote, Sub() NewAgent(remoteLogin, False))
         Dim agents As String = TestDb.Table(AutoprovConsts.dbTables.Agents)
-        Using svc As New Service(remote)
+        Using svc As New ServiceStandIn(OtherDb.ConnectionString(remote))
             Harness.Invoke(GetType(SystemSteps), "PlaceLicence", serverType, "", If(primary, "", svc.Url), "")
             Harness.Invoke(GetType(SystemSteps), "UseDatabase", local)
             Try
-                Dim b = SignedIn("72")
+                Dim b = SignedIn(Enums.AgentType.SuperAdmin, "72", agentGUID:=Me_)
                 If primary Then b.Invoke(GetType(SystemSteps), "SetPrimaryServer", svc.Url)
                 Dim r = b.Get("/editor/system/importExport.aspx")
                 Assert.DoesNotContain("alertGreen", r.Text)
 
-                r = b.PostBack(Click(NameOf_(r.Text, importButton)))
+                r = b.PostBack(Click(FieldName(r.Text, importButton)))
                 Assert.Contains("inserts done", r.Text)
                 OtherDb.Use(local, Sub()
                                        Assert.Equal(1, SQL2.SELECT_COUNT_FROM_TABLE(agents, String.Format("LoginName='{0}'", remoteLogin)))
@@ -335,7 +317,7 @@ Public Class SystemTests
                 r = b.Get("/editor/system/importExport.aspx")
                 Assert.Contains("alertGreen", r.Text)
 
-                r = b.PostBack(Click(NameOf_(r.Text, exportButton)))
+                r = b.PostBack(Click(FieldName(r.Text, exportButton)))
                 Assert.Contains("inserts done", r.Text)
                 OtherDb.Use(remote, Sub() Assert.Equal(1, SQL2.SELECT_COUNT_FROM_TABLE(agents, String.Format("LoginName='{0}'", localLogin))))
             Finally
@@ -358,11 +340,11 @@ Public Class SystemTests
 
     <Fact>
     Public Sub CopyPanelsFollowTheLicence()
-        Dim r = SignedIn("72").Get("/editor/system/importExport.aspx")
+        Dim r = SignedIn(Enums.AgentType.SuperAdmin, "72", agentGUID:=Me_).Get("/editor/system/importExport.aspx")
         Assert.DoesNotMatch("name=""[^""]*btn_ImportFromPrimary""", r.Text)
         Assert.DoesNotMatch("name=""[^""]*btn_ImportFromFallback""", r.Text)
         Harness.Invoke(GetType(SystemSteps), "PlaceLicence", Primary, "", "", "")
-        r = SignedIn("72").Get("/editor/system/importExport.aspx")
+        r = SignedIn(Enums.AgentType.SuperAdmin, "72", agentGUID:=Me_).Get("/editor/system/importExport.aspx")
         Assert.Matches("name=""[^""]*btn_ImportFromPrimary""", r.Text)
         Assert.DoesNotMatch("name=""[^""]*btn_ImportFromFallback""", r.Text)
     End Sub
@@ -375,18 +357,18 @@ Public Class SystemTests
         If IO.File.Exists(file) Then IO.File.Delete(file)
         Harness.Invoke(GetType(SystemSteps), "PlaceLicenceFromFile")
         Try
-            Dim b = SignedIn("95;96")
+            Dim b = SignedIn(Enums.AgentType.SuperAdmin, "95;96", agentGUID:=Me_)
             Dim r = b.Get("/editor/system/license.aspx")
             Assert.Equal(200, r.Status)
             Assert.Contains("License is not valid or can't be found!", r.Text)
 
-            r = b.PostBackWithFile(New Dictionary(Of String, String) From {{NameOf_(r.Text, "btn_Load"), "Load"}}, NameOf_(r.Text, "upl_Upload"), "mine.lic", Encoding.ASCII.GetBytes("not a licence"))
+            r = b.PostBackWithFile(New Dictionary(Of String, String) From {{FieldName(r.Text, "btn_Load"), "Load"}}, FieldName(r.Text, "upl_Upload"), "mine.lic", Encoding.ASCII.GetBytes("not a licence"))
             Assert.Contains("License loaded successfuly!", r.Text)
             Assert.Equal("not a licence", IO.File.ReadAllText(file))
 
             r = b.Get("/editor/system/license.aspx")
             Assert.Contains("License is not valid or can't be found!", r.Text)
-            r = b.PostBack(Click(NameOf_(r.Text, "btn_downloadLicense")))
+            r = b.PostBack(Click(FieldName(r.Text, "btn_downloadLicense")))
             Assert.Equal("not a licence", r.Text)
             Assert.Contains("filename=""license.lic""", r.Header("Content-Disposition"))
         Finally
@@ -398,13 +380,13 @@ Public Class SystemTests
     <Fact>
     Public Sub LicenceUploadRefusesAnotherExtensionAndNeedsTheEditRight()
         Dim file As String = Path.Combine(AppData(), "licence.lic")
-        Dim b = SignedIn("95;96")
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin, "95;96", agentGUID:=Me_)
         Dim r = b.Get("/editor/system/license.aspx")
-        r = b.PostBackWithFile(New Dictionary(Of String, String) From {{NameOf_(r.Text, "btn_Load"), "Load"}}, NameOf_(r.Text, "upl_Upload"), "mine.txt", {1})
+        r = b.PostBackWithFile(New Dictionary(Of String, String) From {{FieldName(r.Text, "btn_Load"), "Load"}}, FieldName(r.Text, "upl_Upload"), "mine.txt", {1})
         Assert.Contains("Select a valid", r.Text)
         Assert.False(IO.File.Exists(file))
 
-        r = SignedIn("95", Enums.AgentType.Admin).Get("/editor/system/license.aspx")
+        r = SignedIn(Enums.AgentType.Admin, "95", agentGUID:=Me_).Get("/editor/system/license.aspx")
         Assert.DoesNotMatch("name=""[^""]*upl_Upload""", r.Text)
     End Sub
 #End Region
@@ -419,12 +401,12 @@ Public Class SystemTests
             site.Put("Brand1.exe", SoftwareTemplate.Make("2.1", "2.1.5.0"))
             site.Put("Brand1.zip", {80, 75, 5, 6})
             Harness.Invoke(GetType(SystemSteps), "PlaceLicence", Web2, "", "", site.Url & "Brand1.exe")
-            Dim b = SignedIn("81;82", Enums.AgentType.Admin)
+            Dim b = SignedIn(Enums.AgentType.Admin, "81;82", agentGUID:=Me_)
             Dim r = b.Get("/editor/system/software.aspx")
             Assert.Equal(200, r.Status)
             Assert.Contains("ico48_sync.png", r.Text)
 
-            r = b.PostBack(Click(NameOf_(r.Text, "btn_brand0_UpdateSoftware")))
+            r = b.PostBack(Click(FieldName(r.Text, "btn_brand0_UpdateSoftware")))
             Assert.True(File.Exists(Path.Combine(templates, "Brand1.exe")))
             Assert.True(File.Exists(Path.Combine(templates, "Brand1.zip")))
             Assert.Contains(">Brand1.exe<", r.Text)
@@ -444,11 +426,11 @@ Public Class SystemTests
         Using site As New DownloadSite()
             site.Put("version.txt", Encoding.ASCII.GetBytes(String.Format("9.9;9.9.9.9;{0:yyyyMMdd}", Today.AddYears(2))))
             Harness.Invoke(GetType(SystemSteps), "PlaceLicence", Web2, "", "", site.Url & "Brand1.exe")
-            Dim r = SignedIn("81;82", Enums.AgentType.Admin).Get("/editor/system/software.aspx")
+            Dim r = SignedIn(Enums.AgentType.Admin, "81;82", agentGUID:=Me_).Get("/editor/system/software.aspx")
             Assert.Contains("ico48_sync_.png", r.Text)
             Assert.DoesNotContain("ico48_sync.png", r.Text)
 
-            r = SignedIn("81;82", Enums.AgentType.AdminAgency).Get("/editor/system/software.aspx")
+            r = SignedIn(Enums.AgentType.AdminAgency, "81;82", agentGUID:=Me_).Get("/editor/system/software.aspx")
             Assert.DoesNotMatch("name=""[^""]*btn_brand0_UpdateSoftware""", r.Text)
         End Using
     End Sub
@@ -488,42 +470,6 @@ Public Class SystemTests
 
     End Class
 
-    ''' <summary>The autoprovisioning service stand-in (stubs/AutoprovService) on a free 127.0.0.1 port, on a database of its own.</summary>
-    Private NotInheritable Class Service
-        Implements IDisposable
-
-        Private ReadOnly _process As Process
-        Public ReadOnly Url As String
-
-        Public Sub New(database As String)
-            Dim port As Integer = FreePort()
-            Url = String.Format("http://127.0.0.1:{0}/", port)
-            Dim testDir = Path.GetDirectoryName(New Uri(GetType(Service).Assembly.CodeBase).LocalPath)
-            Dim root = Harness.Shared.Root
-            Dim exe = Path.Combine(root, "stubs", "AutoprovService", testDir.Substring(Path.Combine(root, "tests").Length).TrimStart(Path.DirectorySeparatorChar), "AutoprovService.exe")
-            Assert.True(File.Exists(exe), exe)
-            _process = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" {2}", exe, OtherDb.ConnectionString(database), port)) With {
-                                     .UseShellExecute = False, .RedirectStandardOutput = True})
-            Dim started = _process.StandardOutput.ReadLine()
-            Assert.Contains("listening", started)
-        End Sub
-
-        Public Shared Function FreePort() As Integer
-            Dim l As New Sockets.TcpListener(IPAddress.Loopback, 0)
-            l.Start()
-            Dim port As Integer = DirectCast(l.LocalEndpoint, IPEndPoint).Port
-            l.Stop()
-            Return port
-        End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Process.Start("kill", "-TERM " & _process.Id).WaitForExit()
-            If Not _process.WaitForExit(10000) Then _process.Kill()
-            _process.Dispose()
-        End Sub
-
-    End Class
-
     ''' <summary>The vendor's download site for software.aspx: files the test made, served on 127.0.0.1.</summary>
     Private NotInheritable Class DownloadSite
         Implements IDisposable
@@ -533,7 +479,7 @@ Public Class SystemTests
         Public ReadOnly Url As String
 
         Public Sub New()
-            Url = String.Format("http://127.0.0.1:{0}/download/", Service.FreePort())
+            Url = String.Format("http://127.0.0.1:{0}/download/", ServiceStandIn.FreePort())
             _listener.Prefixes.Add(Url)
             _listener.Start()
             Threading.ThreadPool.QueueUserWorkItem(AddressOf Serve)

@@ -50,13 +50,6 @@ Public Class WizardTests
 
     ' --- helpers ---
 
-    ''' <summary>The full name of the last response's input whose name ends with "$" &amp; id.</summary>
-    Private Shared Function InputName(b As Browser, id As String) As String
-        Dim m = Regex.Match(b.Last.Text, "name=""([^""]*\$" & Regex.Escape(id) & ")""")
-        Assert.True(m.Success, "no input " & id)
-        Return m.Groups(1).Value
-    End Function
-
     ''' <summary>The fields of the dbConnection control with that name prefix, set to MySQL on the test database.</summary>
     Private Shared Function MySqlFields(prefix As String, password As String) As Dictionary(Of String, String)
         Return New Dictionary(Of String, String) From {
@@ -99,7 +92,7 @@ Public Class WizardTests
         Assert.Contains("localhost", r.Text) ' the control's defaults
         Dim p = Prefix(b)
         Dim fields = MySqlFields(p, Harness.DbPassword)
-        fields(InputName(b, "btn_save")) = "Save configuration"
+        fields(FieldName(b.Last.Text, "btn_save")) = "Save configuration"
         r = b.PostBack(fields)
         Assert.Equal(302, r.Status)
         Assert.EndsWith("/editor/builder/login.aspx", r.Location)
@@ -141,7 +134,7 @@ Public Class WizardTests
         For Each kv In MySqlFields(Prefix(b, 1), Harness.DbPassword)
             fields(kv.Key) = kv.Value
         Next
-        fields(InputName(b, "btn_save")) = "Save connections"
+        fields(FieldName(b.Last.Text, "btn_save")) = "Save connections"
         r = b.PostBack(fields)
         Assert.Equal(302, r.Status)
         Assert.EndsWith("/editor/builder/login.aspx", r.Location)
@@ -175,7 +168,7 @@ Public Class WizardTests
         Dim b = Harness.Browser()
         b.Get("/editor/wizard/wizard.aspx")
         Dim p = Prefix(b)
-        Dim check = InputName(b, "btn_mysql_check")
+        Dim check = FieldName(b.Last.Text, "btn_mysql_check")
         Dim saveId = Regex.Match(b.Last.Text, "id=""([^""]*btn_save)""").Groups(1).Value
 
         Dim fields = MySqlFields(p, "wrong-" & Harness.DbPassword)
