@@ -95,7 +95,7 @@ Public NotInheritable Class ServiceStandIn
         Me.New(Site.TestConnectionString())
     End Sub
 
-    Public Sub New(connectionString As String)
+    Friend Sub New(connectionString As String)
         Dim port As Integer = FreePort()
         Url = String.Format("http://127.0.0.1:{0}/", port)
         Dim root = Harness.Shared.Root
