@@ -4,7 +4,6 @@
 ' ($find(id).selectDates/set_autoPostBack, OnDateClick); a day click with AutoPostBack on posts back and
 ' raises SelectionChanged.
 Imports System.Collections.ObjectModel
-Imports System.Collections.Specialized
 Imports System.Globalization
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
@@ -13,14 +12,12 @@ Public Class DateInputSettings
     Public Property DateFormat As String = "d"
     Public Property DisplayDateFormat As String = "d"
     Public Property MinDate As Date = New Date(1980, 1, 1)
-    Public Property MaxDate As Date = New Date(2099, 12, 31)
     Public Property Enabled As Boolean = True
 End Class
 
 ''' <summary>Common part of the two pickers: the posted yyyy-MM-dd value and the rendering.</summary>
 Public MustInherit Class RadPickerBase
-    Inherits WebControl
-    Implements IPostBackDataHandler
+    Inherits RadWebControl
 
     Private ReadOnly _dateInput As New DateInputSettings
     ''' <summary>"date" or "month".</summary>
@@ -56,9 +53,7 @@ Public MustInherit Class RadPickerBase
         Return d.ToString(_inputFormat, CultureInfo.InvariantCulture)
     End Function
 
-    Public Function LoadPostData(postDataKey As String, postCollection As NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
-        Dim posted As String = postCollection(postDataKey)
-        If posted Is Nothing Then Return False
+    Protected Overrides Function LoadPostedValue(posted As String) As Boolean
         Dim d As Date
         If posted.Trim() = "" Then
             SelectedDate = Nothing
@@ -67,14 +62,6 @@ Public MustInherit Class RadPickerBase
         End If
         Return False
     End Function
-
-    Public Sub RaisePostDataChangedEvent() Implements IPostBackDataHandler.RaisePostDataChangedEvent
-    End Sub
-
-    Protected Overrides Sub OnPreRender(e As EventArgs)
-        MyBase.OnPreRender(e)
-        If Page IsNot Nothing Then Page.RegisterRequiresPostBack(Me)
-    End Sub
 
     Protected Overrides Sub AddAttributesToRender(writer As HtmlTextWriter)
         writer.AddAttribute(HtmlTextWriterAttribute.Id, ClientID)
@@ -93,7 +80,6 @@ Public MustInherit Class RadPickerBase
         writer.AddAttribute(HtmlTextWriterAttribute.Class, "riTextBox")
         writer.AddAttribute(HtmlTextWriterAttribute.Value, If(SelectedDate.HasValue, ToInputValue(SelectedDate.Value), ""))
         writer.AddAttribute("min", ToInputValue(_dateInput.MinDate))
-        writer.AddAttribute("max", ToInputValue(_dateInput.MaxDate))
         If Not Width.IsEmpty Then writer.AddStyleAttribute(HtmlTextWriterStyle.Width, "100%")
         If Not IsEnabled Then writer.AddAttribute(HtmlTextWriterAttribute.Disabled, "disabled")
         writer.AddAttribute("onchange", "var v=this.value; document.getElementById('" & hiddenId & "').value = (v.length==7 ? v + '-01' : v);")
