@@ -18,7 +18,9 @@
 #                              ValidateRequestMode= dropped (Mono's System.Web lacks it; web.config turns request
 #                              validation off for the whole site)
 #   *.ashx                     a one-line WebHandler file per handler class that compiles, at the path its callers use
-#   js/jquery.js, js/jquery-ui.js  from the npm packages in site/package.json (installed into site/node_modules)
+#   js/, skins/                the scripts, style sheets and images the pages load: from the npm packages of
+#                              site/package.json (installed into site/node_modules), site/js and site/skins (the site's
+#                              own), stubs/js and stubs/skins (stand-ins), and grey placeholder images
 #   web.config                 from site/web.config, @APP_DATA_FOLDER@ replaced
 #   App_Data/                  site/App_Data, and base_configuration.bin made from its base_configuration.xml
 #   APP_DATA_DIR/<file>        each file of site/AppData (base_params.xml …) the folder does not hold yet
@@ -37,7 +39,7 @@ case "$SITE" in /|"$ROOT"|"$HOME") echo "layout.sh: refusing to empty $SITE" >&2
 
 find "$SITE" -mindepth 1 -delete
 mkdir -p "$SITE/bin" "$SITE/js"
-mkdir -p "$SITE/skins/default/images"   # the image folder the configuration page writes the login logo into
+mkdir -p "$SITE/skins/default/images"   # the image folder (placeholders, and the login logo the configuration page writes)
 find "$BIN_DIR" -maxdepth 1 -type f \( -name '*.dll' -o -name '*.pdb' \) -exec cp {} "$SITE/bin/" \;
 echo '<precompiledApp version="2" updatable="true"/>' > "$SITE/PrecompiledApp.config"
 
@@ -145,13 +147,54 @@ done <<'EOF'
 022_part/src/check_db_connection.ashx.vb|check_db_connection|/handlers/check_db_connection.ashx
 EOF
 
-# Static scripts from npm (site/package.json, installed once into the git-ignored site/node_modules).
+# Static files from npm (site/package.json, installed once into the git-ignored site/node_modules), at the paths the
+# pages name: scripts under js/, Kendo's style sheets with the folders they load from under skins/kendo/, jQuery UI's
+# theme under skins/default/css/.
 NM="$ROOT/site/node_modules"
-if [ ! -f "$NM/jquery/dist/jquery.js" ] || [ ! -f "$NM/jquery-ui/dist/jquery-ui.js" ]; then
-  (cd "$ROOT/site" && npm ci --no-audit --no-fund --loglevel=error >&2)
-fi
+KENDO="$NM/@progress/kendo-ui"
+for f in jquery/dist/jquery.js jquery-ui/dist/jquery-ui.js clipboard/dist/clipboard.min.js tablednd/dist/jquery.tablednd.js \
+         @progress/kendo-ui/umd/kendo.all.min.js; do
+  [ -f "$NM/$f" ] || { (cd "$ROOT/site" && npm ci --no-audit --no-fund --loglevel=error >&2); break; }
+done
+mkdir -p "$SITE/skins/kendo" "$SITE/skins/default/css"
 cp "$NM/jquery/dist/jquery.js" "$SITE/js/jquery.js"
 cp "$NM/jquery-ui/dist/jquery-ui.js" "$SITE/js/jquery-ui.js"
+cp "$NM/clipboard/dist/clipboard.min.js" "$SITE/js/jquery.clipboard.js"
+cp "$NM/tablednd/dist/jquery.tablednd.js" "$SITE/js/jquery.tablednd.js"
+cp "$KENDO/umd/kendo.all.min.js" "$SITE/js/kendo.all.min.js"
+cp -r "$KENDO"/css/web/{kendo.common.min.css,kendo.silver.min.css,fonts,Silver,textures} \
+      "$KENDO"/css/dataviz/{kendo.dataviz.min.css,kendo.dataviz.default.min.css} "$SITE/skins/kendo/"
+cp -r "$NM"/jquery-ui/dist/themes/base/{jquery-ui.css,images} "$SITE/skins/default/css/"
+
+# The site's own scripts and style sheets (site/js, site/skins) and the stand-ins of the outside scripts no registry
+# serves (stubs/js, stubs/skins), merged into js/ and skins/.
+cp -r "$ROOT/site/js" "$ROOT/site/skins" "$ROOT/stubs/js" "$ROOT/stubs/skins" "$SITE/"
+
+# Placeholder images: a flat grey square for every image name the code uses, of the size its name gives (ico16_… is
+# 16 px, 16 px where the name gives none), and the menu's ico48_<NavItems member>.png; LogoBig.jpg stays the
+# configuration page's. One small PNG per size, copied under each name (.gif and .ico included: browsers read the
+# content). skins/default/dev/bg_db.png is the settings page's background.
+declare -A png=(
+  [12]=iVBORw0KGgoAAAANSUhEUgAAAAwAAAAMCAAAAABzHgM7AAAAD0lEQVR42mOYiQQYBhcHADsCVhGRLT6NAAAAAElFTkSuQmCC
+  [16]=iVBORw0KGgoAAAANSUhEUgAAABAAAAAQCAAAAAA6mKC9AAAAD0lEQVR42mOYiQYYRrYAAE3PmQHGauWJAAAAAElFTkSuQmCC
+  [24]=iVBORw0KGgoAAAANSUhEUgAAABgAAAAYCAAAAADFHGIkAAAAE0lEQVR42mOYiQMwjEqMSpAvAQCE9VhQiujtzAAAAABJRU5ErkJggg==
+  [32]=iVBORw0KGgoAAAANSUhEUgAAACAAAAAgCAAAAABWESUoAAAAFklEQVR42mOYSQAwjCoYVTCqYKQqAACOEmQf2FoyIAAAAABJRU5ErkJggg==
+  [48]=iVBORw0KGgoAAAANSUhEUgAAADAAAAAwCAAAAAByaaZbAAAAIElEQVR42mOYSSJgGNUwqmFUw6iGUQ2jGkY1jGoYWRoAE+lhTF5YZmgAAAAASUVORK5CYII=
+)
+IMG="$SITE/skins/default/images"
+for size in "${!png[@]}"; do echo "${png[$size]}" | base64 -d > "$IMG/.grey$size.png"; done
+n_img=0
+while IFS= read -r name; do
+  size=16
+  [[ "$name" =~ ^ico([0-9]+)_ ]] && [ -n "${png[${BASH_REMATCH[1]}]+x}" ] && size="${BASH_REMATCH[1]}"
+  cp "$IMG/.grey$size.png" "$IMG/$name"
+  n_img=$((n_img + 1))
+done < <({ grep -rhoIE --include='*.vb' --include='*.as[cp]x' --include='*.master' "[A-Za-z0-9_]+\.(png|gif|ico)" "$ROOT"/0*/src "$ROOT/lib" "$ROOT/013_AutoprovLibsv2"
+           awk '/Enum NavItems/ { f = 1; next } f && /End Enum/ { exit } f && NF { print "ico48_" $1 ".png" }' "$ROOT/023_ASP/src/mp_editor.master.vb"
+         } | tr -d '\r' | sort -u)
+rm -f "$IMG"/.grey*.png
+mkdir -p "$SITE/skins/default/dev"
+cp "$IMG/bg_db.png" "$SITE/skins/default/dev/"
 
 # The site's own data (App_Data/base_configuration.xml: the base configuration a new database gets).
 cp -r "$ROOT/site/App_Data" "$SITE/"
@@ -167,4 +210,4 @@ for f in "$ROOT"/site/AppData/*; do [ -e "$APPDATA$(basename "$f")" ] || cp "$f"
 
 sed "s#@APP_DATA_FOLDER@#${APPDATA//#/\\#}#g" "$ROOT/site/web.config" > "$SITE/web.config"
 
-echo "layout.sh: $SITE: $n_gen compiled pages/controls, $n_markup markup files, $n_ashx handlers$([ -f "$SITE/bin/App_global.asax.compiled" ] && echo ", global.asax")" >&2
+echo "layout.sh: $SITE: $n_gen compiled pages/controls, $n_markup markup files, $n_ashx handlers, $n_img placeholder images$([ -f "$SITE/bin/App_global.asax.compiled" ] && echo ", global.asax")" >&2
