@@ -171,9 +171,9 @@ cp -r "$NM"/jquery-ui/dist/themes/base/{jquery-ui.css,images} "$SITE/skins/defau
 cp -r "$ROOT/site/js" "$ROOT/site/skins" "$ROOT/stubs/js" "$ROOT/stubs/skins" "$SITE/"
 
 # Placeholder images: a flat grey square for every image name the code uses, of the size its name gives (ico16_… is
-# 16 px, 16 px where the name gives none), and the menu's ico48_<NavItems member>.png; LogoBig.jpg stays the
-# configuration page's. One small PNG per size, copied under each name (.gif and .ico included: browsers read the
-# content). skins/default/dev/bg_db.png is the settings page's background.
+# 16 px, 16 px where the name gives none), the help icon of each language and the menu's ico48_<NavItems member>.png;
+# LogoBig.jpg stays the configuration page's. One small PNG per size, copied under each name (.gif and .ico included:
+# browsers read the content). skins/default/dev/bg_db.png is the settings page's background.
 declare -A png=(
   [12]=iVBORw0KGgoAAAANSUhEUgAAAAwAAAAMCAAAAABzHgM7AAAAD0lEQVR42mOYiQQYBhcHADsCVhGRLT6NAAAAAElFTkSuQmCC
   [16]=iVBORw0KGgoAAAANSUhEUgAAABAAAAAQCAAAAAA6mKC9AAAAD0lEQVR42mOYiQYYRrYAAE3PmQHGauWJAAAAAElFTkSuQmCC
@@ -190,6 +190,7 @@ while IFS= read -r name; do
   cp "$IMG/.grey$size.png" "$IMG/$name"
   n_img=$((n_img + 1))
 done < <({ grep -rhoIE --include='*.vb' --include='*.as[cp]x' --include='*.master' "[A-Za-z0-9_]+\.(png|gif|ico)" "$ROOT"/0*/src "$ROOT/lib" "$ROOT/013_AutoprovLibsv2"
+           printf '%s\n' ico32_help_1031.png ico32_help_1033.png   # x32.format_help, filled with the language (LCID)
            awk '/Enum NavItems/ { f = 1; next } f && /End Enum/ { exit } f && NF { print "ico48_" $1 ".png" }' "$ROOT/023_ASP/src/mp_editor.master.vb"
          } | tr -d '\r' | sort -u)
 rm -f "$IMG"/.grey*.png
