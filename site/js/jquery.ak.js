@@ -47,15 +47,15 @@
         });
     };
 
-    // A message dialog, green when success and red otherwise; it closes by itself after the seconds given (when above 0).
-    window.akDialogShow = function (html, success, seconds) {
-        var box = $('<div class="akDialog"></div>').html(html).css('color', success ? 'green' : '#c00000').appendTo('body');
+    // A message dialog; with autoClose it closes by itself after the seconds given (3 when none are given).
+    window.akDialogShow = function (html, autoClose, seconds) {
+        var box = $('<div class="akDialog"></div>').html(html).appendTo('body');
         box.dialog({
             modal: true, width: 400,
             buttons: { 'OK': function () { $(this).dialog('close'); } },
             close: function () { box.remove(); }
         });
-        if (seconds > 0) setTimeout(function () { if (box.is(':ui-dialog') && box.dialog('isOpen')) box.dialog('close'); }, seconds * 1000);
+        if (autoClose) setTimeout(function () { if (box.is(':ui-dialog') && box.dialog('isOpen')) box.dialog('close'); }, (seconds || 3) * 1000);
         return box;
     };
 
