@@ -358,11 +358,7 @@ Public Class LicensingTests
         Dim newKey = Regex.Match(Shown(r), "[0-9A-F]{5}-[0-9A-F]{5}-[0-9A-F]{5}-[0-9A-F]{5}").Value
         Assert.NotEqual("", newKey)
         Assert.NotEqual(Formatted(key), newKey)
-<<<<<<< HEAD
-        Click(b, p & "btn_save", New Dictionary(Of String, String) From {{p & "tbox_licenseDate", "16.8.2023"}, {p & "tbox_licenseCounter", "3"}, {p & "tbox_params", "seats=3"}})
-=======
-        b.PostBack(Click(p & "btn_save", New Dictionary(Of String, String) From {{p & "tbox_licenseDate", "01.02.2023"}, {p & "tbox_licenseCounter", "3"}, {p & "tbox_params", "seats=3"}}))
->>>>>>> i13
+        b.PostBack(Click(p & "btn_save", New Dictionary(Of String, String) From {{p & "tbox_licenseDate", "16.8.2023"}, {p & "tbox_licenseCounter", "3"}, {p & "tbox_params", "seats=3"}}))
         Dim row = SQL2.SELECT_ROW_FROM_TABLE(TestDb.Table(dbTables.LicenseKeys), guid, "GUID")
         Assert.Equal(newKey.Replace("-", ""), CStr(row("LicenseKey")))
         Assert.Equal(3, CInt(row("LicenseCounter")))
@@ -370,13 +366,8 @@ Public Class LicensingTests
         Assert.Equal(New Date(2023, 8, 16), CDate(row("LicenseDate")).Date)
         Assert.Equal("seats=3", AutoprovLibs.v2.Queries2.Licensing.GetLicenseKeyParams(guid))
 
-<<<<<<< HEAD
         ' Saved with no params, the key's params are removed; a date as the page shows it (no leading zeros) keeps its day and month.
-        Click(b, p & "btn_save", New Dictionary(Of String, String) From {{p & "tbox_licenseDate", "5.3.2024"}, {p & "tbox_licenseCounter", "3"}, {p & "tbox_params", ""}})
-=======
-        ' Saved with no params, the key's params are removed.
-        b.PostBack(Click(p & "btn_save", New Dictionary(Of String, String) From {{p & "tbox_licenseDate", "01.02.2023"}, {p & "tbox_licenseCounter", "3"}, {p & "tbox_params", ""}}))
->>>>>>> i13
+        b.PostBack(Click(p & "btn_save", New Dictionary(Of String, String) From {{p & "tbox_licenseDate", "5.3.2024"}, {p & "tbox_licenseCounter", "3"}, {p & "tbox_params", ""}}))
         Assert.Equal(0, LicensingData.Count(dbTables.keysLicenseCodesParams, "LicenseCodeGUID", guid))
         Assert.Equal(New Date(2024, 3, 5), CDate(SQL2.SELECT_ROW_FROM_TABLE(TestDb.Table(dbTables.LicenseKeys), guid, "GUID")("LicenseDate")).Date)
     End Sub
@@ -559,24 +550,15 @@ Public Class LicensingTests
 
     <Fact>
     Public Sub BrowserDrivenBillingPageOpensForTheRightsItNeeds()
-<<<<<<< HEAD
         ' J57: the page opens with the calculation rights, with the script that calculates in the browser, and is refused without them.
-        Dim b = SignedIn(False, Enums.AgentType.Admin, "131;132")
-        Dim r = b.Get("/editor/licensing/licenseCalculationBIS.aspx")
-        Assert.Equal(200, r.Status)
-        Assert.DoesNotContain("You are not allowed to see this page!", r.Text)
-        Assert.Contains("/handlers/licensing/licenseCalculation.ashx", r.Text)
-        Assert.Contains("var arrHardCopies = new Array();", r.Text)
-        Assert.Contains("You are not allowed to see this page!", SignedIn(False, Enums.AgentType.Admin, "121").Get("/editor/licensing/licenseCalculationBIS.aspx").Text)
-=======
-        ' J57: the work-in-progress page opens with the calculation rights, and is refused without them.
         Licensed(False)
         Dim b = SignedIn(Enums.AgentType.Admin, "131;132")
         Dim r = b.Get("/editor/licensing/licenseCalculationBIS.aspx")
         Assert.Equal(200, r.Status)
         Assert.DoesNotContain("You are not allowed to see this page!", r.Text)
+        Assert.Contains("/handlers/licensing/licenseCalculation.ashx", r.Text)
+        Assert.Contains("var arrHardCopies = new Array();", r.Text)
         Assert.Contains("You are not allowed to see this page!", SignedIn(Enums.AgentType.Admin, "121").Get("/editor/licensing/licenseCalculationBIS.aspx").Text)
->>>>>>> i13
     End Sub
 
     <Theory>
