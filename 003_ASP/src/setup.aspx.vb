@@ -310,7 +310,7 @@ Partial Public Class editor_phone_params_setup
         ' A custom setup template applies only to branded schemes.
         Dim customTemplate As String = CStr(IIf(isBrand, Params.GetParamValue(schemeParams, "\CompilerValue\SetupTemplate", Params.paramsListDelimiter.doubleQuote), ""))
 
-        Dim infoVersion As SoftwareNEW.TemplateFileInfo = SoftwareNEW.GetVersionInfo(schemeBrandName, setupTemplate, alternativeSetup, customTemplate)
+        Dim infoVersion As AutoprovLibs.v2.Structures.SoftwareTemplateFileInfo = SoftwareNEW.GetVersionInfo(schemeBrandName, setupTemplate, alternativeSetup, customTemplate)
 
         Dim exceptionError As Exception = Nothing
         apr = Nothing

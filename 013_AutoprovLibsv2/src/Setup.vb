@@ -1,4 +1,4 @@
-' Builds a scheme's softphone setup: the brand's setup template of the app-data Templates folder (HelpersAutoprov.SoftwareNEW.TemplateFileInfo)
+' Builds a scheme's softphone setup: the brand's setup template of the app-data Templates folder (Structures.SoftwareTemplateFileInfo)
 ' with the setup's params (APR, HelpersAutoprov.Software.GenerateAPR) appended after it, followed by the APR's length (4 bytes,
 ' little-endian) and the marker "APR!", which is where the setup reads its params from on its first start.
 ' Stand-ins for the vendor's own tools, which are not to be had here: SignSoftware (code signing) signs nothing and leaves
@@ -34,7 +34,7 @@ Partial Public Class Setup
     ''' generated already carries the scheme's params.
     ''' </summary>
     Public Shared Function BuildSoftwarePackage(packageType As SoftwarePackageType, schemeGUID As String, isBrand As Boolean, brandName As String,
-                                                fileName As String, archiveName As String, softwarePath As String, info As HelpersAutoprov.SoftwareNEW.TemplateFileInfo,
+                                                fileName As String, archiveName As String, softwarePath As String, info As Structures.SoftwareTemplateFileInfo,
                                                 apr As Byte(), schemeParams As String, signSoftware As Boolean, outputType As OutputType,
                                                 ByRef fileNameOut As String, ByRef zipFile As Byte(), ByRef exceptionError As Exception) As Boolean
         Try

@@ -1,28 +1,18 @@
 ' The application's helper library (HelpersAutoprov): the setup template a build of a scheme's softphone uses.
 Imports System.Configuration
 
-Namespace HelpersAutoprov
+Namespace Global.HelpersAutoprov
 
     Partial Public Class SoftwareNEW
-
-        ''' <summary>A setup template file of the app-data Templates folder (TemplatePath "" when none was found) and its version.</summary>
-        Public Class TemplateFileInfo
-            Public TemplatePath As String = ""
-            Public Version As String = ""
-            Public Build As String = ""
-            Public SoftwareVersionInt As Integer
-            ''' <summary>Templates from 8.5.0 on can be packed as MSI.</summary>
-            Public MSIEnabled As Boolean
-        End Class
 
         ''' <summary>
         ''' The template a build uses, from the Templates folder of the app-data folder: the file named by customTemplate or else by
         ''' alternativeSetup when it exists there; otherwise the brand's templates (&lt;brandName&gt;*.exe), the one whose
         ''' "Version/Build" (product version / file version) is setupTemplate, or the highest version when setupTemplate is empty.
         ''' </summary>
-        Public Shared Function GetVersionInfo(brandName As String, setupTemplate As String, alternativeSetup As String, customTemplate As String) As TemplateFileInfo
+        Public Shared Function GetVersionInfo(brandName As String, setupTemplate As String, alternativeSetup As String, customTemplate As String) As AutoprovLibs.v2.Structures.SoftwareTemplateFileInfo
             Dim folder As String = ConfigurationManager.AppSettings("APP_DATA_FOLDER") & "Templates\"
-            Dim info As New TemplateFileInfo
+            Dim info As New AutoprovLibs.v2.Structures.SoftwareTemplateFileInfo
             Dim files As New List(Of String)
             For Each name As String In {customTemplate, alternativeSetup}
                 If name > "" AndAlso IO.File.Exists(folder & name) Then files.Add(folder & name) : setupTemplate = "" : Exit For
@@ -36,7 +26,7 @@ Namespace HelpersAutoprov
                 If setupTemplate > "" AndAlso (version <> Trim(wanted(0)) OrElse (wanted.Length > 1 AndAlso build <> Trim(wanted(1)))) Then Continue For
                 Dim versionInt As Integer = SoftwareVersionToInteger(version)
                 If info.TemplatePath = "" OrElse versionInt > info.SoftwareVersionInt OrElse (versionInt = info.SoftwareVersionInt AndAlso Val(build) > Val(info.Build)) Then
-                    info = New TemplateFileInfo With {.TemplatePath = file, .Version = version, .Build = build, .SoftwareVersionInt = versionInt,
+                    info = New AutoprovLibs.v2.Structures.SoftwareTemplateFileInfo With {.TemplatePath = file, .Version = version, .Build = build, .SoftwareVersionInt = versionInt,
                                                       .MSIEnabled = versionInt >= SoftwareVersionToInteger("8.5.0")}
                 End If
             Next

@@ -1,7 +1,8 @@
-' The application's helper library (HelpersAutoprov): software template versions.
-Namespace HelpersAutoprov
+' The application's helper library (HelpersAutoprov): software template versions. In this project, beside the
+' Structures.SoftwareTemplateFileInfo that GetVersionInfo gives.
+Namespace Global.HelpersAutoprov
 
-    Public Class SoftwareNEW
+    Partial Public Class SoftwareNEW
 
         ''' <summary>"major.minor.build" as one comparable number (major*1000000 + minor*1000 + build);
         ''' missing or non-numeric parts count as 0.</summary>
