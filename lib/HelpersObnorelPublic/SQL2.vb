@@ -1,5 +1,4 @@
-' HelpersObnorelPublic.SQL2: the maker's SQL access library (also reached as HelpersTerziusPublic.SQL2),
-' written from its callers. It runs on the current database connection through Devart.Data.Universal
+' HelpersObnorelPublic.SQL2: the maker's SQL access library, written from its callers. It runs on the current database connection through Devart.Data.Universal
 ' (UniConnection/UniCommand/UniDataAdapter). Where it builds SQL itself, the values it is handed go in
 ' as command parameters; a WHERE text or SQL handed in by the caller runs as given. Reads throw on a
 ' database error; the writes that answer a Boolean answer False instead. A field whose value is Nothing

@@ -22,18 +22,8 @@ function radWin_Open(url, title, width, height, element) {
 }")
         End Sub
 
-        ''' <summary>Scripts for a page shown in a window: radWin_GetRadWindow() and radWin_Close(argument).</summary>
+        ''' <summary>Registers nothing: a page shown in a window calls only the scripts of SetResizeFrameScript.</summary>
         Public Shared Sub SetRadWindowScripts()
-            PageResources.RegisterScript("radWin_Scripts", "
-function radWin_GetRadWindow() {
-    if (window.radWindow) return window.radWindow;
-    if (window.frameElement && window.frameElement.radWindow) return window.frameElement.radWindow;
-    return null;
-}
-function radWin_Close(argument) {
-    var win = radWin_GetRadWindow();
-    if (win) win.close(argument);
-}")
         End Sub
 
         ''' <summary>radWin_ResizeFrame() / resizeFrame(): the window the page is shown in gets the page's height; radWin_ResizeFrameTo(height) a given one.</summary>
