@@ -26,7 +26,7 @@ Namespace Global.HelpersAutoprov
                 If setupTemplate > "" AndAlso (version <> Trim(wanted(0)) OrElse (wanted.Length > 1 AndAlso build <> Trim(wanted(1)))) Then Continue For
                 Dim versionInt As Integer = SoftwareVersionToInteger(version)
                 If info.TemplatePath = "" OrElse versionInt > info.SoftwareVersionInt OrElse (versionInt = info.SoftwareVersionInt AndAlso Val(build) > Val(info.Build)) Then
-                    info = New AutoprovLibs.v2.Structures.SoftwareTemplateFileInfo With {.TemplatePath = file, .Version = version, .Build = build, .SoftwareVersionInt = versionInt,
+                    info = New AutoprovLibs.v2.Structures.SoftwareTemplateFileInfo With {.TemplatePath = file, .Build = build, .SoftwareVersionInt = versionInt,
                                                       .MSIEnabled = versionInt >= SoftwareVersionToInteger("8.5.0")}
                 End If
             Next

@@ -4,7 +4,6 @@ Partial Public Class Structures
 
   Public Class SoftwareTemplateFileInfo
     Public TemplatePath As String = ""
-    Public Version As String = ""
     Public Build As String = ""
     Public SoftwareVersionInt As Integer
     ''' <summary>Templates from 8.5.0 on can be packed as MSI.</summary>
