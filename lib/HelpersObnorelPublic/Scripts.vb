@@ -10,7 +10,6 @@ Namespace HelpersObnorelPublic
             ''' <summary>The HTTP method of a jQuery request (see jQuery.jQueryAjax).</summary>
             Public Enum reqType
                 post = 5
-                [get] = 10
             End Enum
         End Class
 
