@@ -30,13 +30,9 @@ Public Class UniCommand
     Public Property Transaction As DbTransaction
     Public ReadOnly Property Parameters As New UniParameterCollection
 
-    Public Sub New(commandText As String, connection As UniConnection)
+    Public Sub New(commandText As String, connection As UniConnection, transaction As DbTransaction)
         Me.CommandText = commandText
         Me.Connection = connection
-    End Sub
-
-    Public Sub New(commandText As String, connection As UniConnection, transaction As DbTransaction)
-        Me.New(commandText, connection)
         Me.Transaction = transaction
     End Sub
 

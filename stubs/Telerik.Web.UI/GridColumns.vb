@@ -301,9 +301,6 @@ Public Class GridButtonColumn
                 Dim b As New ImageButton With {.CommandName = commandName, .CommandArgument = commandArgument, .ImageUrl = imageUrl,
                     .AlternateText = text, .ToolTip = text, .CausesValidation = causesValidation, .OnClientClick = script}
                 Return b
-            Case GridButtonColumnType.PushButton
-                Return New Button With {.CommandName = commandName, .CommandArgument = commandArgument, .Text = text,
-                    .CausesValidation = causesValidation, .OnClientClick = script}
             Case Else
                 Return New LinkButton With {.CommandName = commandName, .CommandArgument = commandArgument, .Text = If(text > "", text, commandName),
                     .CausesValidation = causesValidation, .OnClientClick = script}
@@ -395,12 +392,6 @@ Public Class GridColumnCollection
             If String.Equals(c.UniqueName, uniqueName, StringComparison.OrdinalIgnoreCase) Then Return c
         Next
         Return Nothing
-    End Function
-
-    Public Function FindByUniqueName(uniqueName As String) As GridColumn
-        Dim c As GridColumn = FindByUniqueNameSafe(uniqueName)
-        If c Is Nothing Then Throw New InvalidOperationException("Cannot find a column with UniqueName '" & uniqueName & "'")
-        Return c
     End Function
 End Class
 

@@ -31,21 +31,19 @@ End Class
 
 Public Class GridCommandEventArgs
     Inherits CommandEventArgs
-    Public Sub New(item As GridItem, commandSource As Object, args As CommandEventArgs)
+    Public Sub New(item As GridItem, args As CommandEventArgs)
         MyBase.New(args)
         Me.Item = item
-        Me.CommandSource = commandSource
     End Sub
     Public ReadOnly Property Item As GridItem
-    Public ReadOnly Property CommandSource As Object
     ''' <summary>Set by a handler to stop the grid's own action for the command (edit, update, insert, page…).</summary>
     Public Property Canceled As Boolean
 End Class
 
 Public Class GridPageChangedEventArgs
     Inherits GridCommandEventArgs
-    Public Sub New(item As GridItem, commandSource As Object, args As CommandEventArgs, newPageIndex As Integer)
-        MyBase.New(item, commandSource, args)
+    Public Sub New(item As GridItem, args As CommandEventArgs, newPageIndex As Integer)
+        MyBase.New(item, args)
         Me.NewPageIndex = newPageIndex
     End Sub
     Public ReadOnly Property NewPageIndex As Integer
@@ -53,8 +51,8 @@ End Class
 
 Public Class GridPageSizeChangedEventArgs
     Inherits GridCommandEventArgs
-    Public Sub New(item As GridItem, commandSource As Object, args As CommandEventArgs, newPageSize As Integer)
-        MyBase.New(item, commandSource, args)
+    Public Sub New(item As GridItem, args As CommandEventArgs, newPageSize As Integer)
+        MyBase.New(item, args)
         Me.NewPageSize = newPageSize
     End Sub
     Public ReadOnly Property NewPageSize As Integer
@@ -66,20 +64,17 @@ Public Class GridDetailTableDataBindEventArgs
         Me.DetailTableView = detailTableView
     End Sub
     Public ReadOnly Property DetailTableView As GridTableView
-    Public Property Canceled As Boolean
 End Class
 
 ''' <summary>One change of a batch-edited table: an inserted, updated or deleted row.</summary>
 Public Class GridBatchEditingCommand
-    Friend Sub New(type As GridBatchEditingCommandType, ownerTableView As GridTableView, item As GridDataItem, newValues As Hashtable)
+    Friend Sub New(type As GridBatchEditingCommandType, ownerTableView As GridTableView, newValues As Hashtable)
         Me.Type = type
         Me.OwnerTableView = ownerTableView
-        Me.Item = item
         Me.NewValues = newValues
     End Sub
     Public ReadOnly Property Type As GridBatchEditingCommandType
     Public ReadOnly Property OwnerTableView As GridTableView
-    Public ReadOnly Property Item As GridDataItem
     Public ReadOnly Property NewValues As Hashtable
 End Class
 
@@ -89,5 +84,4 @@ Public Class GridBatchEditingEventArgs
         Me.Commands = commands
     End Sub
     Public ReadOnly Property Commands As List(Of GridBatchEditingCommand)
-    Public Property Canceled As Boolean
 End Class

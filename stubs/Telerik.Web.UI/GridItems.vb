@@ -96,7 +96,7 @@ Public MustInherit Class GridItem
 
     Protected Overrides Function OnBubbleEvent(source As Object, args As EventArgs) As Boolean
         If TypeOf args Is CommandEventArgs AndAlso Not TypeOf args Is GridCommandEventArgs Then
-            RaiseBubbleEvent(Me, New GridCommandEventArgs(Me, source, DirectCast(args, CommandEventArgs)))
+            RaiseBubbleEvent(Me, New GridCommandEventArgs(Me, DirectCast(args, CommandEventArgs)))
             Return True
         End If
         Return False

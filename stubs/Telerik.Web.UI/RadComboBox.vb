@@ -14,7 +14,6 @@ Public Class RadComboBoxItem
         Me.Text = text
         Me.Value = value
     End Sub
-    Public Property Enabled As Boolean = True
 End Class
 
 Public Class RadComboBoxItemCollection

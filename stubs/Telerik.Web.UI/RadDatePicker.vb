@@ -160,12 +160,6 @@ Public Class RadCalendar
         End Get
     End Property
 
-    Public ReadOnly Property SelectedDates As RadDateCollection
-        Get
-            Return _selectedDates
-        End Get
-    End Property
-
     Public Property SelectedDate As Date
         Get
             Return If(_selectedDates.Count > 0, _selectedDates(0).Date, Date.MinValue)

@@ -243,7 +243,7 @@ Public Class RadGrid
             item = FindItemByPath(path)
         End If
         If item Is Nothing Then Return
-        HandleCommand(New GridCommandEventArgs(item, Me, New CommandEventArgs(command, argument)))
+        HandleCommand(New GridCommandEventArgs(item, New CommandEventArgs(command, argument)))
     End Sub
 
     Protected Overrides Function OnBubbleEvent(source As Object, args As EventArgs) As Boolean
@@ -257,7 +257,7 @@ Public Class RadGrid
         If String.IsNullOrEmpty(e.CommandName) Then Return
         Dim view As GridTableView = e.Item.OwnerTableView
         If e.CommandName = PageCommandName Then
-            Dim pe As New GridPageChangedEventArgs(e.Item, e.CommandSource, e, NewPageIndex(view, CStr(e.CommandArgument)))
+            Dim pe As New GridPageChangedEventArgs(e.Item, e, NewPageIndex(view, CStr(e.CommandArgument)))
             RaiseEvent ItemCommand(Me, pe)
             If pe.Canceled Then Return
             RaiseEvent PageIndexChanged(Me, pe)
@@ -269,7 +269,7 @@ Public Class RadGrid
         If e.CommandName = ChangePageSizeCommandName Then
             Dim size As Integer
             If Not Integer.TryParse(CStr(e.CommandArgument), size) OrElse size < 1 Then Return
-            Dim se As New GridPageSizeChangedEventArgs(e.Item, e.CommandSource, e, size)
+            Dim se As New GridPageSizeChangedEventArgs(e.Item, e, size)
             RaiseEvent ItemCommand(Me, se)
             If se.Canceled Then Return
             RaiseEvent PageSizeChanged(Me, se)
@@ -313,7 +313,6 @@ Public Class RadGrid
                 CollectBatchCommands(_master, commands)
                 Dim be As New GridBatchEditingEventArgs(commands)
                 RaiseEvent BatchEditCommand(Me, be)
-                If be.Canceled Then Return
                 ResetInserts(_master)
                 RequestRebind(GridRebindReason.PostBackEvent)
         End Select
@@ -343,7 +342,7 @@ Public Class RadGrid
                 If dataItem.IsInsertItem Then
                     Dim values As New Hashtable
                     dataItem.ExtractValues(values)
-                    commands.Add(New GridBatchEditingCommand(GridBatchEditingCommandType.Insert, view, dataItem, values))
+                    commands.Add(New GridBatchEditingCommand(GridBatchEditingCommandType.Insert, view, values))
                     Continue For
                 End If
                 Dim original As Hashtable = If(dataItem.OriginalValues, New Hashtable)
@@ -353,7 +352,7 @@ Public Class RadGrid
                     If Not newValues.ContainsKey(k.Key) Then newValues(k.Key) = k.Value
                 Next
                 If dataItem.MarkedForDeletion Then
-                    commands.Add(New GridBatchEditingCommand(GridBatchEditingCommandType.Delete, view, dataItem, newValues))
+                    commands.Add(New GridBatchEditingCommand(GridBatchEditingCommandType.Delete, view, newValues))
                     Continue For
                 End If
                 Dim current As New Hashtable
@@ -363,7 +362,7 @@ Public Class RadGrid
                     If Not DataFields.SameValue(k.Value, original(k.Key)) Then changed = True
                     newValues(k.Key) = k.Value
                 Next
-                If changed Then commands.Add(New GridBatchEditingCommand(GridBatchEditingCommandType.Update, view, dataItem, newValues))
+                If changed Then commands.Add(New GridBatchEditingCommand(GridBatchEditingCommandType.Update, view, newValues))
             ElseIf TypeOf item Is GridNestedViewItem Then
                 For Each v As GridTableView In DirectCast(item, GridNestedViewItem).Views
                     CollectBatchCommands(v, commands)
