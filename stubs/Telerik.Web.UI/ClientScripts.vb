@@ -51,8 +51,7 @@ Friend Module ClientScripts
   /* ajax manager: a full postback that raises its AjaxRequest event */
   T.ajaxManager = function (id, uniqueId) {
     return T.add(id, {
-      ajaxRequest: function (arg) { post(uniqueId, arg); },
-      ajaxRequestWithTarget: function (target, arg) { post(target, arg); }
+      ajaxRequest: function (arg) { post(uniqueId, arg); }
     });
   };
 
@@ -117,13 +116,11 @@ Friend Module ClientScripts
     this._build();
     if (this._overlay) this._overlay.style.display = '';
     this._box.style.display = '';
-    this._visible = true;
     if (this._manager) this._manager._active = this;
     this.center();
     return this;
   };
   Win.prototype.setUrl = function (u) { this._url = u; this._build(); this._frame.src = u; };
-  Win.prototype.get_navigateUrl = function () { return this._url; };
   Win.prototype.reload = function () {
     if (!this._frame) return;
     try { this._frame.contentWindow.location.reload(); } catch (e) { this._frame.src = this._url; }
@@ -132,13 +129,8 @@ Friend Module ClientScripts
   Win.prototype.setSize = function (w, h) { if (w) this._w = w; if (h) this._h = h; this._size(); };
   Win.prototype.set_width = function (w) { this._w = w; this._size(); };
   Win.prototype.set_height = function (h) { this._h = h; this._size(); };
-  Win.prototype.get_width = function () { return this._w; };
   Win.prototype.get_height = function () { return this._h; };
   Win.prototype.set_title = function (t) { this._title = t || ''; if (this._titleEl) this._titleEl.innerHTML = this._title; };
-  Win.prototype.get_title = function () { return this._title; };
-  Win.prototype.get_id = function () { return this.cfg.id; };
-  Win.prototype.get_name = function () { return this.cfg.name; };
-  Win.prototype.isVisible = function () { return !!this._visible; };
   Win.prototype.center = function () {
     if (!this._box) return;
     var vw = window.innerWidth || document.documentElement.clientWidth;
@@ -156,7 +148,6 @@ Friend Module ClientScripts
     }
     if (this._box) this._box.style.display = 'none';
     if (this._overlay) this._overlay.style.display = 'none';
-    this._visible = false;
     if (this.cfg.destroyOnClose && this._box) {
       this._box.parentNode.removeChild(this._box);
       if (this._overlay) this._overlay.parentNode.removeChild(this._overlay);
@@ -176,8 +167,6 @@ Friend Module ClientScripts
     }
     return null;
   };
-  Manager.prototype.getWindowByName = Manager.prototype.getWindowById;
-  Manager.prototype.get_windows = function () { return this._windows; };
   Manager.prototype.open = function (url, name) {
     var w = name ? this.getWindowById(name) : null;
     if (!w) w = this._windows[0];
@@ -196,33 +185,22 @@ Friend Module ClientScripts
     return m;
   };
   window.GetRadWindowManager = function () { return managers.length ? managers[managers.length - 1] : null; };
-  window.radopen = function (url, name) { var m = window.GetRadWindowManager(); return m ? m.open(url, name) : null; };
 
   /* combo box: a select element */
   T.combo = function (cfg) {
     var sel = document.getElementById(cfg.selectId);
     function item(o) {
-      return o ? { get_value: function () { return o.value; }, get_text: function () { return o.text; },
-                   get_index: function () { return o.index; }, select: function () { sel.selectedIndex = o.index; } } : null;
+      return o ? { get_value: function () { return o.value; }, get_text: function () { return o.text; } } : null;
     }
     var obj = {
       get_value: function () { return sel ? sel.value : ''; },
       get_text: function () { var o = sel ? sel.options[sel.selectedIndex] : null; return o ? o.text : ''; },
       get_selectedItem: function () { return sel ? item(sel.options[sel.selectedIndex]) : null; },
-      get_selectedIndex: function () { return sel ? sel.selectedIndex : -1; },
       findItemByValue: function (v) {
         if (!sel) return null;
         for (var i = 0; i < sel.options.length; i++) if (sel.options[i].value == v) return item(sel.options[i]);
         return null;
-      },
-      findItemByText: function (t) {
-        if (!sel) return null;
-        for (var i = 0; i < sel.options.length; i++) if (sel.options[i].text == t) return item(sel.options[i]);
-        return null;
-      },
-      get_element: function () { return sel; },
-      enable: function () { if (sel) sel.disabled = false; },
-      disable: function () { if (sel) sel.disabled = true; }
+      }
     };
     if (sel) {
       var last = sel.selectedIndex;
@@ -250,17 +228,13 @@ Friend Module ClientScripts
     var names = ['January','February','March','April','May','June','July','August','September','October','November','December'];
     var obj = {
       set_autoPostBack: function (b) { auto = !!b; },
-      get_autoPostBack: function () { return auto; },
-      selectDates: function (list) { if (list && list.length) { sel = list[0]; view = [sel[0], sel[1]]; } draw(); },
-      selectDate: function (t) { obj.selectDates([t]); },
-      get_selectedDates: function () { return sel ? [sel] : []; },
-      navigateToDate: function (t) { view = [t[0], t[1]]; draw(); }
+      selectDates: function (list) { if (list && list.length) { sel = list[0]; view = [sel[0], sel[1]]; } draw(); }
     };
     function pick(y, m, d) {
       var t = [y, m, d];
       var click = T.fn(cfg.onDateClick);
       if (click) {
-        var a = T.args({ get_renderDay: function () { return { get_date: function () { return t; } }; } });
+        var a = T.args({});
         click(obj, a);
         if (a.get_cancel()) return;
       }
@@ -308,14 +282,10 @@ Friend Module ClientScripts
       return li ? {
         get_value: function () { return li.hasAttribute('data-value') ? li.getAttribute('data-value') : null; },
         set_value: function (v) { li.setAttribute('data-value', v == null ? '' : String(v)); },
-        get_text: function () { return li.getAttribute('data-text'); },
         get_attributes: function () {
           return { getAttribute: function (n) { return li.getAttribute('data-a-' + String(n).toLowerCase()); },
                    setAttribute: function (n, v) { li.setAttribute('data-a-' + String(n).toLowerCase(), v); } };
-        },
-        get_expanded: function () { var u = child(li); return !!u && u.style.display !== 'none'; },
-        set_expanded: function (b) { var u = child(li); if (u) u.style.display = b ? '' : 'none'; },
-        get_element: function () { return li; }
+        }
       } : null;
     }
     function child(li) { for (var i = 0; i < li.childNodes.length; i++) if (li.childNodes[i].tagName === 'UL') return li.childNodes[i]; return null; }
@@ -325,10 +295,7 @@ Friend Module ClientScripts
         var l = all();
         for (var i = 0; i < l.length; i++) if (l[i].getAttribute('data-a-' + String(n).toLowerCase()) == v) return node(l[i]);
         return null;
-      },
-      findNodeByText: function (t) { var l = all(); for (var i = 0; i < l.length; i++) if (l[i].getAttribute('data-text') == t) return node(l[i]); return null; },
-      findNodeByValue: function (v) { var l = all(); for (var i = 0; i < l.length; i++) if (l[i].getAttribute('data-value') == v) return node(l[i]); return null; },
-      get_selectedNode: function () { var l = all(); for (var i = 0; i < l.length; i++) if (/ rtSelected/.test(' ' + l[i].className)) return node(l[i]); return null; }
+      }
     };
     if (host) host.onclick = function (e) {
       e = e || window.event;
@@ -344,7 +311,7 @@ Friend Module ClientScripts
       var n = node(li);
       var clicking = T.fn(cfg.clicking);
       if (clicking) {
-        var a = T.args({ get_node: function () { return n; }, get_domEvent: function () { return e; } });
+        var a = T.args({ get_node: function () { return n; } });
         clicking(obj, a);
         if (a.get_cancel()) return;
       }
@@ -360,12 +327,7 @@ Friend Module ClientScripts
     var host = document.getElementById(cfg.id), hid = document.getElementById(cfg.hiddenId);
     var links = [];
     if (host) { var a = host.getElementsByTagName('a'); for (var i = 0; i < a.length; i++) if (/rtsLink/.test(a[i].className)) links.push(a[i]); }
-    function tab(i) { var l = links[i]; return l ? { get_index: function () { return i; }, get_text: function () { return l.getAttribute('data-text'); }, get_value: function () { return l.getAttribute('data-value'); } } : null; }
-    var obj = {
-      get_selectedIndex: function () { return hid ? parseInt(hid.value, 10) : -1; },
-      set_selectedIndex: function (i) { select(i); },
-      get_selectedTab: function () { return tab(obj.get_selectedIndex()); }
-    };
+    var obj = {};
     function select(i) {
       if (hid) hid.value = i;
       for (var j = 0; j < links.length; j++) {
@@ -377,7 +339,7 @@ Friend Module ClientScripts
         if (v) v.style.display = (k === i) ? '' : 'none';
       }
       var f = T.fn(cfg.onSelected);
-      if (f) f(obj, T.args({ get_tab: function () { return tab(i); } }));
+      if (f) f(obj, T.args({}));
     }
     for (var n = 0; n < links.length; n++) (function (i) { links[i].onclick = function () { select(i); return false; }; })(n);
     return T.add(cfg.id, obj);

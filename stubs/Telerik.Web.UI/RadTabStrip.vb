@@ -116,7 +116,6 @@ Public Class RadTabStrip
             writer.RenderBeginTag(HtmlTextWriterTag.Li)
             writer.AddAttribute(HtmlTextWriterAttribute.Href, "#")
             writer.AddAttribute(HtmlTextWriterAttribute.Class, "rtsLink")
-            writer.AddAttribute("data-text", tab.Text)
             writer.AddAttribute("data-value", tab.Value)
             writer.RenderBeginTag(HtmlTextWriterTag.A)
             writer.Write(tab.Text)

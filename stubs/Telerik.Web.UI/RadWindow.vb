@@ -1,5 +1,5 @@
 ' Stand-in for Telerik UI for ASP.NET AJAX's RadWindowManager and RadWindow: the manager hands its windows
-' to the client part, where GetRadWindowManager().open(url) / radopen(url) show a window as a positioned
+' to the client part, where GetRadWindowManager().open(url) shows a window as a positioned
 ' box with an iframe; window.frameElement.radWindow inside the iframe is the window object (close(arg),
 ' setUrl, set_width/set_height, center, get_contentFrame, BrowserWindow). OnClientBeforeClose is called
 ' with an argument whose get_argument() returns the value given to close().
