@@ -17,8 +17,7 @@ Public Class StaticFilesTests
         Harness.Invoke(GetType(Site), "UseTestDatabase")
         Dim sid = Common.NewGUID(32)
         Assert.True(AutoprovLibs.v2.Queries2.Schemes.Save(sid, "Static " & sid.Substring(0, 6), 1, 0, "", 0, 30, 0, AutoprovConsts.Polls.None, 1, "", 0, "", 0, New Date(1899, 12, 31), 0, 0, 0, 0, 0, AutoprovConsts.fetchUrlSequence.PrimaryServer, 0, True))
-        Dim signedIn = Harness.Browser()
-        signedIn.Invoke(GetType(Site), "SignIn", Common.NewGUID(32), Enums.AgentType.SuperAdmin, "", sid)
+        Dim b = SignedIn(Enums.AgentType.SuperAdmin, "", sid)
 
         Dim missing As New List(Of String)
         For Each page In {"/editor/builder/login.aspx", "/editor/wizard/wizard.aspx", "/editor/builder/popupLoading.aspx",
@@ -26,7 +25,7 @@ Public Class StaticFilesTests
                           "/editor/phone_params/accounts.aspx?sid=" & sid, "/editor/phone_params/contacts.aspx?sid=" & sid,
                           "/editor/phone_params/paramsEditor.aspx?sid=" & sid, "/editor/stats/statsPollingScheme.aspx?sid=" & sid,
                           "/editor/stats/statsPollingAll.aspx", "/editor/licensing/licenseStats.aspx", "/temp_dev/schemes/kendoSchemes.aspx"}
-            Dim r = If(page Like "*/login.aspx" OrElse page Like "*/wizard.aspx", Harness.Browser(), signedIn).Get(page)
+            Dim r = If(page Like "*/login.aspx" OrElse page Like "*/wizard.aspx", Harness.Browser(), b).Get(page)
             Assert.True(r.Status = 200, page & " answered " & r.Status)
             For Each m As Match In Regex.Matches(r.Text, "<(?:script|link|img|input)\b[^>]*?\s(?:src|href)=""([^""]+)""", RegexOptions.IgnoreCase)
                 Dim url As New Uri(New Uri("http://site" & page), HttpUtility.HtmlDecode(m.Groups(1).Value))
