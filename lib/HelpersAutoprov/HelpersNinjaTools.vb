@@ -25,8 +25,8 @@ Namespace HelpersAutoprov
             End Using
         End Function
 
-        Public Shared Function DecryptString(text As String) As String
-            Using aes = CreateAes("")
+        Public Shared Function DecryptString(text As String, Optional key As String = "") As String
+            Using aes = CreateAes(key)
                 Dim data As Byte() = Convert.FromBase64String(If(text, ""))
                 Return System.Text.Encoding.UTF8.GetString(aes.CreateDecryptor.TransformFinalBlock(data, 0, data.Length))
             End Using

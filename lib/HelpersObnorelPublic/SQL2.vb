@@ -1,10 +1,10 @@
-' HelpersObnorelPublic.SQL2: the maker's SQL access library, written from its callers. It runs on the current database connection through Devart.Data.Universal
-' (UniConnection/UniCommand/UniDataAdapter). Where it builds SQL itself, the values it is handed go in
-' as command parameters; a WHERE text or SQL handed in by the caller runs as given. Reads throw on a
-' database error; the writes that answer a Boolean answer False instead. A field whose value is Nothing
-' is written as the column's DEFAULT (empty grid cells come as Nothing).
-' With WriteDbLogs on, every write statement is logged into the table DbLogsTableName, columns
-' GUID, CallerFunction, CommandText, CreatedDate.
+' HelpersObnorelPublic.SQL2: the maker's SQL access library, written from its callers. It runs on the current
+' database connection through Devart.Data.Universal (UniConnection/UniCommand/UniDataAdapter). Where it builds
+' SQL itself, the values it is handed go in as command parameters; a WHERE text or SQL handed in by the caller
+' runs as given. Reads throw on a database error; the writes that answer a Boolean answer False instead. A
+' field whose value is Nothing is written as the column's DEFAULT (empty grid cells come as Nothing). With
+' WriteDbLogs on, every write statement is logged into the table DbLogsTableName, columns GUID,
+' CallerFunction, CommandText, CreatedDate.
 Imports System.Data.Common
 Imports System.Text
 Imports System.Web
