@@ -191,6 +191,7 @@ while IFS= read -r name; do
   n_img=$((n_img + 1))
 done < <({ grep -rhoIE --include='*.vb' --include='*.as[cp]x' --include='*.master' "[A-Za-z0-9_]+\.(png|gif|ico)" "$ROOT"/0*/src "$ROOT/lib" "$ROOT/013_AutoprovLibsv2"
            printf '%s\n' ico32_help_1031.png ico32_help_1033.png   # x32.format_help, filled with the language (LCID)
+           printf '%s\n' ico16_True.png ico16_False.png   # x16.true_false, filled with a Boolean's ToString (licenceInfo.aspx)
            awk '/Enum NavItems/ { f = 1; next } f && /End Enum/ { exit } f && NF { print "ico48_" $1 ".png" }' "$ROOT/023_ASP/src/mp_editor.master.vb"
          } | tr -d '\r' | sort -u)
 rm -f "$IMG"/.grey*.png

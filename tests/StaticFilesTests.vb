@@ -24,7 +24,8 @@ Public Class StaticFilesTests
                           "/editor/builder/editor.aspx", "/editor/phone_params/schemes.aspx", "/editor/phone_params/groups.v2.aspx?sid=" & sid,
                           "/editor/phone_params/accounts.aspx?sid=" & sid, "/editor/phone_params/contacts.aspx?sid=" & sid,
                           "/editor/phone_params/paramsEditor.aspx?sid=" & sid, "/editor/stats/statsPollingScheme.aspx?sid=" & sid,
-                          "/editor/stats/statsPollingAll.aspx", "/editor/licensing/licenseStats.aspx", "/temp_dev/schemes/kendoSchemes.aspx"}
+                          "/editor/stats/statsPollingAll.aspx", "/editor/licensing/licenseStats.aspx", "/temp_dev/schemes/kendoSchemes.aspx",
+                          "/editor/system/license.aspx"}
             Dim r = If(page Like "*/login.aspx" OrElse page Like "*/wizard.aspx", Harness.Browser(), b).Get(page)
             Assert.True(r.Status = 200, page & " answered " & r.Status)
             For Each m As Match In Regex.Matches(r.Text, "<(?:script|link|img|input)\b[^>]*?\s(?:src|href)=""([^""]+)""", RegexOptions.IgnoreCase)

@@ -223,8 +223,8 @@ Partial Class editor_licensing_licenseCalculationBIS
 
         js.Append(nl & "function doCalculation(){")
 
-        js.AppendFormat(nl & "  var cid = $('#{0}').val(), cdesc = $('#{0}').html();", dd_customers.ClientID)
-        js.AppendFormat(nl & "  var sid = $('#{0}').val(), sdesc = $('#{0}').html();", dd_schemes.ClientID)
+        js.AppendFormat(nl & "  var cid = $('#{0}').val(), cdesc = $('#{0} option:selected').text();", dd_customers.ClientID)
+        js.AppendFormat(nl & "  var sid = $('#{0}').val(), sdesc = $('#{0} option:selected').text();", dd_schemes.ClientID)
 
         '----------------------------------------------------------------------------------------------------------
         'GET FIRST ENTRY

@@ -27,7 +27,7 @@
             parameterMap: function (data, operation) {
                 if (operation !== 'read' && data) return JSON.stringify(data.models);
             },
-            scheme: {
+            schema: {
                 model: {
                     id: 'GUID',
                     fields: {
