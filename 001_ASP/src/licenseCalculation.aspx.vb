@@ -136,7 +136,7 @@ Partial Class editor_licensing_licenseCalculation
             imgRemove.ImageUrl = Consts.URLs.Images.Icons.x16.delete
             Dim hlnk As New WebControls.HyperLink
             divMonth.Controls.Add(hlnk)
-            hlnk.NavigateUrl = String.Format("?pdf={0}&y={1}&m={2}&cus={3}&sch={4}", hardcopyGUID, year, month, customerDesc, schemeDesc)
+            hlnk.NavigateUrl = String.Format("?pdf={0}&y={1}&m={2}&cus={3}&sch={4}", hardcopyGUID, year, month, System.Web.HttpUtility.UrlEncode(customerDesc), System.Web.HttpUtility.UrlEncode(schemeDesc))
             hlnk.Target = "_blank"
 
             Dim divIcon As New HtmlControls.HtmlGenericControl("div")
