@@ -682,11 +682,11 @@ Partial Public Class editor_licensing_licenseCalculationTER
     End Sub
 
     ''' <summary>
-    ''' Replaces every character the platform forbids in file names with *.
+    ''' Replaces every character the platform forbids in file names with _.
     ''' </summary>
     Private Function RemoveInvalidFileNameChars(fileName As String) As String
         For Each ic In IO.Path.GetInvalidFileNameChars
-            fileName = fileName.Replace(ic, "*")
+            fileName = fileName.Replace(ic, "_")
         Next
         Return fileName
     End Function
