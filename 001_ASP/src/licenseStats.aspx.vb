@@ -174,7 +174,7 @@ Partial Class editor_licensing_licenseStats : Inherits System.Web.UI.Page
         js.Append(nl & "        field: 'SchemeGUID',")
         js.Append(nl & "        name: 'SchemeDescription'")
         js.Append(nl & "    },")
-        js.Append(nl & "    scheme: {")
+        js.Append(nl & "    schema: {")
         js.Append(nl & "        model: {")
         js.Append(nl & "            fields: {")
         js.Append(nl & "                LicenseDay: {")
@@ -189,7 +189,7 @@ Partial Class editor_licensing_licenseStats : Inherits System.Web.UI.Page
         js.AppendFormat(nl & "  var chart = $('#{0}').data('kendoChart');", div_stats.ClientID)
         ' Aims for about 30 category labels: 90 data points give step 3. parseInt drops the
         ' fraction, so 100 points also give step 3.
-        js.Append(nl & "        chart.options.categoryAxis.labels.step = parseInt(e.sender.dataSource._data.length / 30 );")
+        js.Append(nl & "        chart.options.categoryAxis.labels.step = Math.max(1, parseInt(e.sender.dataSource._data.length / 30 ));")
         js.Append(nl & "        var series = e.sender.options.series;")
         js.Append(nl & "        e.sender.options.seriesColors = availColors;")
         js.Append(nl & "}")
