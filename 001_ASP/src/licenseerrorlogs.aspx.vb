@@ -169,6 +169,13 @@ Partial Class editor_licensing_licenseErrorLogs
                       System.Web.UI.WebControls.HorizontalAlign.NotSet,
                       System.Web.UI.WebControls.HorizontalAlign.NotSet))
         _gridCols.Add(New HelpersObnorelTelerik.RadGrid.GridColumn(
+                      _i_CustomerNumber,
+                      True,
+                      _h_CustomerNumber,
+                      0,
+                      System.Web.UI.WebControls.HorizontalAlign.NotSet,
+                      System.Web.UI.WebControls.HorizontalAlign.NotSet))
+        _gridCols.Add(New HelpersObnorelTelerik.RadGrid.GridColumn(
                       _i_MD5,
                       True,
                       _h_MD5,
