@@ -164,7 +164,7 @@ Partial Class editor_phone_params_paramsEditor
             sb.AppendFormat(nl & "  $('#{0}').show();", img_loading.ClientID)
         Else
             sb.Append(nl & "        e.preventDefault();")
-            sb.AppendFormat(nl & "  akDialogShow('{0}', false);", a_html_noBaseParamsBrands)
+            sb.AppendFormat(nl & "  akDialogShow('{0}', false);", IIf(PageRights.HasRight(vars.agent, Right.scheme_phone_params_16_edit), a_html_noBaseParamsBrands, "You are not allowed to edit this page!"))
         End If
         sb.Append(nl & "        });")
         sb.Append(nl & "    $div_info = $('<div/>')")
@@ -370,6 +370,7 @@ Partial Class editor_phone_params_paramsEditor
     End Sub
 
     Protected Sub btn_Save_Click(sender As Object, e As ImageClickEventArgs) Handles btn_Save.Click
+        If Not _rightEdit Then Exit Sub
 
         ' get parameters-ID which has to be saved
         Dim SaveData As Boolean = False
