@@ -305,7 +305,7 @@ Partial Public Class editor_phone_params_messages
                     ' Cancelling keeps the edit or insert form open with the values entered.
                     ' Nothing is saved.
                     e.Canceled = True
-                    HelpersObnorelPublic.Notification.DialogBox.ShowDialogBox(_e_checkInput, False, 0)
+                    HelpersObnorelPublic.Notification.DialogBox.ShowDialogBox(_e_checkInput & "<br>" & HelpersObnorelPublic.Common.ArrayToString(ListMsg, "<br>"), False, 0)
                 Else
                     dataSaved = Messages.Save(guid, active, itemMsgType, itemLCID, 0, itemMsgXML, 0, False)
                 End If
