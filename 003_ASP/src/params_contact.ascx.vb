@@ -87,7 +87,7 @@ Public Class editor_phone_params_contact
 
     Protected Sub Page_Unload(sender As Object, e As System.EventArgs) Handles Me.Unload
         'Save session variables
-        If Not vars Is Nothing Then Session("Variables") = vars
+        If Not vars Is Nothing Then Session("SessionVariables") = vars
     End Sub
 #End Region
 
