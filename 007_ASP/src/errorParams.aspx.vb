@@ -390,6 +390,7 @@ Partial Public Class editor_phone_params_errorParams
         If errors.Count = 0 Then
             ' imessageType must convert to Integer here. The type is always ParamsOnErrorMessages.
             dbOK = Queries2.Params.Save(theGUID, "", iboolActive, AutoprovConsts.ParamsTypes.ParamsOnErrorMessages, ilcid, iparams, CInt(imessageType), 0, False)
+            If Not dbOK Then errors.Add(_e_checkInput)
         End If
     End Sub
 
