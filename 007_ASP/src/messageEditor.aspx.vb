@@ -53,7 +53,7 @@ Partial Class editor_phone_params_messageEditor
 		HelpersObnorelPublic.Styles.RegisterStyleBlock(sb.ToString, "")
 	End Sub
 	Protected Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Unload
-		If Not vars Is Nothing Then Session("Variables") = vars
+		If Not vars Is Nothing Then Session("SessionVariables") = vars
 	End Sub
 
 #Region "Events"
