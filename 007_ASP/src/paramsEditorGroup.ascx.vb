@@ -1003,7 +1003,7 @@ Partial Class editor_phone_params_paramsEditorGroup
         sb.Append(vbCrLf & "                }")
         sb.Append(vbCrLf & "            }")
         sb.Append(vbCrLf & "        }")
-        sb.Append(vbCrLf & "        if (codecs.lenght>0) codecs = codecs.substr(0, codecs.lenght-2);")
+        sb.Append(vbCrLf & "        if (codecs.length>0) codecs = codecs.substr(0, codecs.length-1);")
         sb.Append(vbCrLf & "        document.getElementById(codecsTextBoxID).value = codecs;")
         sb.Append(vbCrLf & "    }")
 
