@@ -368,7 +368,7 @@ Public Class editor_phone_params_scheme
             Dim nl As String = Environment.NewLine
             builder.Append(nl & "$(function(){")
             builder.AppendFormat(nl & "  savedBrandID={0};", gScheme.brandId)
-            builder.AppendFormat(nl & "  savedSetupTemplate='{0}';", gScheme.setupTemplate)
+            builder.AppendFormat(nl & "  savedSetupTemplate='{0}';", System.Web.HttpUtility.JavaScriptStringEncode(gScheme.setupTemplate))
             builder.Append(nl & "        setSetupTemplates(savedBrandID, savedSetupTemplate)")
             builder.Append(nl & "});")
             ScriptManager.RegisterClientScriptBlock(Me.Page, Me.Page.GetType(), "", builder.ToString, True)
