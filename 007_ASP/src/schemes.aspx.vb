@@ -437,7 +437,7 @@ Public Class editor_phone_params_schemes
 
     Protected Sub btn_DuplicateScheme_Click(sender As Object, e As ImageClickEventArgs) Handles btn_DuplicateScheme.Click
         Dim _sid As String = Request.Form(hid_ExportSchemeGUID.UniqueID)
-        If _sid > "" Then
+        If _sid > "" AndAlso _rightEdit AndAlso (vars.agent.AgentType <> HelpersObnorelPublic.Enums.AgentType.dealer OrElse vars.agent.Schemes.Contains(_sid)) Then
             Dim _selection As String
 
             Dim _newSID As String = ""
@@ -501,7 +501,7 @@ Public Class editor_phone_params_schemes
             .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(_i_ShowLogs, True, "", 1, HorizontalAlign.NotSet, HorizontalAlign.NotSet)) 'Always show logs even when power user has no rights to them
             .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(_i_ShowBrandFiles, _showBrandFiles, "", 1, HorizontalAlign.NotSet, HorizontalAlign.NotSet))
             .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(_i_ShowSetup, _showBrandSetups, "", 1, HorizontalAlign.NotSet, HorizontalAlign.NotSet))
-            .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(_i_ShowStats, True, "", 1, HorizontalAlign.NotSet, HorizontalAlign.NotSet))
+            .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(_i_ShowStats, _showStats, "", 1, HorizontalAlign.NotSet, HorizontalAlign.NotSet))
             .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(_comm_copyGUID, True, "", 1, HorizontalAlign.NotSet, HorizontalAlign.Center))
             .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(_i_Active, True, _h_active, 1))
             .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(_i_brandId, _showBrandIDs, _h_brandId, 50, HorizontalAlign.NotSet, HorizontalAlign.NotSet))
@@ -730,7 +730,7 @@ Public Class editor_phone_params_schemes
         'Other columns stuff
         Dim _descJs As String = System.Web.HttpUtility.JavaScriptStringEncode(System.Web.HttpUtility.HtmlEncode(System.Web.HttpUtility.HtmlDecode(_desc)))
         Dim _guidJs As String = System.Web.HttpUtility.JavaScriptStringEncode(_guid)
-        Dim popupHref As String = String.Format("return showDetails({{0}}, '{0}', '{1}')", _guidJs, _descJs)
+        Dim popupHref As String = String.Format("return showDetails({{0}}, '{0}', '{1}')", _guidJs, _descJs.Replace("{", "{{").Replace("}", "}}"))
         Dim popupDuplicateScheme As String = String.Format("showDuplicateScheme('{0}', '{1}')", _guidJs, _descJs)
 
         'Fetch test url
