@@ -18,7 +18,7 @@ Partial Public Class editor_stats_statsScheme
         sBuilder.Append(sNL & "var dataSource = new kendo.data.DataSource({")
         sBuilder.Append(sNL & "    transport: {")
         sBuilder.Append(sNL & "    },")
-        sBuilder.Append(sNL & "    scheme: {")
+        sBuilder.Append(sNL & "    schema: {")
         sBuilder.Append(sNL & "        model: {")
         sBuilder.Append(sNL & "            fields: {")
         sBuilder.Append(sNL & "                InvoiceDay: {")
