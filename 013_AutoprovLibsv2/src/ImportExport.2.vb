@@ -99,7 +99,7 @@ Partial Public Class ImportExport_OldForm
             sFieldValues = sFieldValues.Substring(0, sFieldValues.LastIndexOf(insertToken3))
 
             fieldNames = Split(sFieldNames, ",")
-            fieldValues = Split(sFieldValues, ",")
+            fieldValues = SplitValues(sFieldValues)
 
             phoneIDPos = -1
 
@@ -133,6 +133,22 @@ Partial Public Class ImportExport_OldForm
         End If
 
     End Sub
+
+    Private Shared Function SplitValues(ByVal values As String) As String()
+        Dim result As New List(Of String)
+        Dim inQuote As Boolean = False
+        Dim start As Integer = 0
+        For k As Integer = 0 To values.Length - 1
+            If values(k) = "'"c Then
+                inQuote = Not inQuote
+            ElseIf values(k) = ","c AndAlso Not inQuote Then
+                result.Add(values.Substring(start, k - start))
+                start = k + 1
+            End If
+        Next
+        result.Add(values.Substring(start))
+        Return result.ToArray
+    End Function
 
     ''' <summary>
     ''' Check for existing value.
