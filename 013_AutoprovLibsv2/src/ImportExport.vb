@@ -108,6 +108,7 @@ Public Class ImportExport
                     End If
                 Catch ex As Exception
                     Log.WriteLog("ImportDatabase", String.Format("Table: {0}, Exception: {1}", tablename, ex.Message))
+                    errors += 1
                 End Try
             Next
 
