@@ -160,15 +160,16 @@ Partial Public Class Queries2
 
                     'Credentials kopieren
                     DuplicateCredentials(aList_1, aList_2)
+                    Return True
                 End If
             End If
-            Return True
+            Return False
         End Function
 
         Public Shared Function RemoveAccount(ByVal accountGUID As String) As Boolean
-            Common.DELETE_FROM_TABLE("Queries.Accounts.RemoveAccount()", AutoprovConsts.dbTables.accounts, accountGUID, "GUID")
-            Common.DELETE_FROM_TABLE("Queries.Accounts.RemoveAccount()", AutoprovConsts.dbTables.credentials, accountGUID, "AccountGUID")
-            Return True
+            Dim ok As Boolean = Common.DELETE_FROM_TABLE("Queries.Accounts.RemoveAccount()", AutoprovConsts.dbTables.accounts, accountGUID, "GUID")
+            ok = Common.DELETE_FROM_TABLE("Queries.Accounts.RemoveAccount()", AutoprovConsts.dbTables.credentials, accountGUID, "AccountGUID") And ok
+            Return ok
         End Function
 
         Public Shared Function RemoveAccounts_FromScheme(ByVal schemeGUID As String) As Boolean
