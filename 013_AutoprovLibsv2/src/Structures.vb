@@ -38,8 +38,7 @@ Public Class Structures
   End Class
 
   Public Class Contacts
-    <Xml.Serialization.XmlArray()>
-    <Xml.Serialization.XmlArrayItem("Group")>
+    <Xml.Serialization.XmlElement("Group")>
     Public Property Group As xGroup
 
     Public Class xGroup
