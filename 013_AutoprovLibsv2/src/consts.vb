@@ -565,7 +565,7 @@ Public Class Consts
                     Public Shared [refresh] As String = String.Format("{0}ico32_refresh.png", Consts.URLs.Images.FolderPath)
 
                     Public Shared flag_1031 As String = String.Format("{0}ico32_1031.png", Consts.URLs.Images.FolderPath)
-                    Public Shared flag_1033 As String = String.Format("{0}ico32_10333.png", Consts.URLs.Images.FolderPath)
+                    Public Shared flag_1033 As String = String.Format("{0}ico32_1033.png", Consts.URLs.Images.FolderPath)
 
                     Public Shared flag_1031_ As String = String.Format("{0}ico32_1031_.png", Consts.URLs.Images.FolderPath)
                     Public Shared flag_1033_ As String = String.Format("{0}ico32_1033_.png", Consts.URLs.Images.FolderPath)
