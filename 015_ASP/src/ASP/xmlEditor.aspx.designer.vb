@@ -81,7 +81,7 @@ Public Class temp_dev_xmleditor_xmleditor_aspx
         "                    // show the close button if ""enableClose"" is true" & vbCrLf &
         "                    if (settings.enableClose) {" & vbCrLf &
         "                        $dialog.append($('<div/>').addClass(settings.cssClose).on('click', function () { output.close() }));" & vbCrLf &
-        "                        $overlay.on('click', function () { output.close() });" & vbCrLf &
+        "                        $overlay.off('click').on('click', function () { output.close() });" & vbCrLf &
         "                    }" & vbCrLf &
         vbCrLf &
         "                    // remove old type css classes" & vbCrLf &
