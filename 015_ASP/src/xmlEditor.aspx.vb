@@ -80,7 +80,7 @@ Public Class temp_dev_xmlEditor_xmlEditor
         sb.Append(String.Format(CrLf & "      var tree = $find('{0}');", rTree.ClientID))
         ' The node is found again through the nodeid stored when it was clicked.
         sb.Append(String.Format(CrLf & "      var node = tree.findNodeByAttribute('nodeid', $('#{0}').val() );", hid_nodeID.ClientID))
-        sb.Append(CrLf & "            var value = '';")
+        sb.Append(CrLf & "            var value = node.get_value();")
         sb.Append(String.Format(CrLf & "      var datatype = $('#{0}').val();", hid_nodeType.ClientID))
         sb.Append(CrLf & "            switch(parseInt(datatype)) {")
         sb.Append(String.Format(CrLf & "          case {0}:", CInt(DataType.Boolean)))
@@ -149,7 +149,7 @@ Public Class temp_dev_xmlEditor_xmlEditor
 
     Private Sub AppendTreeNodes(parentXmlNode As System.Xml.XmlElement, parentTreeNode As Telerik.Web.UI.RadTreeNode)
         For Each childNode As System.Xml.XmlNode In parentXmlNode.ChildNodes
-            If Not TypeOf childNode Is System.Xml.XmlText And Not TypeOf childNode Is System.Xml.XmlCDataSection Then
+            If TypeOf childNode Is System.Xml.XmlElement Then
                 Dim treeNode = New Telerik.Web.UI.RadTreeNode(childNode.Name)
 
                 Dim DataTypeEnum = DataType.NotSet
@@ -164,7 +164,7 @@ Public Class temp_dev_xmlEditor_xmlEditor
                 treeNode.Attributes.Add("datatype", CStr(CInt(DataTypeEnum)))
                 parentTreeNode.Nodes.Add(treeNode)
                 AppendTreeNodes(CType(childNode, System.Xml.XmlElement), treeNode)
-            Else
+            ElseIf TypeOf childNode Is System.Xml.XmlText OrElse TypeOf childNode Is System.Xml.XmlCDataSection Then
                 ' Text or CDATA sets the parent's value; with several such children the last one
                 ' wins.
                 parentTreeNode.Value = childNode.Value
