@@ -377,8 +377,10 @@ Public Class editor_system_agent
             RadComboBox.SetSelectedItemList(cmb_agentType, selAgentType)
             cBox_Active.Checked = CBool(_agentRow("Active"))
             tBox_LoginName.Text = CStr(_agentRow("LoginName"))
-            tBox_LoginPsw.Text = loginPsw
-            tBox_LoginPsw.Attributes("value") = loginPsw
+            If CInt(vars.agent.AgentType) < CInt(HelpersObnorelPublic.Enums.AgentType.AdminAgency) Then
+                tBox_LoginPsw.Text = loginPsw
+                tBox_LoginPsw.Attributes("value") = loginPsw
+            End If
             tBox_Firstname.Text = CStr(_agentRow("Firstname"))
             tBox_Lastname.Text = CStr(_agentRow("Lastname"))
             tBox_Email.Text = CStr(_agentRow("Email"))
@@ -433,6 +435,11 @@ Public Class editor_system_agent
         Dim isCorrente As Integer
         isCorrente = HelpersObnorelPublic.Controls.GetCheckBoxValue(cBox_Active)
         Dim selAgentType As HelpersObnorelPublic.Enums.AgentType = CType(cmb_agentType.SelectedItem.Value, HelpersObnorelPublic.Enums.AgentType)
+        Dim targetRow As DataRow = Agents.GetAgent(agentGUID)
+        If (targetRow IsNot Nothing AndAlso CBool(targetRow("IsSuperAdmin")) AndAlso vars.agent.AgentType <> HelpersObnorelPublic.Enums.AgentType.SuperAdmin) _
+            OrElse (selAgentType = HelpersObnorelPublic.Enums.AgentType.SuperAdmin AndAlso CInt(vars.agent.AgentType) >= CInt(HelpersObnorelPublic.Enums.AgentType.AdminAgency)) Then
+            Return False
+        End If
         Dim agentTypeInt As Integer
         Dim email As String
         Dim firstName As String
@@ -478,6 +485,9 @@ Public Class editor_system_agent
             If hid_GUID.Value = "" Then
                 hid_GUID.Value = agentGUID
             End If
+        Else
+            Notification.DialogBox.ShowDialogBox(pt_savedNOK, False, 0)
+            Return False
         End If
         Save = True
     End Function
