@@ -148,6 +148,7 @@ Partial Class editor_system_agents
 
     Protected Sub Page_Load(sender As Object, e As System.EventArgs) Handles Me.Load
         LoadAjax()
+        SetShowPasswordButton()
     End Sub
 
     Protected Sub Page_Unload(sender As Object, e As System.EventArgs) Handles Me.Unload
@@ -352,6 +353,10 @@ Partial Class editor_system_agents
         table = AutoprovConsts.dbTables.Agents
         Dim val As Integer
         Dim command As String = e.CommandName
+        If command = _c_delete OrElse command = _c_restore OrElse command = _c_remove OrElse command = _c_setIsActive Then
+            If Not _rightEdit OrElse e.Item.ItemIndex < 0 Then Exit Sub
+            If CType(IIf(CBool(e.Item.OwnerTableView.DataKeyValues(e.Item.ItemIndex)(_i_IsSuperAdmin)), AgentType.SuperAdmin, AgentType.Admin), AgentType) < vars.agent.AgentType Then Exit Sub
+        End If
         Select Case command
             Case "InitInsert"
                 e.Item.OwnerTableView.OwnerGrid.EditIndexes.Clear()
