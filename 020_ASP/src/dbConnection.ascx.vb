@@ -237,6 +237,11 @@ Partial Public Class editor_system_dbConnection
         Dim tmp_password As String = Request.Form(tBox_mysql_password.UniqueID)
         Dim tmp_timeout As String = Request.Form(tBox_mysql_timeout.UniqueID)
 
+        ' The placeholder written by LoadValues stands for the stored password, which is used instead.
+        If tmp_password = "00000000" AndAlso _dbConnection IsNot Nothing AndAlso _dbConnection.DBType = SQL2.dbTypes.MySQL Then
+            tmp_password = New UniConnection(_dbConnection.ConnectionString).Password
+        End If
+
         strConnectionString = SQL2.BuildConnectionString_MYSQL(tmp_host, tmp_port, tmp_database, tmp_user, tmp_password, tmp_timeout, False, True)
         Return strConnectionString
     End Function
