@@ -134,7 +134,7 @@ Public Class editor_system_importExport
 
     Protected Sub Page_Unload(sender As Object, e As EventArgs) Handles Me.Unload
         If vars IsNot Nothing Then
-            Session("Variables") = vars
+            Session("SessionVariables") = vars
         End If
     End Sub
 
@@ -333,6 +333,7 @@ Public Class editor_system_importExport
 
         If collUploadedFiles.Count = 0 Then
             ShowReport(1, _e_uploadEmpty, Nothing, True)
+            Exit Sub
         End If
 
         ' GetFileName strips any client path sent with the file name before the extension is
