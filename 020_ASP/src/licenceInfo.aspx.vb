@@ -151,7 +151,7 @@ Public Class editor_system_license
     Private Sub LoadObjects()
         ' accept only filters the browser's file picker. The extension is checked again on the
         ' server.
-        upl_Upload.Attributes.Add("accept", "*.lic")
+        upl_Upload.Attributes.Add("accept", ".lic")
         upl_Upload.Attributes.Add("size", "70")
 
         ' The client stops the postback when no file is chosen. The server still checks the file
