@@ -74,6 +74,7 @@ Public Class editor_system_settings
         Next
 
 
+        If pDBConnection Is Nothing Then Exit Sub
         HelpersObnorelPublic.Controls.SetSelectedItem(Me.dd_db_connectoion_types, CInt(pDBConnection.DBType))
         Dim uc As New Devart.Data.Universal.UniConnection(pDBConnection.ConnectionString)
 
@@ -83,7 +84,6 @@ Public Class editor_system_settings
                 tbox_db_connection_mysql_port.Text = uc.Port
                 tbox_db_connection_mysql_database.Text = uc.Database
                 tbox_db_connection_mysql_user.Text = uc.UserId
-                tbox_db_connection_mysql_password.Attributes.Add("value", uc.Password)
                 tbox_db_connection_mysql_timeout.Text = IIf(uc.ConnectionTimeout > 0, uc.ConnectionTimeout, 300)
             Case HelpersObnorelPublic.SQL2.dbTypes.OLEDB
 
@@ -118,7 +118,7 @@ Public Class editor_system_settings
         sb.Append(sje & "            console.log(dbType);")
         sb.Append(sje & "            hideDbTypes();")
         sb.AppendFormat(sje & "      if (!dbType) dbType = $('#{0}').val();", hid_db_connectoion_types.ClientID)
-        sb.AppendFormat(sje & "      if (!dbType) dbType = {0};", CInt(pDBConnection.DBType))
+        If pDBConnection IsNot Nothing Then sb.AppendFormat(sje & "      if (!dbType) dbType = {0};", CInt(pDBConnection.DBType))
         sb.AppendFormat(sje & "      $('#{0}').val(dbType);", hid_db_connectoion_types.ClientID)
         sb.AppendFormat(sje & "      if (dbType=={0} || dbType=={1}) disableSaveButton();", CInt(HelpersObnorelPublic.SQL2.dbTypes.MySql), CInt(HelpersObnorelPublic.SQL2.dbTypes.SQLite))
         sb.AppendFormat(sje & "      if (dbType=={0}) $('#{1}').show('slow');", CInt(HelpersObnorelPublic.SQL2.dbTypes.MySql), div_db_connection_mysql.ClientID)
