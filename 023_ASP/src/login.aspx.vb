@@ -536,7 +536,7 @@ Public Class editor_builder_login
         sb.AppendFormat(LC & "  $('#{0}').html('{1}');", Me.lbl_captcha.ClientID, _t_1033_captcha)
 
         ' These hidden fields post back the alert texts in the language chosen on the client. The
-        ' server shows hid_a_*.Value, so dialogs follow that choice.
+        ' server shows its own texts for the checked language radio button instead.
         sb.AppendFormat(LC & "  $('#{0}').val('{1}');", hid_a_wrongCaptcha.ClientID, _a_1033_wrongCaptcha)
         sb.AppendFormat(LC & "  $('#{0}').val('{1}');", hid_a_loginError.ClientID, _a_1033_loginError)
         sb.AppendFormat(LC & "  $('#{0}').val('{1}');", hid_a_dbConnection.ClientID, _a_1033_dbConnection)
@@ -580,9 +580,9 @@ Public Class editor_builder_login
         ' session.
         Vars.agent = Nothing
 
-        If Not captcha = Session("SessionLoginCaptcha") Then
+        If String.IsNullOrEmpty(CStr(Session("SessionLoginCaptcha"))) OrElse Not captcha = Session("SessionLoginCaptcha") Then
             ResetInputs(loginPsw)
-            Notification.DialogBox.ShowDialogBox(hid_a_wrongCaptcha.Value, False, 0)
+            Notification.DialogBox.ShowDialogBox(If(rad_lang_1031.Checked, _a_1031_wrongCaptcha, _a_1033_wrongCaptcha), False, 0)
             Exit Sub
         End If
 
@@ -639,7 +639,7 @@ Public Class editor_builder_login
         Dim agent = Queries2.Agents.GetAgent(loginName, loginPsw)
         If agent Is Nothing Then
             ResetInputs(loginPsw)
-            Notification.DialogBox.ShowDialogBox(hid_a_loginError.Value, False, 0)
+            Notification.DialogBox.ShowDialogBox(If(rad_lang_1031.Checked, _a_1031_loginError, _a_1033_loginError), False, 0)
             Exit Sub
         End If
 
@@ -698,7 +698,7 @@ Public Class editor_builder_login
             msg = Replace(msg, Environment.NewLine, "<br>")
             msg = Replace(msg, "'", "\'")
             msg = Replace(msg, Chr(34), "\" & Chr(34))
-            msg = String.Format("{0}<br><br>Exception:<br>{1}", hid_a_dbConnection.Value, msg)
+            msg = String.Format("{0}<br><br>Exception:<br>{1}", If(rad_lang_1031.Checked, _a_1031_dbConnection, _a_1033_dbConnection), msg)
             Notification.DialogBox.ShowDialogBox(msg, False, 0)
         Finally
 
