@@ -308,7 +308,7 @@ Partial Class editor_licensing_licenseCalculationBIS
         ' once per month that has no hard copy.
         js.Append(nl & "        async: false,")
         js.AppendFormat(nl & "  url: '{0}',", Me.ResolveUrl("~/handlers/licensing/licenseCalculation.ashx"))
-        js.Append(nl & "        data: 'y={0}&m={1}&cid={2}&cdesc={3}&sid={4}&sdesc={5}'.format(y, m, cid, cdesc, sid, sdesc)")
+        js.Append(nl & "        data: 'y={0}&m={1}&cid={2}&cdesc={3}&sid={4}&sdesc={5}'.format(y, m, cid, encodeURIComponent(cdesc), sid, encodeURIComponent(sdesc))")
         js.Append(nl & "    }).responseText;")
         js.Append(nl & "}")
 

@@ -298,7 +298,7 @@ Partial Public Class editor_licensing_licenseCalculationTER
             div_month.Controls.Add(hl_pdf)
             ' The link points back to this page. Page_Init sees the pdf key and streams the stored
             ' file, using y, m, cus and sch only to build the file name.
-            hl_pdf.NavigateUrl = String.Format("?pdf={0}&y={1}&m={2}&cus={3}&sch={4}", hardcopyGUID, year, month, customerDesc, schemeDesc)
+            hl_pdf.NavigateUrl = String.Format("?pdf={0}&y={1}&m={2}&cus={3}&sch={4}", hardcopyGUID, year, month, System.Web.HttpUtility.UrlEncode(customerDesc), System.Web.HttpUtility.UrlEncode(schemeDesc))
             hl_pdf.Target = "_blank"
             'CREATES CONTAINER TO DRAW COMPONENTS VIA CSS
             Dim div_icon As New HtmlGenericControl("div")
