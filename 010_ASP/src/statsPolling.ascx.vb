@@ -168,7 +168,7 @@ Partial Class editor_stats_statsPolling
         jsb.Append(sNL & "        }")
         jsb.Append(sNL & "    },")
 
-        jsb.Append(sNL & "    scheme: {")
+        jsb.Append(sNL & "    schema: {")
         jsb.Append(sNL & "        model: {")
         jsb.Append(sNL & "            fields: {")
         jsb.Append(sNL & "                TimeSlice: { type: 'date' }")
