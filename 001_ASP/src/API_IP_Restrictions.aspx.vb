@@ -79,7 +79,7 @@ Partial Public Class editor_licensing_API_IP_Restrictions
 
 
     Protected Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Unload
-        If vars IsNot Nothing Then Session("Variables") = vars
+        If vars IsNot Nothing Then Session("SessionVariables") = vars
     End Sub
 
 

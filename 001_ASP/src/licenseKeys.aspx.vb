@@ -158,7 +158,7 @@ Partial Class editor_licensing_licenseKeys
 
     Protected Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Unload
         If Not vars Is Nothing Then
-            Session.Item("Variables") = vars
+            Session.Item("SessionVariables") = vars
         End If
     End Sub
 

@@ -91,7 +91,7 @@ Partial Class editor_licensing_licenseErrorLogs
 
     Protected Sub Page_Unload(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Unload
         If Not vars Is Nothing Then
-            Session.Item("Variables") = vars
+            Session.Item("SessionVariables") = vars
         End If
     End Sub
 

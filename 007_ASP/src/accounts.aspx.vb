@@ -173,7 +173,7 @@ Public Class editor_phone_params_accounts
   End Sub
 
   Protected Sub Page_Unload(ByVal Sender As Object, ByVal e As System.EventArgs) Handles Me.Unload
-    If vars IsNot Nothing Then Session("Variables") = vars
+    If vars IsNot Nothing Then Session("SessionVariables") = vars
   End Sub
 
   Private Sub LoadAjax()

@@ -134,7 +134,7 @@ Public Class editor_phone_params_groups_v2
     End Sub
 
     Protected Sub Page_Unload(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Unload
-        If Not vars Is Nothing Then Me.Session("Variables") = vars
+        If Not vars Is Nothing Then Me.Session("SessionVariables") = vars
     End Sub
 #End Region
 

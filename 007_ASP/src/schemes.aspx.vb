@@ -207,7 +207,7 @@ Public Class editor_phone_params_schemes
     End Sub
 
     Protected Sub Page_Unload(sender As Object, e As EventArgs) Handles Me.Unload
-        If vars IsNot Nothing Then Session("Variables") = vars
+        If vars IsNot Nothing Then Session("SessionVariables") = vars
     End Sub
 
     Private Sub LoadJS()

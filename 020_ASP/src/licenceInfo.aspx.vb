@@ -105,7 +105,7 @@ Public Class editor_system_license
 
     Protected Sub Page_Unload(sender As Object, e As EventArgs) Handles Me.Unload
         'Update the session vars
-        If Not vars Is Nothing Then Session.Item("Variables") = vars
+        If Not vars Is Nothing Then Session.Item("SessionVariables") = vars
 
     End Sub
 
