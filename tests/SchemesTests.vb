@@ -64,7 +64,7 @@ Public Class SchemesTests
     <Fact>
     Public Sub SchemeListIsNarrowedByTheAlphaIndexAndPaged()
         Dim tag As String = Common.NewGUID(6)
-        Dim g = {NewScheme("A" & tag & " one"), NewScheme("B" & tag & " two"), NewScheme("B" & tag & " three")}
+        Dim g = {NewScheme("A" & tag & " one"), NewScheme("B" & tag & " two"), NewScheme("B" & tag & " three {1}")}
         Dim b = SignedIn(Enums.AgentType.dealer, "21;22", String.Join(";", g))
         Dim r = b.Get("/editor/phone_params/schemes.aspx")
         Assert.Equal(200, r.Status)
@@ -376,6 +376,17 @@ Public Class SchemesTests
         r = b.Follow()
         Assert.Contains("value=""Desk phone""", r.Text)
         Assert.Contains("value=""sip.test""", r.Text)
+    End Sub
+
+    <Fact>
+    Public Sub StructuredEditorSavesNothingWithoutTheEditRight()
+        Dim g = NewScheme("Editor " & Common.NewGUID(6))
+        Dim b = SignedIn(Enums.AgentType.Admin, "43", "")
+        b.Get("/editor/phone_params/paramsEditor.aspx?sid=" & g)
+        Dim r = Press(b, "Save", New Dictionary(Of String, String) From {
+            {"ctl00$cph_01$uc_General$group__System_PhoneName", "radAllways__System_PhoneName"}, {"ctl00$cph_01$uc_General$tBox__System_PhoneName", "Desk phone"}})
+        Assert.Equal(200, r.Status)
+        Assert.Equal("", New AutoprovLibs.v2.libParams(AutoprovLibs.v2.Queries2.Params.getParams(g, AutoprovConsts.ParamsTypes.XmlParametersEditor)).GetParamValue("\System\PhoneName"))
     End Sub
 
     ' --- J23 ---

@@ -18,6 +18,11 @@ Public Class ShellTests
         Return CStr(HttpContext.Current.Session("SessionLoginCaptcha"))
     End Function
 
+    ''' <summary>The session loses its captcha, as an expired one does.</summary>
+    Public Shared Sub ForgetCaptcha()
+        HttpContext.Current.Session.Remove("SessionLoginCaptcha")
+    End Sub
+
     ''' <summary>Dates the placed licence back by that many days.</summary>
     Public Shared Sub AgeLicence(days As Integer)
         CType(HttpContext.Current.Application("AppVarName_License"), HelpersAutoprov.XLicense.Lic).licenseDate = Today.AddDays(-days)
@@ -83,6 +88,13 @@ Public Class ShellTests
 
         r = LogIn(b, name, "wrong")
         Assert.Equal(200, r.Status)
+        Assert.Null(r.Location)
+        Assert.False(EditorOpens(b))
+
+        ' A session without a captcha takes no empty one.
+        b.Get("/editor/builder/login.aspx")
+        b.Invoke(GetType(ShellTests), "ForgetCaptcha")
+        r = b.PostBack(New Dictionary(Of String, String) From {{"tbox_loginname", name}, {"tbox_loginpsw", "pw"}, {"tbox_captcha", ""}, {"btn_login", "Login"}})
         Assert.Null(r.Location)
         Assert.False(EditorOpens(b))
 

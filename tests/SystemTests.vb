@@ -159,6 +159,18 @@ Public Class SystemTests
         b.PostBack(AgentForm(r.Text, login, "Lee", Enums.AgentType.AdminAgency, 21))
         Assert.Equal(0, SQL2.SELECT_COUNT_FROM_TABLE(TestDb.Table(AutoprovConsts.dbTables.Agents), String.Format("LoginName='{0}'", login)))
     End Sub
+
+    <Fact>
+    Public Sub AgencyAdminSeesNoStoredPasswordAndCannotChangeASuperAdmin()
+        Dim login As String = Tag()
+        Dim guid As String = NewAgent(login, True)
+        Dim b = SignedIn(Enums.AgentType.AdminAgency, "11;12", agentGUID:=Me_)
+        Dim r = b.Get("/editor/system/agent.aspx?guid=" & guid)
+        Assert.Contains("value=""" & login & """", r.Text)
+        Assert.DoesNotContain("pw_" & login, r.Text)
+        b.PostBack(AgentForm(r.Text, login, "Changed", Enums.AgentType.AdminAgency, 21))
+        Assert.Equal(login & "_last", AgentField(guid, "Lastname"))
+    End Sub
 #End Region
 
 #Region "J65 configuration.aspx, J66 settings.aspx"
@@ -292,6 +304,10 @@ Public Class SystemTests
         ' J68: a damaged .bin is reported as nothing imported.
         r = b.PostBackWithFile(Click(FieldName(r.Text, "btn_Import")), FieldName(r.Text, "upl_Import"), "export.bin", {1, 2, 3})
         Assert.Contains("0 inserts done", r.Text)
+        ' No file at all: reported, no error page.
+        r = b.PostBack(Click(FieldName(r.Text, "btn_Import")))
+        Assert.Equal(200, r.Status)
+        Assert.DoesNotContain("inserts done", r.Text)
     End Sub
 
     ''' <summary>Agents in a database of the service stand-in and in the site's database; the site runs on a fresh database.</summary>

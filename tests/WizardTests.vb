@@ -171,9 +171,15 @@ Public Class WizardTests
         Dim check = FieldName(b.Last.Text, "btn_mysql_check")
         Dim saveId = Regex.Match(b.Last.Text, "id=""([^""]*btn_save)""").Groups(1).Value
 
-        Dim fields = MySqlFields(p, "wrong-" & Harness.DbPassword)
+        ' The stored password stands as a placeholder on the page; checking it as shown connects.
+        Dim fields = MySqlFields(p, Regex.Match(b.Last.Text, "name=""" & Regex.Escape(p) & "tBox_mysql_password""[^>]*value=""([^""]+)""").Groups(1).Value)
         fields(check & ".x") = "1" : fields(check & ".y") = "1"
         Dim r = b.PostBack(fields)
+        Assert.Contains("ico32_true.png", r.Text)
+
+        fields = MySqlFields(p, "wrong-" & Harness.DbPassword)
+        fields(check & ".x") = "1" : fields(check & ".y") = "1"
+        r = b.PostBack(fields)
         Assert.Equal(200, r.Status)
         Assert.Contains("Cannot connect to database! Error code: <b>", r.Text)
         Assert.Contains("ico32_false.png", r.Text)
