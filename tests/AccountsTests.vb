@@ -3,7 +3,7 @@ Imports Xunit
 Imports HelpersObnorelPublic
 Imports AutoprovLibs.v2
 
-''' <summary>Issue 6 (jobs J30–J43): account groups, accounts, contacts, brand files, setup and message templates, through the pages.</summary>
+''' <summary>Account groups, accounts, contacts, brand files, setup and message templates, through the pages.</summary>
 Public Class AccountsTests
 
     Private Shared ReadOnly _site As New Lazy(Of Boolean)(
@@ -68,7 +68,6 @@ Public Class AccountsTests
         Return b
     End Function
 
-    ' J30
     <Fact>
     Public Sub GroupCreatedInTheGridAndRenamed()
         Dim sid = NewScheme()
@@ -86,7 +85,7 @@ Public Class AccountsTests
         Assert.Equal(1, Count(AutoprovConsts.dbTables.Groups, String.Format("SchemeGUID='{0}'", sid)))
     End Sub
 
-    ' J30: duplicate copies the group "(BIS)" with its accounts; delete removes a group with its accounts and credentials
+    ' Duplicate copies the group "(BIS)" with its accounts; delete removes a group with its accounts and credentials
     <Fact>
     Public Sub GroupDuplicatedWithItsAccountsThenDeleted()
         Dim sid = NewScheme()
@@ -116,7 +115,6 @@ Public Class AccountsTests
             "ctl00$cph_01$upl_import", "accounts.txt", Encoding.UTF8.GetBytes(content))
     End Function
 
-    ' J34, J35
     <Fact>
     Public Sub AccountsImportedFromATextFileAreExportedAsTheSameCsv()
         Dim sid = NewScheme()
@@ -136,7 +134,7 @@ Public Class AccountsTests
         Assert.Equal({lines(1), lines(0)}, r.Text.Split(ControlChars.Lf))   ' ordered by description
     End Sub
 
-    ' J34: a line whose "active" is not 1 or 0 is reported and skipped; an empty file imports nothing
+    ' A line whose "active" is not 1 or 0 is reported and skipped; an empty file imports nothing
     <Fact>
     Public Sub ImportReportsABadLineAndSkipsAnEmptyFile()
         Dim sid = NewScheme()
@@ -183,7 +181,6 @@ Public Class AccountsTests
         Assert.Equal(1, Count(AutoprovConsts.dbTables.Accounts, String.Format("SchemeGUID='{0}' AND GroupGUID='{1}' AND description='Carl'", sid, gid)))
     End Sub
 
-    ' J31
     <Fact>
     Public Sub AccountsAndCredentialsBatchEdited()
         Dim sid = NewScheme()
@@ -196,7 +193,7 @@ Public Class AccountsTests
         Assert.Equal("1|PC1", Scalar(AutoprovConsts.dbTables.Accounts, "pcInfo", String.Format("GUID='{0}'", ann)))
     End Sub
 
-    ' J36: the development page edits its fixed scheme and group, without a session
+    ' The development page edits its fixed scheme and group, without a session
     <Fact>
     Public Sub DevelopmentBatchGridEditsItsFixedGroup()
         Const sid As String = "c721eadf1eba4460816db0b6e8db6867", gid As String = "5ec6627607c44c7b87907045872690b2"
@@ -220,7 +217,7 @@ Public Class AccountsTests
         Throw New Xunit.Sdk.XunitException("no expand link in a row with " & rowText)
     End Function
 
-    ' J32: reassign an account to another group, duplicate one, delete one, delete the selected ones
+    ' Reassign an account to another group, duplicate one, delete one, delete the selected ones
     <Fact>
     Public Sub LegacyPageReassignsDuplicatesAndDeletesAccounts()
         Dim sid = NewScheme()
@@ -254,7 +251,7 @@ Public Class AccountsTests
         Assert.Equal(1, Count(AutoprovConsts.dbTables.Accounts, String.Format("GroupGUID='{0}'", other)))
     End Sub
 
-    ' J34 on the legacy page: "remove existing" replaces the group's accounts with those of the file
+    ' On the legacy page, "remove existing" replaces the group's accounts with those of the file
     <Fact>
     Public Sub LegacyImportReplacesTheGroupsAccounts()
         Dim sid = NewScheme()
@@ -273,7 +270,7 @@ Public Class AccountsTests
         Assert.Equal("pw", Scalar(AutoprovConsts.dbTables.Credentials, "Password", String.Format("AccountGUID IN (SELECT GUID FROM {0} WHERE GroupGUID='{1}')", TestDb.Table(AutoprovConsts.dbTables.Accounts), gid)))
     End Sub
 
-    ' J33: the account's fields and one of its credentials edited on account.aspx
+    ' The account's fields and one of its credentials edited on account.aspx
     <Fact>
     Public Sub OneAccountEditedWithItsCredentials()
         Dim sid = NewScheme()
@@ -300,7 +297,7 @@ Public Class AccountsTests
         Assert.Equal(1, Count(AutoprovConsts.dbTables.Credentials, String.Format("AccountGUID='{0}'", ann)))
     End Sub
 
-    ' J33: a new account is stored on its first save, in the group and scheme of the query
+    ' A new account is stored on its first save, in the group and scheme of the query
     <Fact>
     Public Sub NewAccountIsStoredOnItsFirstSave()
         Dim sid = NewScheme()
@@ -319,7 +316,7 @@ Public Class AccountsTests
         Return b
     End Function
 
-    ' J37: the six predefined groups are there; a group of one's own is created, renamed and deleted
+    ' The six predefined groups are there; a group of one's own is created, renamed and deleted
     <Fact>
     Public Sub ContactGroupCreatedRenamedAndDeleted()
         Dim sid = NewScheme()
@@ -342,7 +339,7 @@ Public Class AccountsTests
         Assert.Equal(6, Count(AutoprovConsts.dbTables.Contact_groups, String.Format("SchemeGUID='{0}'", sid)))
     End Sub
 
-    ' J38: a contact created through the contact form (contact.ascx) and deleted from the grid
+    ' A contact created through the contact form (contact.ascx) and deleted from the grid
     <Fact>
     Public Sub ContactCreatedInTheContactFormAndDeleted()
         Dim sid = NewScheme()
@@ -372,7 +369,7 @@ Public Class AccountsTests
         Return cid
     End Function
 
-    ' J39, J40: the contacts exported as XML and imported back into another scheme
+    ' The contacts exported as XML and imported back into another scheme
     <Fact>
     Public Sub ContactsExportedAsXmlAndImportedBackFromIt()
         Dim sid = NewScheme()
@@ -401,7 +398,7 @@ Public Class AccountsTests
         Assert.Equal(7, Count(AutoprovConsts.dbTables.Contact_groups, String.Format("SchemeGUID='{0}'", target)))
     End Sub
 
-    ' J40: contacts imported from CSV (a group unknown by its ExternGUID is created); a file of another type is refused
+    ' Contacts imported from CSV (a group unknown by its ExternGUID is created); a file of another type is refused
     <Fact>
     Public Sub ContactsImportedFromCsvAndOtherFilesRefused()
         Dim sid = NewScheme()
@@ -424,7 +421,7 @@ Public Class AccountsTests
         Assert.Equal(2, Count(AutoprovConsts.dbTables.Contacts, String.Format("SchemeGUID='{0}'", sid)))
     End Sub
 
-    ' J41: a brand file uploaded, refused a second time under the same name, downloaded and deleted
+    ' A brand file uploaded, refused a second time under the same name, downloaded and deleted
     <Fact>
     Public Sub BrandFileUploadedDownloadedAndDeleted()
         Dim sid = NewScheme()
@@ -473,7 +470,7 @@ Public Class AccountsTests
         End If
     End Sub
 
-    ' J42: the setup of a scheme built from the brand's template: downloaded as a zip, and built as the scheme's setup
+    ' The setup of a scheme built from the brand's template: downloaded as a zip, and built as the scheme's setup
     <Fact>
     Public Sub SetupBuiltFromTheBrandTemplate()
         RemoveTemplates()
@@ -508,7 +505,7 @@ Public Class AccountsTests
         Assert.Contains("Last generated setup version: <b>9.1.0</b> - build: <b>9001</b>", r.Text)
     End Sub
 
-    ' J42: with no template of the brand there is nothing to choose, and a build says so
+    ' With no template of the brand there is nothing to choose, and a build says so
     <Fact>
     Public Sub SetupWithoutATemplateSaysSo()
         RemoveTemplates()
@@ -521,7 +518,7 @@ Public Class AccountsTests
         Assert.False(IO.Directory.Exists(IO.Path.Combine(Harness.Shared.AppData, "Templates", "Setups", sid)))
     End Sub
 
-    ' J43: the shipped templates are listed; a new message template saved and read back; one without XML refused
+    ' The shipped templates are listed; a new message template saved and read back; one without XML refused
     <Fact>
     Public Sub MessageTemplateSavedAndReadBack()
         Dim b = SignedIn(HelpersObnorelPublic.Enums.AgentType.Admin, "51;52")
@@ -569,7 +566,7 @@ Public Class AccountsTests
         Assert.Equal(0, Count(AutoprovConsts.dbTables.Files, String.Format("SchemeGUID='{0}'", sid)))
     End Sub
 
-    ' J30: a group's active flag toggled from its button
+    ' A group's active flag toggled from its button
     <Fact>
     Public Sub GroupActivatedAndDeactivated()
         Dim sid = NewScheme()

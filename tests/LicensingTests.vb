@@ -40,7 +40,7 @@ Public Class LicensingData
 
 End Class
 
-''' <summary>The licensing and billing jobs (J48–J62) through their pages and handlers, behind a licence the tests
+''' <summary>The licensing and billing jobs through their pages and handlers, behind a licence the tests
 ''' build with licensing enabled.</summary>
 Public Class LicensingTests
 
@@ -179,7 +179,7 @@ Public Class LicensingTests
         Licensed(True)
         Dim b = SignedIn(Enums.AgentType.SuperAdmin)
 
-        ' J58: the month is calculated and its hard copy stored; asked again, the same hard copy is given.
+        ' The month is calculated and its hard copy stored; asked again, the same hard copy is given.
         Dim guid As String = CalculateJune2020(b, customerGUID, schemeGUID).Text
         Assert.Matches("^[0-9a-f]{32}$", guid)
         Assert.Equal(guid, CalculateJune2020(b, customerGUID, schemeGUID).Text)
@@ -187,14 +187,14 @@ Public Class LicensingTests
         Assert.Equal(20, CInt(row("CalculationDays")))     ' 11 to 30 June
         Assert.Equal(3, CInt(row("Quantity")))
 
-        ' J59: the hard copies of the customer's scheme.
+        ' The hard copies of the customer's scheme.
         Dim list = JsonObjects(b.Get(String.Format("/handlers/licensing/licenseCalcHardCopies.ashx?cid={0}&sid={1}", customerGUID, schemeGUID)).Text)
         Assert.Single(list)
         Assert.Equal(guid, CStr(list(0)("GUID")))
         Assert.Equal(2020, CInt(list(0)("Year")))
         Assert.Equal(6, CInt(list(0)("Month")))
 
-        ' J60: the PDF, whose text holds the month's total: 3 licences x 20 days x 1.5 / 30 = 3.
+        ' The PDF, whose text holds the month's total: 3 licences x 20 days x 1.5 / 30 = 3.
         Dim pdf = b.Get(String.Format("/handlers/licensing/licenseCalcDownloadPDF.ashx?guid={0}&y=2020&m=6&cus=ACME&sch=Softphone", guid))
         Assert.Equal("application/pdf", pdf.Header("Content-Type").Split(";"c)(0))
         Assert.Contains("calculation_2020_6_ACME_Softphone.pdf", pdf.Header("Content-Disposition"))
@@ -204,7 +204,7 @@ Public Class LicensingTests
         Assert.Matches("3[.,]000", shown)
         Assert.Contains("ABCDE12345ABCDE12345", shown)
 
-        ' J61: the month is removed as the page's script posts it.
+        ' The month is removed as the page's script posts it.
         Dim removed = b.Post("/handlers/removeCalculation.ashx", New Dictionary(Of String, String) From {{"guid", guid}})
         Assert.Equal("[""1""]", removed.Text)
         Assert.Equal(0, LicensingData.Count(dbTables.RequestCalculationHardcopy, "GUID", guid))
@@ -239,7 +239,7 @@ Public Class LicensingTests
                            "RequestType", HelpersAutoprov.Enums.ServiceRequestType.New, "InvoiceNumber", "DEV-1", "CustomerNumber", "DC-1",
                            "LicenseKey", "DEVKEY0000DEVKEY0000", "Quantity", 2, "CreatedDate", lastMonth.AddDays(9))
 
-        ' J62: no sign-in; the customer and the scheme are picked and the calculation asked for.
+        ' No sign-in; the customer and the scheme are picked and the calculation asked for.
         Dim b = Harness.Browser()
         Dim page = b.Get("/temp_dev/calculation.aspx")
         Assert.Equal(200, page.Status)
@@ -270,7 +270,7 @@ Public Class LicensingTests
         Dim b = SignedIn(Enums.AgentType.SuperAdmin)
         Assert.Equal(200, b.Get("/editor/licensing/licenseKeys.aspx").Status)
 
-        ' J48: the scheme's keys without trials and deleted ones, newest first, 20 a page.
+        ' The scheme's keys without trials and deleted ones, newest first, 20 a page.
         Dim page = Shown(SetKeyFilter(b, scheme:=scheme))
         Assert.True(keys.Take(20).All(Function(k) page.Contains(Formatted(k))))
         Assert.False(page.Contains(Formatted(keys(20))) OrElse page.Contains(Formatted(trial)) OrElse page.Contains(Formatted(deleted)) OrElse page.Contains(Formatted(other)))
@@ -352,7 +352,7 @@ Public Class LicensingTests
         Assert.Contains(Formatted(key), r.Text)
         Assert.Contains("CN-EDIT", r.Text)
 
-        ' J49: a new key is made, then saved with a date, a counter and params.
+        ' A new key is made, then saved with a date, a counter and params.
         Dim p As String = "ctl00$cph_01$"
         r = b.PostBack(Click(p & "btn_generateCode"))
         Dim newKey = Regex.Match(Shown(r), "[0-9A-F]{5}-[0-9A-F]{5}-[0-9A-F]{5}-[0-9A-F]{5}").Value
@@ -392,7 +392,7 @@ Public Class LicensingTests
         Licensed(True)
         Dim b = SignedIn(Enums.AgentType.SuperAdmin)
 
-        ' J50: the logs of the key asked for.
+        ' The logs of the key asked for.
         Dim r = Shown(b.Get("/editor/licensing/licenseErrorLogs.aspx?key=" & key))
         Assert.Contains("seat limit reached", r)
         Assert.DoesNotContain("another key", r)
@@ -408,7 +408,7 @@ Public Class LicensingTests
         Dim b = SignedIn(Enums.AgentType.SuperAdmin)
         Dim r = b.Get("/editor/licensing/API_IP_Restrictions.aspx")
 
-        ' J54: added through the edit form (its lists as the form's script leaves them).
+        ' Added through the edit form (its lists as the form's script leaves them).
         b.PostBack(Click(Regex.Match(r.Text, "name=""([^""]+)""[^>]*class=""rgAdd""").Groups(1).Value))
         b.PostBack(New Dictionary(Of String, String) From {
             {FieldName(b.Last.Text, "tbox_Description"), description}, {FieldName(b.Last.Text, "hid_ipAddresses"), ";10.0.0.1;10.0.0.2"},
@@ -443,7 +443,7 @@ Public Class LicensingTests
         Dim b = SignedIn(Enums.AgentType.SuperAdmin)
         Dim r = b.Get("/editor/licensing/licensePricing.aspx")
 
-        ' J55: the customer's scheme as the billing definitions name it; picked, its prices are shown.
+        ' The customer's scheme as the billing definitions name it; picked, its prices are shown.
         Assert.Contains("Article " & schemeGUID.Substring(0, 6), RowWith(r.Text, String.Format("schemeGUID=""{0}""", schemeGUID)))
         b.PostBack(New Dictionary(Of String, String) From {{FieldName(b.Last.Text, "hid_customerGUID"), customerGUID}, {FieldName(b.Last.Text, "hid_schemeGUID"), schemeGUID}, {FieldName(b.Last.Text, "btn_dummy"), "x"}})
         Assert.Contains("1.500", RowWith(b.Last.Text, "01/2020"))
@@ -483,7 +483,7 @@ Public Class LicensingTests
         Licensed(True)
         Dim b = SignedIn(Enums.AgentType.SuperAdmin)
 
-        ' J56: the menu's page leads to the monthly billing; the customer picked offers its scheme.
+        ' The menu's page leads to the monthly billing; the customer picked offers its scheme.
         Assert.Equal("/editor/licensing/licenseCalculationTER.aspx", b.Get("/editor/licensing/licenseCalculation.aspx").Location)
         Dim r = b.Get("/editor/licensing/licenseCalculationTER.aspx")
         Dim customers As String = FieldName(b.Last.Text, "cmb_customers"), schemes As String = FieldName(b.Last.Text, "cmb_schemes")
@@ -524,7 +524,7 @@ Public Class LicensingTests
         Licensed(True)
         Dim b = SignedIn(Enums.AgentType.SuperAdmin)
 
-        ' J51: the chart page; its schemes to pick, its data from the stats handler.
+        ' The chart page; its schemes to pick, its data from the stats handler.
         Dim r = b.Get("/editor/licensing/licenseStats.aspx")
         Assert.Equal(200, r.Status)
         Assert.Contains(brand, r.Text)
@@ -541,7 +541,7 @@ Public Class LicensingTests
         Licensed(False)
         Dim b = SignedIn(Enums.AgentType.Admin)
 
-        ' J53: a page of the logs with the counter, the reason's name and the scheme.
+        ' A page of the logs with the counter, the reason's name and the scheme.
         Dim row = RowWith(b.Get("/editor/licensing/logsPoll.aspx").Text, key)
         Assert.Contains(">07<", row)
         Assert.Contains("KeyExpired", row)
@@ -550,7 +550,7 @@ Public Class LicensingTests
 
     <Fact>
     Public Sub BrowserDrivenBillingPageOpensForTheRightsItNeeds()
-        ' J57: the page opens with the calculation rights, with the script that calculates in the browser, and is refused without them.
+        ' The page opens with the calculation rights, with the script that calculates in the browser, and is refused without them.
         Licensed(False)
         Dim b = SignedIn(Enums.AgentType.Admin, "131;132")
         Dim r = b.Get("/editor/licensing/licenseCalculationBIS.aspx")

@@ -2,8 +2,8 @@ Imports System.Text.RegularExpressions
 Imports HelpersObnorelPublic
 Imports Xunit
 
-''' <summary>Issue 7: the provisioning logs (J44), the polling chart pages (J45), the polling handler (J46) and
-''' the sales chart page (J47), through the hosted site on rows the tests write.</summary>
+''' <summary>The provisioning logs, the polling chart pages, the polling handler and
+''' the sales chart page, through the hosted site on rows the tests write.</summary>
 Public Class LogsTests
 
     Public Sub New()

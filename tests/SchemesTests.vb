@@ -21,7 +21,7 @@ Public Class SchemesSite
     End Sub
 End Class
 
-''' <summary>Schemes, params and phone commands (issue 5, J13–J29), through the real pages with a test-built licence.</summary>
+''' <summary>Schemes, params and phone commands, through the real pages with a test-built licence.</summary>
 Public Class SchemesTests
     Implements IClassFixture(Of ServiceStandIn)
 
@@ -59,8 +59,6 @@ Public Class SchemesTests
         Return b.PostBack(New Dictionary(Of String, String) From {{m.Groups(1).Value & ".x", "1"}, {m.Groups(1).Value & ".y", "1"}})
     End Function
 
-    ' --- J13 ---
-
     <Fact>
     Public Sub SchemeListIsNarrowedByTheAlphaIndexAndPaged()
         Dim tag As String = Common.NewGUID(6)
@@ -81,9 +79,6 @@ Public Class SchemesTests
         r = b.PostBack(eventTarget:="ctl00$cph_01$rGrid", eventArgument:="Page||Next")
         Assert.Equal({"two"}, {"one", "two", "three"}.Where(Function(x) r.Text.Contains(tag & " " & x)).ToArray)
     End Sub
-
-
-    ' --- J18 ---
 
     <Fact>
     Public Sub SchemeIsSoftDeletedRestoredAndRemoved()
@@ -107,8 +102,6 @@ Public Class SchemesTests
         Assert.Equal(0, SQL2.SELECT_COUNT_FROM_TABLE(TestDb.Table(AutoprovConsts.dbTables.Groups), String.Format("SchemeGUID='{0}'", g)))
         Assert.Contains("Poll data reloaded... OK", b.Last.Text)
     End Sub
-
-    ' --- J19 (and the agent filter of J13) ---
 
     ''' <summary>Lists the schemes of a new agent who holds only the given one (the agent filter of admins).</summary>
     Private Shared Sub ListAgentsSchemes(b As Browser, schemeGUID As String)
@@ -135,8 +128,6 @@ Public Class SchemesTests
         ListAgentsSchemes(b, g)
     End Sub
 
-    ' --- J16 ---
-
     <Fact>
     Public Sub SchemeIsDuplicatedWithItsGroupsAndAccounts()
         Dim desc = "Dup " & Common.NewGUID(6)
@@ -157,8 +148,6 @@ Public Class SchemesTests
         Assert.NotEqual(CStr(Scheme(g)("phoneId")), CStr(copy("phoneId")))
     End Sub
 
-    ' --- J17 ---
-
     <Fact>
     Public Sub SchemeIsExportedToABinFileAndImportedBack()
         Dim desc = "Exp " & Common.NewGUID(6)
@@ -172,14 +161,12 @@ Public Class SchemesTests
         Dim ds As DataSet = Data.DeserializeDataset(r.Body, True, "YOUR_EXPORT_KEY")
         Assert.Equal(desc, CStr(ds.Tables(TestDb.Table(AutoprovConsts.dbTables.db_configurations_all)).Rows(0)("Description")))
         Assert.True(AutoprovLibs.v2.Queries2.Schemes.RemoveScheme(g))
-        ' The import page (J68) reads its files with its own key, so the data set is packed with that one here.
+        ' The import page reads its files with its own key, so the data set is packed with that one here.
         Dim cntTables, cntCleared, cntRows, cntErrors As Integer
         Assert.True(AutoprovLibs.v2.Queries2.ImportExport.ImportData(Data.SerializeDataset(ds, True, "<dataset-password>"), False, cntTables, cntCleared, cntRows, cntErrors, False, False))
         Assert.Equal(desc, CStr(Scheme(g)("Description")))
         Assert.Equal("\System\PhoneName=exported", AutoprovLibs.v2.Queries2.Params.getParams(g, AutoprovConsts.ParamsTypes.none))
     End Sub
-
-    ' --- J20 ---
 
     <Fact>
     Public Sub EchoLinkReachesTheServiceWithTheEncryptedFetchQuery()
@@ -196,8 +183,6 @@ Public Class SchemesTests
             Assert.Contains("/xwcg.aspx?", wc.DownloadString(href))
         End Using
     End Sub
-
-    ' --- J21 ---
 
     <Fact>
     Public Sub PollReloadOfASchemeReachesTheService()
@@ -219,9 +204,6 @@ Public Class SchemesTests
         Dim b = SignedIn(Enums.AgentType.dealer, "21", "")
         Assert.Contains("Not enough rights to proceed", b.Get("/handlers/schemes/pollReload.ashx?schemeGUID=x").Text)
     End Sub
-
-
-    ' --- J14 ---
 
     <Fact>
     Public Sub SchemeIsCreatedAndEdited()
@@ -255,8 +237,6 @@ Public Class SchemesTests
         Assert.Contains("Not enabled to load this editor type!", b.Get("/editor/phone_params/scheme.aspx?sid=" & g & "&type=x").Text)
     End Sub
 
-    ' --- J15 ---
-
     <Fact>
     Public Sub SchemesCompilationSettingsAreSaved()
         Dim g = NewScheme("Compile " & Common.NewGUID(6))
@@ -271,15 +251,12 @@ Public Class SchemesTests
         Assert.Equal(60, CInt(Scheme(g)("pollTimer")))
     End Sub
 
-
     ''' <summary>Presses the first image button of the last response with that title.</summary>
     Private Shared Function Press(b As Browser, title As String, Optional fields As Dictionary(Of String, String) = Nothing) As HostResponse
         Dim m = Regex.Match(b.Last.Text, "<input type=""image"" name=""([^""]+)"" (?:id=""[^""]*"" )?title=""" & Regex.Escape(title) & """")
         Assert.True(m.Success, title & " button not found")
         Return b.PostBack(Click(m.Groups(1).Value, fields))
     End Function
-
-    ' --- J25 ---
 
     <Fact>
     Public Sub ParamSetsAreAddedEditedAndDeleted()
@@ -297,8 +274,6 @@ Public Class SchemesTests
         Press(b, "Delete parameter set")
         Assert.Equal(0, SQL2.SELECT_COUNT_FROM_TABLE(TestDb.Table(AutoprovConsts.dbTables.Params), String.Format("SchemeGUID='{0}'", g)))
     End Sub
-
-    ' --- J28 ---
 
     <Fact>
     Public Sub ErrorParamsAreEditedAndSaved()
@@ -319,8 +294,6 @@ Public Class SchemesTests
             SQL2.DELETE_FROM_TABLE(table, guid, "GUID")
         End Try
     End Sub
-
-    ' --- J22 ---
 
     <Fact>
     Public Sub MessageToAGroupsPhonesIsStored()
@@ -346,8 +319,6 @@ Public Class SchemesTests
         b.PostBack(New Dictionary(Of String, String) From {{"ctl00$cph_01$rEditor", "x"}, {"ctl00$cph_01$btn_Next.x", "1"}, {"ctl00$cph_01$btn_Next.y", "1"}})
         Assert.Null(AutoprovLibs.v2.Queries2.PollMessages.GetLastMessage(AutoprovConsts.Intern.MessageLevel.Scheme, g, "", ""))
     End Sub
-
-    ' --- J26 ---
 
     <Fact>
     Public Sub StructuredEditorSavesParamsAndReadsThemBack()
@@ -389,8 +360,6 @@ Public Class SchemesTests
         Assert.Equal("", New AutoprovLibs.v2.libParams(AutoprovLibs.v2.Queries2.Params.getParams(g, AutoprovConsts.ParamsTypes.XmlParametersEditor)).GetParamValue("\System\PhoneName"))
     End Sub
 
-    ' --- J23 ---
-
     <Fact>
     Public Sub SchemeListAsJsonHoldsTheSavedSchemesOnlyForASession()
         Dim tag As String = Common.NewGUID(6)
@@ -405,8 +374,6 @@ Public Class SchemesTests
         Assert.Equal("[]", Harness.Browser().Get("/handlers/schemes/getSchemes.ashx").Text)
         Assert.Equal("[]", SignedIn(Enums.AgentType.dealer, "41", String.Join(";", g)).Get("/handlers/schemes/getSchemes.ashx").Text)
     End Sub
-
-    ' --- J24 ---
 
     <Fact>
     Public Sub KendoSchemeListExportsAndReloads()
@@ -423,8 +390,6 @@ Public Class SchemesTests
         Assert.Contains("Restart poll sent successfully", r.Text)
     End Sub
 
-    ' --- J27 ---
-
     <Fact>
     Public Sub DevelopmentParamsEditorShowsTheTemplateAndSavesTheFixedScheme()
         Const scheme As String = "06b9e12f91ca497daa7f6c241aea60ea"
@@ -438,8 +403,6 @@ Public Class SchemesTests
         Assert.Equal("1", saved.GetParamValue("\System\LogCalls"))
         Assert.Equal("NEVER", saved.AprSkipList.Find(Function(x) x.Name = "\System\LogCalls").Value)
     End Sub
-
-    ' --- J29 ---
 
     <Fact>
     Public Sub XmlEditorShowsTheSampleFileAsATree()

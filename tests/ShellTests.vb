@@ -3,7 +3,7 @@ Imports System.Web
 Imports HelpersObnorelPublic
 Imports Xunit
 
-''' <summary>The editor frame and login (issue 3, J04–J12), through the real pages with a test-built Web2 licence.</summary>
+''' <summary>The editor frame and login, through the real pages with a test-built Web2 licence.</summary>
 Public Class ShellTests
 
     Public Sub New()
@@ -63,8 +63,6 @@ Public Class ShellTests
         Return b.Get("/editor/builder/editor.aspx").Status = 200
     End Function
 
-    ' --- J04 ---
-
     <Fact>
     Public Sub LoginWithTheDefaultAgentAndTheSessionsCaptchaLandsOnTheFirstPageItMaySee()
         ' A new database: the first page request creates the tables and the default agent admin/admin.
@@ -108,7 +106,7 @@ Public Class ShellTests
         Assert.EndsWith("/editor/system/importExport.aspx", LogIn(Harness.Browser(), NewAgent("72;81"), "pw").Location)
         Dim b = Harness.Browser()
         Assert.EndsWith("/editor/builder/editor.aspx", LogIn(b, NewAgent(""), "pw").Location)
-        ' J09: the empty start page in the editor frame, with no menu entry
+        ' The empty start page in the editor frame, with no menu entry
         Dim r = b.Follow()
         Assert.Equal(200, r.Status)
         Assert.Contains("div_topBanner", r.Text)
@@ -128,8 +126,6 @@ Public Class ShellTests
         Assert.Contains("Your license has expired (since ", r.Text)
     End Sub
 
-    ' --- J05 ---
-
     <Fact>
     Public Sub CaptchaImageIsAPngOfTheAskedSize()
         Dim b = Harness.Browser()
@@ -145,8 +141,6 @@ Public Class ShellTests
         Next
     End Sub
 
-    ' --- J06 ---
-
     <Fact>
     Public Sub KeepAlivePageReloadsTheCaptchaEveryMinute()
         Dim r = Harness.Browser().Get("/editor/builder/autoReloader.aspx")
@@ -155,8 +149,6 @@ Public Class ShellTests
         Assert.Contains("setTimeout(keepAlive, 1*1000*60)", r.Text)
         Assert.Contains("<img id=""img_reload""", r.Text)
     End Sub
-
-    ' --- J07 ---
 
     <Fact>
     Public Sub ErrorPageClearsTheSessionAndShowsTheMessageEncoded()
@@ -174,8 +166,6 @@ Public Class ShellTests
         r = b.Get("/editor/builder/error.aspx?is_popup_window=true")
         Assert.Contains("window.opener.location.href = '../../editor/builder/error.aspx'; window.close();", r.Text)
     End Sub
-
-    ' --- J08 ---
 
     <Fact>
     Public Sub EditorFrameShowsOnlyTheMenuEntriesTheRightsAllow()
@@ -211,8 +201,6 @@ Public Class ShellTests
         Assert.Equal("/editor/builder/error.aspx", r.Location)
     End Sub
 
-    ' --- J10, J12 ---
-
     <Fact>
     Public Sub SiteRootAndPopupLoadingPagesAnswer()
         Dim r = Harness.Browser().Get("/index.aspx")
@@ -222,8 +210,6 @@ Public Class ShellTests
         Assert.Equal(200, r.Status)
         Assert.Contains("loading48.gif", r.Text)
     End Sub
-
-    ' --- J11 ---
 
     <Fact>
     Public Sub CmdPageIsRefusedToAnAgentBelowSuperAdmin()

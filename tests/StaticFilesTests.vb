@@ -4,7 +4,7 @@ Imports System.Web
 Imports HelpersObnorelPublic
 Imports Xunit
 
-''' <summary>The files the pages load in a browser (issue 11): scripts, style sheets and images (image buttons too) of the laid-out site.</summary>
+''' <summary>The files the pages load in a browser: scripts, style sheets and images (image buttons too) of the laid-out site.</summary>
 Public Class StaticFilesTests
 
     Public Sub New()

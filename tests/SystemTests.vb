@@ -6,7 +6,7 @@ Imports System.Web
 Imports HelpersObnorelPublic
 Imports Xunit
 
-''' <summary>The system pages (issue 4, J63–J73), through the real pages with a test-built licence.</summary>
+''' <summary>The system pages, through the real pages with a test-built licence.</summary>
 Public Class SystemTests
 
     Private Const Me_ As String = "a0000000000000000000000000000004"
@@ -50,7 +50,7 @@ Public Class SystemTests
     End Function
 #End Region
 
-#Region "J63 agents.aspx"
+#Region "agents.aspx"
     <Fact>
     Public Sub AgentsAreListedAndOneIsDeactivatedAndDeletedThroughGridCommands()
         Dim login As String = Tag()
@@ -96,7 +96,7 @@ Public Class SystemTests
     End Sub
 #End Region
 
-#Region "J64 agent.aspx"
+#Region "agent.aspx"
     Private Shared Function AgentForm(html As String, login As String, lastname As String, agentType As Enums.AgentType, ParamArray rights As Integer()) As Dictionary(Of String, String)
         Dim f = Click(FieldName(html, "btn_Save"))
         For Each m As Match In Regex.Matches(html, "name=""([^""]*tBoxRight_\d+)""")
@@ -173,7 +173,7 @@ Public Class SystemTests
     End Sub
 #End Region
 
-#Region "J65 configuration.aspx, J66 settings.aspx"
+#Region "configuration.aspx, settings.aspx"
     <Fact>
     Public Sub ConfigurationIsSavedAndReadBack()
         Dim path As String = "/templates/" & Tag() & ".apr"
@@ -250,7 +250,7 @@ Public Class SystemTests
     End Sub
 #End Region
 
-#Region "J67–J71 importExport.aspx"
+#Region "importExport.aspx"
     Private Shared Function Export(b As Browser, withAgents As Boolean) As Byte()
         Dim r = b.Get("/editor/system/importExport.aspx")
         Dim f = Click(FieldName(r.Text, "btn_Export"))
@@ -301,7 +301,7 @@ Public Class SystemTests
         r = b.PostBackWithFile(Click(FieldName(r.Text, "btn_Import")), FieldName(r.Text, "upl_Import"), "export.txt", {1, 2, 3})
         Assert.DoesNotContain("inserts done", r.Text)
         Assert.Contains("Only .bin files can be imported.", r.Text)
-        ' J68: a damaged .bin is reported as nothing imported.
+        ' A damaged .bin is reported as nothing imported.
         r = b.PostBackWithFile(Click(FieldName(r.Text, "btn_Import")), FieldName(r.Text, "upl_Import"), "export.bin", {1, 2, 3})
         Assert.Contains("0 inserts done", r.Text)
         ' No file at all: reported, no error page.
@@ -332,7 +332,7 @@ Public Class SystemTests
                                        Assert.Equal(1, SQL2.SELECT_COUNT_FROM_TABLE(TestDb.Table(AutoprovConsts.dbTables.db_backups)))
                                        NewAgent(localLogin, False)
                                    End Sub)
-                ' J71: the last automatic backup is shown
+                ' The last automatic backup is shown
                 r = b.Get("/editor/system/importExport.aspx")
                 Assert.Contains("alertGreen", r.Text)
 
@@ -370,7 +370,7 @@ Public Class SystemTests
     End Sub
 #End Region
 
-#Region "J72 license.aspx"
+#Region "license.aspx"
     <Fact>
     Public Sub LicencePageShowsNoValidLicenceBeforeAndAfterAnUpload()
         Dim file As String = Path.Combine(AppData(), "licence.lic")
@@ -411,7 +411,7 @@ Public Class SystemTests
     End Sub
 #End Region
 
-#Region "J73 software.aspx"
+#Region "software.aspx"
     <Fact>
     Public Sub SoftwareTemplateIsUpdatedFromTheDownloadSiteListedAndDeleted()
         Dim templates As String = Path.Combine(AppData(), "Templates")

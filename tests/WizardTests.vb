@@ -4,7 +4,7 @@ Imports HelpersObnorelPublic
 Imports Xunit
 
 ''' <summary>
-''' The setup wizards (J01, J02) and the MySQL connection check (J03). The wizards rewrite the site's config.ini, which
+''' The setup wizards and the MySQL connection check. The wizards rewrite the site's config.ini, which
 ''' all tests share: every test here ends with the test database stored again (Site.UseTestDatabase) and a Web2 licence.
 ''' </summary>
 Public Class WizardTests
@@ -70,8 +70,6 @@ Public Class WizardTests
         Return CInt(SQL2.GetScalar("SELECT COUNT(*) FROM information_schema.tables WHERE table_schema=DATABASE() AND table_name IN (" & names & ")"))
     End Function
 
-    ' --- J01 ---
-
     <Fact>
     Public Sub WizardStoresTheMySqlConnectionAndTheNextPageSetsUpTheDatabase()
         ' A new database: no agent, no configuration, no forms table.
@@ -109,8 +107,6 @@ Public Class WizardTests
         Assert.NotNull(AutoprovLibs.v2.Queries2.Agents.GetAgent("admin", "admin"))
         Assert.Contains("AppCheckDB=False", CStr(Harness.Invoke(GetType(WizardTests), "StoredConfig")))
     End Sub
-
-    ' --- J02 ---
 
     <Fact>
     Public Sub FallbackWizardStoresOneConnectionPerEnabledPrimaryServer()
@@ -158,8 +154,6 @@ Public Class WizardTests
         Assert.Equal(302, r.Status)
         Assert.EndsWith("/editor/wizard/wizard.aspx", r.Location)
     End Sub
-
-    ' --- J03 ---
 
     <Fact>
     Public Sub CheckButtonTellsAGoodPasswordFromABadOne()
