@@ -87,7 +87,7 @@ if compiled 023_ASP/src/ASP/global.asax.vb; then
     > "$SITE/bin/App_global.asax.compiled"
 fi
 
-# Markup (source | virtual path), from inventory/pages.md. Copied where no compiled generated class serves the path.
+# Markup (source | virtual path). Copied where no compiled generated class serves the path.
 n_markup=0
 while IFS='|' read -r src vpath; do
   [ -n "$src" ] && [ -f "$ROOT/$src" ] || continue
