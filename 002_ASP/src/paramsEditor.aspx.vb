@@ -408,8 +408,8 @@ Partial Class editor_phone_params_paramsEditor
                 templateValue = CStr(g("value"))
 
                 If g.Table.Columns.Contains("disable_radio") AndAlso g("disable_radio") IsNot DBNull.Value Then
-                    disableRadio = g("disable_radio") = "1"
-                    radioToCheckbox = g("disable_radio") = "2"
+                    radioToCheckbox = g("disable_radio") = "1"
+                    disableRadio = g("disable_radio") = "2"
                 End If
 
                 If templateValue <> "" Then
@@ -438,7 +438,7 @@ Partial Class editor_phone_params_paramsEditor
                             For i As Integer = 0 To maxProxies
                                 postId = String.Format("ctl00$cph_01${0}{1}_{2}$", _prefixUC, groupId, i)
                                 ' determine if param has to be skipped
-                                shouldIAppendParam(radioToCheckbox, disableRadio, postId, id, skipValue, doAppendParam, appendOrigValue)
+                                shouldIAppendParam(disableRadio, radioToCheckbox, postId, id, skipValue, doAppendParam, appendOrigValue)
                                 paramName = Replace(pName, "\Accounts\Account", "\Accounts\Account_" & i)
                                 ' append param data
                                 If appendOrigValue Then
@@ -454,7 +454,7 @@ Partial Class editor_phone_params_paramsEditor
                             Next
                         Else
                             ' determine if param has to be skipped
-                            shouldIAppendParam(radioToCheckbox, disableRadio, postId, id, skipValue, doAppendParam, appendOrigValue)
+                            shouldIAppendParam(disableRadio, radioToCheckbox, postId, id, skipValue, doAppendParam, appendOrigValue)
                             If appendOrigValue Then
                                 paramValue = valueOrig
                                 ParamsDataBuilder.AppendFormat("{0}={1}", paramName, paramValue)
