@@ -3,7 +3,7 @@ Imports System.Web
 Imports HelpersObnorelPublic
 Imports Xunit
 
-''' <summary>The editor frame and login (issue 3, J04–J12), through the real pages with a test-built Web2 licence.</summary>
+''' <summary>The editor frame and login, through the real pages with a test-built Web2 licence.</summary>
 Public Class ShellTests
 
     Public Sub New()
@@ -17,6 +17,11 @@ Public Class ShellTests
     Public Shared Function LoginCaptcha() As String
         Return CStr(HttpContext.Current.Session("SessionLoginCaptcha"))
     End Function
+
+    ''' <summary>The session loses its captcha, as an expired one does.</summary>
+    Public Shared Sub ForgetCaptcha()
+        HttpContext.Current.Session.Remove("SessionLoginCaptcha")
+    End Sub
 
     ''' <summary>Dates the placed licence back by that many days.</summary>
     Public Shared Sub AgeLicence(days As Integer)
@@ -58,8 +63,6 @@ Public Class ShellTests
         Return b.Get("/editor/builder/editor.aspx").Status = 200
     End Function
 
-    ' --- J04 ---
-
     <Fact>
     Public Sub LoginWithTheDefaultAgentAndTheSessionsCaptchaLandsOnTheFirstPageItMaySee()
         ' A new database: the first page request creates the tables and the default agent admin/admin.
@@ -86,6 +89,13 @@ Public Class ShellTests
         Assert.Null(r.Location)
         Assert.False(EditorOpens(b))
 
+        ' A session without a captcha takes no empty one.
+        b.Get("/editor/builder/login.aspx")
+        b.Invoke(GetType(ShellTests), "ForgetCaptcha")
+        r = b.PostBack(New Dictionary(Of String, String) From {{"tbox_loginname", name}, {"tbox_loginpsw", "pw"}, {"tbox_captcha", ""}, {"btn_login", "Login"}})
+        Assert.Null(r.Location)
+        Assert.False(EditorOpens(b))
+
         r = LogIn(b, name, "pw")
         Assert.EndsWith("/editor/phone_params/schemes.aspx", r.Location)
     End Sub
@@ -96,7 +106,7 @@ Public Class ShellTests
         Assert.EndsWith("/editor/system/importExport.aspx", LogIn(Harness.Browser(), NewAgent("72;81"), "pw").Location)
         Dim b = Harness.Browser()
         Assert.EndsWith("/editor/builder/editor.aspx", LogIn(b, NewAgent(""), "pw").Location)
-        ' J09: the empty start page in the editor frame, with no menu entry
+        ' The empty start page in the editor frame, with no menu entry
         Dim r = b.Follow()
         Assert.Equal(200, r.Status)
         Assert.Contains("div_topBanner", r.Text)
@@ -116,8 +126,6 @@ Public Class ShellTests
         Assert.Contains("Your license has expired (since ", r.Text)
     End Sub
 
-    ' --- J05 ---
-
     <Fact>
     Public Sub CaptchaImageIsAPngOfTheAskedSize()
         Dim b = Harness.Browser()
@@ -133,8 +141,6 @@ Public Class ShellTests
         Next
     End Sub
 
-    ' --- J06 ---
-
     <Fact>
     Public Sub KeepAlivePageReloadsTheCaptchaEveryMinute()
         Dim r = Harness.Browser().Get("/editor/builder/autoReloader.aspx")
@@ -143,8 +149,6 @@ Public Class ShellTests
         Assert.Contains("setTimeout(keepAlive, 1*1000*60)", r.Text)
         Assert.Contains("<img id=""img_reload""", r.Text)
     End Sub
-
-    ' --- J07 ---
 
     <Fact>
     Public Sub ErrorPageClearsTheSessionAndShowsTheMessageEncoded()
@@ -162,8 +166,6 @@ Public Class ShellTests
         r = b.Get("/editor/builder/error.aspx?is_popup_window=true")
         Assert.Contains("window.opener.location.href = '../../editor/builder/error.aspx'; window.close();", r.Text)
     End Sub
-
-    ' --- J08 ---
 
     <Fact>
     Public Sub EditorFrameShowsOnlyTheMenuEntriesTheRightsAllow()
@@ -199,8 +201,6 @@ Public Class ShellTests
         Assert.Equal("/editor/builder/error.aspx", r.Location)
     End Sub
 
-    ' --- J10, J12 ---
-
     <Fact>
     Public Sub SiteRootAndPopupLoadingPagesAnswer()
         Dim r = Harness.Browser().Get("/index.aspx")
@@ -210,8 +210,6 @@ Public Class ShellTests
         Assert.Equal(200, r.Status)
         Assert.Contains("loading48.gif", r.Text)
     End Sub
-
-    ' --- J11 ---
 
     <Fact>
     Public Sub CmdPageIsRefusedToAnAgentBelowSuperAdmin()

@@ -4,7 +4,7 @@ Imports HelpersObnorelPublic
 Imports Xunit
 
 ''' <summary>
-''' The setup wizards (J01, J02) and the MySQL connection check (J03). The wizards rewrite the site's config.ini, which
+''' The setup wizards and the MySQL connection check. The wizards rewrite the site's config.ini, which
 ''' all tests share: every test here ends with the test database stored again (Site.UseTestDatabase) and a Web2 licence.
 ''' </summary>
 Public Class WizardTests
@@ -70,8 +70,6 @@ Public Class WizardTests
         Return CInt(SQL2.GetScalar("SELECT COUNT(*) FROM information_schema.tables WHERE table_schema=DATABASE() AND table_name IN (" & names & ")"))
     End Function
 
-    ' --- J01 ---
-
     <Fact>
     Public Sub WizardStoresTheMySqlConnectionAndTheNextPageSetsUpTheDatabase()
         ' A new database: no agent, no configuration, no forms table.
@@ -109,8 +107,6 @@ Public Class WizardTests
         Assert.NotNull(AutoprovLibs.v2.Queries2.Agents.GetAgent("admin", "admin"))
         Assert.Contains("AppCheckDB=False", CStr(Harness.Invoke(GetType(WizardTests), "StoredConfig")))
     End Sub
-
-    ' --- J02 ---
 
     <Fact>
     Public Sub FallbackWizardStoresOneConnectionPerEnabledPrimaryServer()
@@ -159,8 +155,6 @@ Public Class WizardTests
         Assert.EndsWith("/editor/wizard/wizard.aspx", r.Location)
     End Sub
 
-    ' --- J03 ---
-
     <Fact>
     Public Sub CheckButtonTellsAGoodPasswordFromABadOne()
         Harness.Invoke(GetType(Site), "PlaceLicence", HelpersAutoprov.XLicense.Enums.ServerType.Web2, False, False, "")
@@ -171,9 +165,15 @@ Public Class WizardTests
         Dim check = FieldName(b.Last.Text, "btn_mysql_check")
         Dim saveId = Regex.Match(b.Last.Text, "id=""([^""]*btn_save)""").Groups(1).Value
 
-        Dim fields = MySqlFields(p, "wrong-" & Harness.DbPassword)
+        ' The stored password stands as a placeholder on the page; checking it as shown connects.
+        Dim fields = MySqlFields(p, Regex.Match(b.Last.Text, "name=""" & Regex.Escape(p) & "tBox_mysql_password""[^>]*value=""([^""]+)""").Groups(1).Value)
         fields(check & ".x") = "1" : fields(check & ".y") = "1"
         Dim r = b.PostBack(fields)
+        Assert.Contains("ico32_true.png", r.Text)
+
+        fields = MySqlFields(p, "wrong-" & Harness.DbPassword)
+        fields(check & ".x") = "1" : fields(check & ".y") = "1"
+        r = b.PostBack(fields)
         Assert.Equal(200, r.Status)
         Assert.Contains("Cannot connect to database! Error code: <b>", r.Text)
         Assert.Contains("ico32_false.png", r.Text)

@@ -91,7 +91,7 @@ Partial Class editor_licensing_licenseErrorLogs
 
     Protected Sub Page_Unload(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Unload
         If Not vars Is Nothing Then
-            Session.Item("Variables") = vars
+            Session.Item("SessionVariables") = vars
         End If
     End Sub
 
@@ -165,6 +165,13 @@ Partial Class editor_licensing_licenseErrorLogs
                       _i_SchemeGUID,
                       True,
                       _h_SchemeGUID,
+                      0,
+                      System.Web.UI.WebControls.HorizontalAlign.NotSet,
+                      System.Web.UI.WebControls.HorizontalAlign.NotSet))
+        _gridCols.Add(New HelpersObnorelTelerik.RadGrid.GridColumn(
+                      _i_CustomerNumber,
+                      True,
+                      _h_CustomerNumber,
                       0,
                       System.Web.UI.WebControls.HorizontalAlign.NotSet,
                       System.Web.UI.WebControls.HorizontalAlign.NotSet))

@@ -105,7 +105,7 @@ Public Class editor_system_license
 
     Protected Sub Page_Unload(sender As Object, e As EventArgs) Handles Me.Unload
         'Update the session vars
-        If Not vars Is Nothing Then Session.Item("Variables") = vars
+        If Not vars Is Nothing Then Session.Item("SessionVariables") = vars
 
     End Sub
 
@@ -151,7 +151,7 @@ Public Class editor_system_license
     Private Sub LoadObjects()
         ' accept only filters the browser's file picker. The extension is checked again on the
         ' server.
-        upl_Upload.Attributes.Add("accept", "*.lic")
+        upl_Upload.Attributes.Add("accept", ".lic")
         upl_Upload.Attributes.Add("size", "70")
 
         ' The client stops the postback when no file is chosen. The server still checks the file
