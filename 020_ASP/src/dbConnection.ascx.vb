@@ -17,6 +17,8 @@ Partial Public Class editor_system_dbConnection
     ''' Load on every request, because LoadJS reads _dbConnection.DBType on postbacks as well.
     ''' </summary>
     Private _dbConnection As SQL2.DB_Connection
+    ''' <summary>Stands in the password box for the stored password, which is never written to the page.</summary>
+    Private Const PasswordPlaceholder As String = "00000000"
 
     Public WriteOnly Property isFallBack() As Boolean
         Set(ByVal value As Boolean)
@@ -178,7 +180,7 @@ Partial Public Class editor_system_dbConnection
                 ' A Password-mode TextBox does not render its Text, so eight placeholder
                 ' characters go into the value attribute instead. The stored password is never
                 ' written to the page.
-                tBox_mysql_password.Attributes.Add("value", "00000000")
+                tBox_mysql_password.Attributes.Add("value", PasswordPlaceholder)
                 ' A stored timeout of zero or less shows the 300 default.
                 tBox_mysql_timeout.Text = IIf(uniConnection.ConnectionTimeout > 0, uniConnection.ConnectionTimeout, 300)
 
@@ -238,7 +240,7 @@ Partial Public Class editor_system_dbConnection
         Dim tmp_timeout As String = Request.Form(tBox_mysql_timeout.UniqueID)
 
         ' The placeholder written by LoadValues stands for the stored password, which is used instead.
-        If tmp_password = "00000000" AndAlso _dbConnection IsNot Nothing AndAlso _dbConnection.DBType = SQL2.dbTypes.MySQL Then
+        If tmp_password = PasswordPlaceholder AndAlso _dbConnection IsNot Nothing AndAlso _dbConnection.DBType = SQL2.dbTypes.MySQL Then
             tmp_password = New UniConnection(_dbConnection.ConnectionString).Password
         End If
 
