@@ -79,9 +79,11 @@ Public Class AccountsTests
         Assert.False(String.IsNullOrEmpty(gid))
 
         r = b.PostBack(Click(ImageButton(r.Text, "Edit group", "Support")))
-        r = b.PostBack(Click(ImageButton(r.Text, "Update"), New Dictionary(Of String, String) From {{FieldNames(r.Text, "TB_description")(0), "Support desk"}}))
+        r = b.PostBack(Click(ImageButton(r.Text, "Update"), New Dictionary(Of String, String) From {{FieldNames(r.Text, "TB_description")(0), "Support desk"},
+            {FieldNames(r.Text, "TB_params")(0), "\System\PhoneName=Front desk" & vbCrLf & "\System\AutoStart=1"}}))
         Assert.Contains("Support desk", r.Text)
         Assert.Equal("Support desk", Scalar(AutoprovConsts.dbTables.Groups, "description", String.Format("GUID='{0}'", gid)))
+        Assert.Equal("\System\PhoneName=Front desk" & Environment.NewLine & "\System\AutoStart=1", Scalar(AutoprovConsts.dbTables.Groups, "params", String.Format("GUID='{0}'", gid)))
         Assert.Equal(1, Count(AutoprovConsts.dbTables.Groups, String.Format("SchemeGUID='{0}'", sid)))
     End Sub
 
@@ -148,6 +150,12 @@ Public Class AccountsTests
 
         r = Import(b, gid, "")
         Assert.Equal(200, r.Status)
+        Assert.Equal(1, Count(AutoprovConsts.dbTables.Accounts, String.Format("GroupGUID='{0}'", gid)))
+
+        ' the import dialog is shown to a user who may only see the groups, but his file is not imported
+        Dim viewer = SignedIn(HelpersObnorelPublic.Enums.AgentType.Admin, "33")
+        viewer.Get("/editor/phone_params/groups.v2.aspx?sid=" & sid)
+        Import(viewer, gid, "1;Other;;u3;p3;;")
         Assert.Equal(1, Count(AutoprovConsts.dbTables.Accounts, String.Format("GroupGUID='{0}'", gid)))
     End Sub
 
@@ -257,17 +265,44 @@ Public Class AccountsTests
         Dim sid = NewScheme()
         Dim gid = NewGroup(sid, "Replaced")
         Dim old = NewAccount(sid, gid, "Old", "100")
-        Dim b = SignedIn(HelpersObnorelPublic.Enums.AgentType.Admin, "31;32;33;34")
-        b.Get("/editor/phone_params/accounts.aspx?sid=" & sid)
-        Dim r = b.PostBackWithFile(New Dictionary(Of String, String) From {
+        Dim import = Function(br As Browser) br.PostBackWithFile(New Dictionary(Of String, String) From {
             {"ctl00$cph_01$hid_AccountImportGroupGUID", gid}, {"ctl00$cph_01$cBox_removeExisting", "on"},
             {"ctl00$cph_01$btn_import.x", "5"}, {"ctl00$cph_01$btn_import.y", "5"}},
             "ctl00$cph_01$upl_import", "accounts.txt", Encoding.UTF8.GetBytes("1;New;;n;np;;New|500||pw" & vbCrLf))
+
+        ' without the accounts' edit right the file changes nothing, and the export masks the passwords as the grid does
+        Dim viewer = SignedIn(HelpersObnorelPublic.Enums.AgentType.Admin, "31;33")
+        Dim html = viewer.Get("/editor/phone_params/accounts.aspx?sid=" & sid).Text
+        import(viewer)
+        Assert.Equal(1, Count(AutoprovConsts.dbTables.Credentials, String.Format("AccountGUID='{0}'", old)))
+        Assert.Equal("1;Old;1|PC1;int_100;*****;CU1;Old|100||*****", viewer.PostBack(Click(ImageButton(html, "Export accounts", "Replaced"))).Text)
+
+        Dim b = SignedIn(HelpersObnorelPublic.Enums.AgentType.Admin, "31;32;33;34")
+        b.Get("/editor/phone_params/accounts.aspx?sid=" & sid)
+        Dim r = import(b)
         Assert.Equal(200, r.Status)
         Assert.Equal(0, Count(AutoprovConsts.dbTables.Credentials, String.Format("AccountGUID='{0}'", old)))
         Assert.Equal("New", Scalar(AutoprovConsts.dbTables.Accounts, "description", String.Format("GroupGUID='{0}'", gid)))
         Assert.Equal(1, Count(AutoprovConsts.dbTables.Accounts, String.Format("GroupGUID='{0}'", gid)))
         Assert.Equal("pw", Scalar(AutoprovConsts.dbTables.Credentials, "Password", String.Format("AccountGUID IN (SELECT GUID FROM {0} WHERE GroupGUID='{1}')", TestDb.Table(AutoprovConsts.dbTables.Accounts), gid)))
+    End Sub
+
+    ' On the legacy page a quote stays inside its attribute or script string, and a group's param lines are saved whole
+    <Fact>
+    Public Sub LegacyPageQuotesItsTextsAndSavesParamLinesWhole()
+        Dim sid = NewScheme()
+        Dim gid = Common.NewGUID(32)
+        Assert.True(Queries2.Groups.Save(gid, sid, 1, "O'Brien team", 0, AutoprovConsts.Polls.None, "\System\PhoneName=""Desk""", 0, True))
+        NewAccount(sid, gid, "O'Neil", "100")
+        Dim b = SignedIn(HelpersObnorelPublic.Enums.AgentType.Admin, "31;32;33;34;35;36")
+        Dim r = b.Get("/editor/phone_params/accounts.aspx?sid=" & sid)
+        Assert.Contains("title=""\System\PhoneName=&quot;Desk&quot;""", r.Text)
+        Assert.Contains("O\u0027Brien team", r.Text)
+        Assert.Contains("O\u0027Neil", Expand(b, "ctl00$cph_01$rGrid", "Brien").Text)
+
+        r = b.PostBack(Click(ImageButton(b.Get("/editor/phone_params/accounts.aspx?sid=" & sid).Text, "Edit group", "Brien")))
+        b.PostBack(Click(ImageButton(r.Text, "Update"), New Dictionary(Of String, String) From {{FieldNames(r.Text, "TB_params")(0), "\System\PhoneName=Front desk" & vbCrLf & "\System\AutoStart=1"}}))
+        Assert.Equal("\System\PhoneName=Front desk" & Environment.NewLine & "\System\AutoStart=1", Scalar(AutoprovConsts.dbTables.Groups, "params", String.Format("GUID='{0}'", gid)))
     End Sub
 
     ' The account's fields and one of its credentials edited on account.aspx
@@ -357,6 +392,14 @@ Public Class AccountsTests
         Assert.Equal("1", Scalar(AutoprovConsts.dbTables.Contacts, "IsPresenceRelevant", where))
         Assert.Equal("eva@acme", Scalar(AutoprovConsts.dbTables.Contacts, "Entity", where))
 
+        ' a name longer than the database takes is not stored, and the form stays open
+        r = b.Get("/editor/phone_params/contacts.aspx?sid=" & sid)
+        r = b.PostBack(Click(ImageButton(r.Text, "ico16_edit.png", ">Berg<")))
+        form = FieldNames(r.Text, "EditFormControl$tBox_Firstname")(0).Replace("tBox_Firstname", "")
+        r = b.PostBack(Click(form & "btn_save", New Dictionary(Of String, String) From {{form & "dd_GroupGUID", business}, {form & "tBox_Firstname", New String("E"c, 300)}, {form & "rad_SDI", "rad_sdiPhone2"}}))
+        Assert.Contains("EditFormControl$tBox_Firstname", r.Text)
+        Assert.Equal("Eva", Scalar(AutoprovConsts.dbTables.Contacts, "Firstname", where))
+
         r = b.Get("/editor/phone_params/contacts.aspx?sid=" & sid)
         b.PostBack(Click(ImageButton(r.Text, "ico16_delete.png", ">Berg<")))
         Assert.Equal(0, Count(AutoprovConsts.dbTables.Contacts, where))
@@ -395,6 +438,14 @@ Public Class AccountsTests
         Assert.Equal("1", Scalar(AutoprovConsts.dbTables.Contacts, "IsPresenceRelevant", where))
         Assert.Equal("Business", Scalar(AutoprovConsts.dbTables.Contact_groups, "Designation", String.Format("GUID='{0}'", Scalar(AutoprovConsts.dbTables.Contacts, "GroupGUID", where))))
         Assert.Equal("0405678", Scalar(AutoprovConsts.dbTables.Contacts, "Phone1", String.Format("SchemeGUID='{0}' AND Lastname='Holm'", target)))
+        Assert.Equal(7, Count(AutoprovConsts.dbTables.Contact_groups, String.Format("SchemeGUID='{0}'", target)))
+
+        ' a file without overwrite and without buddy info: its new contact joins the group that is already there
+        Dim more = "<Contacts><Group ID=""{0A0B0C0D-0000-0000-0000-000000000001}"" Designation=""Work""><ContactItem ID=""{0A0B0C0D-0000-0000-0000-0000000000AA}"" FirstName=""Ida"" LastName=""Lund"" Phone1=""0555"" /></Group></Contacts>"
+        b.PostBackWithFile(New Dictionary(Of String, String) From {{"ctl00$cph_01$btn_import.x", "5"}, {"ctl00$cph_01$btn_import.y", "5"}},
+                           "ctl00$cph_01$file_import", "contacts.xml", Encoding.UTF8.GetBytes(more))
+        Assert.Equal(Scalar(AutoprovConsts.dbTables.Contacts, "GroupGUID", String.Format("SchemeGUID='{0}' AND Lastname='Holm'", target)),
+                     Scalar(AutoprovConsts.dbTables.Contacts, "GroupGUID", String.Format("SchemeGUID='{0}' AND Lastname='Lund'", target)))
         Assert.Equal(7, Count(AutoprovConsts.dbTables.Contact_groups, String.Format("SchemeGUID='{0}'", target)))
     End Sub
 

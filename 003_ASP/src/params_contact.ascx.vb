@@ -295,7 +295,8 @@ Public Class editor_phone_params_contact
         End If
 
 
-        If Queries2.Contacts.SaveContact(_GUID, _ExternGUID, _sid, _group, _Type, _State, _Firstname, _Lastname, _Company, _Position, _sdiBox, "", "", "", "", _Phone0, _Phone1, _Phone2, _Phone3, _Entity, _Account, _isPresenceRelevant, _updateDate) = True Then
+        If Queries2.Contacts.SaveContact(_GUID, _ExternGUID, _sid, _group, _Type, _State, _Firstname, _Lastname, _Company, _Position, _sdiBox, "", "", "", "", _Phone0, _Phone1, _Phone2, _Phone3, _Entity, _Account, _isPresenceRelevant, _updateDate) = False Then
+            hid_PageValidator.Value = "cancel"
         End If
     End Sub
 #End Region

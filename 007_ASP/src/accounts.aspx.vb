@@ -686,9 +686,9 @@ Public Class editor_phone_params_accounts
           Dim sb1 As New StringBuilder
           For Each dRAuth As DataRow In ds.Tables(1).Select(String.Format("AccountGUID='{0}'", dRAccounts(_i_GUID)), "CredentialsIndex ASC")
             If sb1.Length > 0 Then sb1.Append(";")
-            sb1.AppendFormat("{0}|{1}|{2}|{3}", New String() {dRAuth("DisplayName"), dRAuth("Username"), dRAuth("AuthUsername"), dRAuth("Password")})
+            sb1.AppendFormat("{0}|{1}|{2}|{3}", New String() {dRAuth("DisplayName"), dRAuth("Username"), dRAuth("AuthUsername"), IIf(_rightEditAccounts, dRAuth("Password"), "*****")})
           Next
-          Dim spl As String() = {dRAccounts("active"), dRAccounts(_i_description), dRAccounts(_i_pcInfo), dRAccounts(_i_intUsername), dRAccounts(_i_intPassword), dRAccounts("CostUnit"), sb1.ToString()}
+          Dim spl As String() = {dRAccounts("active"), dRAccounts(_i_description), dRAccounts(_i_pcInfo), dRAccounts(_i_intUsername), IIf(_rightEditAccounts, dRAccounts(_i_intPassword), "*****"), dRAccounts("CostUnit"), sb1.ToString()}
           sb.AppendFormat("{0};{1};{2};{3};{4};{5};{6}", spl)
         Next
         If sb.Length > 0 Then
@@ -781,14 +781,14 @@ Public Class editor_phone_params_accounts
       If dItem(_i_PollIndex).Text = "" Or dItem(_i_PollIndex).Text = AutoprovConsts.Polls.Undefined.ToString Then dItem(_i_PollIndex).Text = "&nbsp;"
       Dim str As String = dItem(_i_params).Text
       If str <> "" And str <> "&nbsp;" Then
-        Dim strHTML As String = "<img src=""" & Consts.URLs.Images.Icons.x16.params & """ title=""" & str & """>"
+        Dim strHTML As String = "<img src=""" & Consts.URLs.Images.Icons.x16.params & """ title=""" & HttpUtility.HtmlAttributeEncode(str) & """>"
         dItem(_i_params).Text = strHTML
       End If
 
       Dim js As String = String.Format("importAccounts('{0}')", GUID)
       dItem(_c_ImportAccounts).Text = HTML.ImageTag(Consts.URLs.Images.Icons.x16.import, _t_import, js, "")
 
-      Dim templates() As String = {"true", 1, hid_SchemeGUID.Value, GUID, "", dItem(_i_description).Text}
+      Dim templates() As String = {"true", 1, hid_SchemeGUID.Value, GUID, "", HttpUtility.JavaScriptStringEncode(dItem(_i_description).Text)}
       js = String.Format("showMessageEditor({0}, {1}, '{2}', '{3}', '{4}', '{5}')", templates)
       dItem(_c_SendMessageGroup).Text = HTML.ImageTag(Consts.URLs.Images.Icons.x16.sendMessage, _t_sendMessageGroup, js, "")
 
@@ -830,7 +830,7 @@ Public Class editor_phone_params_accounts
     js = String.Format("reassignAccounts('{0}', '{1}')", accountGUID, groupGUID)
     dItem(_c_ReassignAccount).Text = HTML.ImageTag(Consts.URLs.Images.Icons.x16.reassign, _t_reassignAccount, js, "")
 
-    Dim templates() As String = {"true", 0, hid_SchemeGUID.Value, groupGUID, accountGUID, dItem(_i_description).Text}
+    Dim templates() As String = {"true", 0, hid_SchemeGUID.Value, groupGUID, accountGUID, HttpUtility.JavaScriptStringEncode(dItem(_i_description).Text)}
     js = String.Format("showMessageEditor({0}, {1}, '{2}', '{3}', '{4}', '{5}')", templates)
     dItem(_c_SendMessageAccount).Text = HTML.ImageTag(Consts.URLs.Images.Icons.x16.sendMessage, _t_sendMessageAccount, js, "")
 
@@ -854,7 +854,7 @@ Public Class editor_phone_params_accounts
       End If
     Next
     If params > "" Then
-      Dim lines() As String = params.Split(New String() {}, StringSplitOptions.RemoveEmptyEntries)
+      Dim lines() As String = params.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
       params = String.Join(Environment.NewLine, lines)
     End If
     If errors.Count = 0 Then
@@ -863,6 +863,7 @@ Public Class editor_phone_params_accounts
   End Sub
 
   Protected Sub btn_ReassignAccount_Click(sender As Object, e As ImageClickEventArgs) Handles btn_ReassignAccount.Click
+    If Not _rightEditAccounts Then Exit Sub
     Dim accountGUID As String = Request.Form(hid_AccountGUID.UniqueID)
     Dim groupGUID As String = Request.Form(dd_Groups.UniqueID)
     If Queries2.Accounts.reassignAccount(accountGUID, groupGUID) Then
@@ -873,6 +874,7 @@ Public Class editor_phone_params_accounts
   End Sub
 
   Protected Sub btn_import_Click(sender As Object, e As ImageClickEventArgs) Handles btn_import.Click
+    If Not _rightEditAccounts Then Exit Sub
     Dim content As String = ""
     Dim files As HttpFileCollection = Request.Files
     If files.Count > 0 AndAlso files(0).FileName > "" Then

@@ -487,7 +487,7 @@ Public Class editor_phone_params_contacts
                _dr_groups_currentDB = _ds.Tables(_dmGroups).Select($"ExternGUID='{_groupExternGUID}'")
 
                _groupGuid = HelpersObnorelPublic.Common.NewGUID(32)
-               If (Array.IndexOf(HelpersAutoprov.Contacts.PredefGroups, _groupExternGUID) > -1 Or _overwriteData) AndAlso _dr_groups_currentDB.Length > 0 Then _groupGuid = _dr_groups_currentDB(0)(_i_GUID)
+               If _dr_groups_currentDB.Length > 0 Then _groupGuid = _dr_groups_currentDB(0)(_i_GUID)
 
                If _overwriteData Or _dr_groups_currentDB.Length = 0 Then
                   _bool_persistent_encoded = 0
@@ -536,7 +536,7 @@ Public Class editor_phone_params_contacts
 
                _dr_contacts_childRows = _xds.Tables("ContactItem").Select($"Group_id={_groupID}")
                For Each _dr_contacts_currentXML In _dr_contacts_childRows
-                  _contactID = _dr_contacts_currentXML.Item("ContactItem_id")
+                  _contactID = If(_xds.Tables("ContactItem").Columns.Contains("ContactItem_id"), _dr_contacts_currentXML.Item("ContactItem_id"), "")
                   _contactExternGUID = _dr_contacts_currentXML.Item("ID")
                   _dr_contacts_currentDB = _ds.Tables(_dmContacts).Select($"ExternGUID='{_contactExternGUID}'")
 
@@ -603,7 +603,7 @@ Public Class editor_phone_params_contacts
                      Dim _contact_accountSlot As Integer = -99
                      Dim _contact_isPresenceRelevant As Integer = 0
 
-                     Dim _dr_buddys() As DataRow = _xds.Tables("BuddyInfo").Select($"ContactItem_id={_contactID}")
+                     Dim _dr_buddys() As DataRow = If(_xds.Tables.Contains("BuddyInfo"), _xds.Tables("BuddyInfo").Select($"ContactItem_id={_contactID}"), New DataRow() {})
                      If _dr_buddys.Length > 0 Then
                         If _xds.Tables("BuddyInfo").Columns.Contains(_i_entity) Then _contact_entity = _dr_buddys(0).Item(_i_entity)
                         If _xds.Tables("BuddyInfo").Columns.Contains(_i_accountSlot) Then _contact_accountSlot = _dr_buddys(0).Item(_i_accountSlot)
@@ -915,6 +915,7 @@ Public Class editor_phone_params_contacts
             e.Item.OwnerTableView.IsItemInserted = False
 
          Case "PerformInsert", "Update"
+            If CType(e.Item.FindControl("EditFormControl").FindControl("hid_PageValidator"), HiddenField).Value = "cancel" Then e.Canceled = True
 
          Case Me._c_deleteC
             _delete = Queries2.Common.DELETE_FROM_TABLE("page_contacts.cGrid_ItemCommand()", AutoprovConsts.dbTables.Contacts, _guid, Me._i_GUID)

@@ -534,13 +534,14 @@ Public Class editor_phone_params_groups_v2
             End If
         Next
         If _params > "" Then
-            Dim elements() As String = _params.Split(New String() {}, StringSplitOptions.RemoveEmptyEntries)
+            Dim elements() As String = _params.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
             _params = String.Join(Environment.NewLine, elements)
         End If
         If errors.Count = 0 Then Queries2.Groups.Save(groupGUID, _schemeGUID, _active, _description, _boolPriorPoll, _pollIndex, _params, 0, False)
     End Sub
 
     Protected Sub btn_import_Click(sender As Object, e As System.Web.UI.ImageClickEventArgs) Handles btn_import.Click
+        If Not _rightEditGroups Then Exit Sub
         Dim _file As String = ""
         Dim _fileCol As System.Web.HttpFileCollection = Request.Files
         If _fileCol.Count > 0 Then
