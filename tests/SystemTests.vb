@@ -164,9 +164,11 @@ Public Class SystemTests
     Public Sub AgencyAdminSeesNoStoredPasswordAndCannotChangeASuperAdmin()
         Dim login As String = Tag()
         Dim guid As String = NewAgent(login, True)
+        Assert.True(AutoprovLibs.v2.Queries2.Schemes.Save(Common.NewGUID(32), "Scheme " & login, 1, 0, "", 0, 30, 0, AutoprovConsts.Polls.None, 1, "", 0, "", 0, New Date(1899, 12, 31), 0, 0, 0, 0, 0, AutoprovConsts.fetchUrlSequence.PrimaryServer, 0, True))
         Dim b = SignedIn(Enums.AgentType.AdminAgency, "11;12", agentGUID:=Me_)
         Dim r = b.Get("/editor/system/agent.aspx?guid=" & guid)
         Assert.Contains("value=""" & login & """", r.Text)
+        Assert.DoesNotContain("Scheme " & login, r.Text)   ' given no schemes, it has none to hand on
         Assert.DoesNotContain("pw_" & login, r.Text)
         b.PostBack(AgentForm(r.Text, login, "Changed", Enums.AgentType.AdminAgency, 21))
         Assert.Equal(login & "_last", AgentField(guid, "Lastname"))

@@ -273,8 +273,8 @@ Partial Public Class Queries2
             Dim strSelect As String = "GUID, Description, isBrand, brandId"
             Dim strWHERE As New System.Text.StringBuilder
             strWHERE.Append("GUID<>'' AND Deleted=0")
-            If Not isSuperAdmin And Not agentSchemes Is Nothing AndAlso agentSchemes.Count > 0 Then
-                strWHERE.AppendFormat(" AND GUID IN ({0})", HelpersObnorelPublic.Common.ArrayToString(agentSchemes, ",", "'", "'"))
+            If Not isSuperAdmin Then
+                strWHERE.AppendFormat(" AND GUID IN ({0})", If(agentSchemes Is Nothing OrElse agentSchemes.Count = 0, "''", HelpersObnorelPublic.Common.ArrayToString(agentSchemes, ",", "'", "'")))
             End If
 
             getSchemesList = HelpersObnorelPublic.SQL2.SELECT_FROM_TABLE(dbTable, strSelect, "Description", HelpersObnorelPublic.SQL2.OrderBY.ASC, strWHERE.ToString, 0)
