@@ -140,8 +140,11 @@ Public Class LogsTests
         Assert.Equal(200, r.Status)
         ' Oldest slice first: L3 alone, then L1 (twice) and L2 counted once each; L4 is before the hour.
         Assert.Equal({1, 2}, PollCounts(r.Text))
-        ' The hour is padded with empty 5-minute slots.
+        ' The hour is padded with empty 5-minute slots, on the slices' own times.
         Assert.True(Regex.Matches(r.Text, """PollCount"":0").Count >= 10, r.Text)
+        Dim times = Regex.Matches(r.Text, "Date\((\d+)\)").Cast(Of Match).Select(Function(m) CLng(m.Groups(1).Value)).ToList
+        Assert.Equal(times.Count, times.Distinct.Count)
+        Assert.All(times, Sub(t) Assert.Equal(0L, t Mod 300000L))
 
         r = b.Get("/handlers/stats/polling.ashx?sid=" & scheme & "&period=6&interval=300")
         Assert.Equal({1, 1, 2}, PollCounts(r.Text))

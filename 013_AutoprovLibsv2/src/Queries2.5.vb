@@ -285,6 +285,7 @@ Partial Public Class Queries2
                 Case SQL2.dbTypes.MSAccess
                     sqlMain.AppendFormat(" WHERE PollDate>#{0}#", HelpersObnorelPublic.Common.OleDbDate(Now.AddMinutes(-60), True))
                 Case SQL2.dbTypes.MSSQL
+                    sqlMain.Append(" WHERE 1=1")
             End Select
             ' The scheme filter is joined with AND, so it relies on the WHERE written by the
             ' database branch above.
@@ -421,11 +422,12 @@ Partial Public Class Queries2
                 Next
 
                 ' Pads the range with empty entries so that times without polls show as zero. The
-                ' padding starts from the web server's clock, while the query uses the database's
-                ' NOW, and steps interval seconds. interval must be above zero, or this loop never
-                ' advances.
-                Dim dateStartForeach As Date = Now.AddHours(-periodHours)
-                While dateStartForeach < Now
+                ' padding starts at the first slice end of the period by the web server's clock, in
+                ' UTC like the slices, while the query uses the database's NOW, and steps interval
+                ' seconds. interval must be above zero, or this loop never advances.
+                Dim epoch As New DateTime(1970, 1, 1)
+                Dim dateStartForeach As Date = epoch.AddSeconds(Math.Ceiling((Date.UtcNow.AddHours(-periodHours) - epoch).TotalSeconds / interval) * interval)
+                While dateStartForeach < Date.UtcNow
                     ' An entry is added only where no result has exactly this TimeSlice.
                     If result.Find(Function(x) x.TimeSlice = dateStartForeach) Is Nothing Then
                         result.Add(New AutoprovLibs.v2.Structures.DB.poll_counter() With {.TimeSlice = dateStartForeach})
@@ -471,14 +473,15 @@ Partial Public Class Queries2
                     result.Add(New AutoprovLibs.v2.Structures.DB.poll_counter() With {.PollCount = item.PollCount, .TimeSlice = New DateTime(1970, 1, 1).AddSeconds(item.TimeSlice)})
                 Next
 
-                ' Same padding as in GetPollStats, here starting from dateStart; interval must be
-                ' above zero here too.
-                Dim dateStartForeach As Date = dateStart
-                While dateStartForeach < Now
+                ' Same padding as in GetPollStats, here starting from the first slice end after
+                ' dateStart; interval must be above zero here too.
+                Dim epoch As New DateTime(1970, 1, 1)
+                Dim dateStartForeach As Date = epoch.AddSeconds(Math.Ceiling((dateStart.ToUniversalTime() - epoch).TotalSeconds / interval) * interval)
+                While dateStartForeach < Date.UtcNow
                     If result.Find(Function(x) x.TimeSlice = dateStartForeach) Is Nothing Then
                         result.Add(New AutoprovLibs.v2.Structures.DB.poll_counter() With {.TimeSlice = dateStartForeach})
                     End If
-                    dateStartForeach = dateStartForeach.AddMinutes(interval)
+                    dateStartForeach = dateStartForeach.AddSeconds(interval)
                 End While
 
                 result = (From x In result Order By x.TimeSlice Ascending Select x).ToList
