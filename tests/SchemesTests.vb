@@ -398,7 +398,9 @@ Public Class SchemesTests
         Assert.Equal(200, r.Status)
         Assert.Contains("<ul id=""ul_params""><li>General</li><li>Login</li><li>Brand</li><li>Account 0</li></ul>", r.Text)
         Assert.Contains("G.722", r.Text)
-        b.PostBack(New Dictionary(Of String, String) From {{"cbox_skiplist_General_System_LogCalls", "on"}, {"General_System_LogCalls", "on"}, {"btn_save", "s a v e"}})
+        Assert.Matches("<input[^>]*checked=""checked""[^>]*data-code=""0""", r.Text)   ' codec 0 of the value "0 8 -9" is enabled
+        r = b.PostBack(New Dictionary(Of String, String) From {{"cbox_skiplist_General_System_LogCalls", "on"}, {"General_System_LogCalls", "on"}, {"btn_save", "s a v e"}})
+        Assert.Contains("Scheme params saved successfully", r.Text)
         Dim saved = AutoprovLibs.v2.libParams.GetParams(scheme)
         Assert.Equal("1", saved.GetParamValue("\System\LogCalls"))
         Assert.Equal("NEVER", saved.AprSkipList.Find(Function(x) x.Name = "\System\LogCalls").Value)

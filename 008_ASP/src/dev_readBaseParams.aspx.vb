@@ -437,12 +437,12 @@ Partial Class dev_readBaseParams
         Dim intCodec As Integer = 0
 
         ' The value is a space-separated list of codec numbers where the sign carries the state.
-        ' "8 -9 0" gives 8 enabled, 9 disabled and 0 disabled; non-numeric parts are ignored.
+        ' "8 -9 0" gives 8 enabled, 9 disabled and 0 enabled; non-numeric parts are ignored.
         Dim codecs As String() = Split(paramValue, " ")
         For Each codec As String In codecs
             intCodec = 0
             If Integer.TryParse(codec, intCodec) Then
-                phonCodecs.Add(New tempCodec With {.Enabled = (intCodec > 0), .Codec = intCodec})
+                phonCodecs.Add(New tempCodec With {.Enabled = Not codec.StartsWith("-"), .Codec = intCodec})
             End If
         Next
 
@@ -621,6 +621,10 @@ Partial Class dev_readBaseParams
                             paramValue = IIf(paramValue = "on", "1", "0")
                         ElseIf param.Type = BaseParams.Enums.xwcg_param_type.TextArea Then
                             paramValue = Replace(paramValue, vbCrLf, "::")
+                        ElseIf param.Type = BaseParams.Enums.xwcg_param_type.Password AndAlso paramValue = "" Then
+                            ' A Password TextBox never renders its Text, so an empty post keeps the value the box was given.
+                            Dim dbParam As AutoprovLibs.v2.libParams.AprParam = pDBPhoneParams.AprParams.Find(Function(x) HelpersObnorelPublic.Common.StringsEqual(x.Name, paramName))
+                            paramValue = If(dbParam IsNot Nothing, dbParam.Value, param.ParamValue)
                         End If
                     End If
 
@@ -686,7 +690,7 @@ Partial Class dev_readBaseParams
 
             ' The account tabs were built in Init from the old count, so the page is rebuilt when
             ' MaxProxies changes.
-            If aprParams.GetParamValue("\System\MaxProxies") <> pMaxProxies Then
+            If aprParams.GetParamValue("\System\MaxProxies") <> CStr(pMaxProxies) Then
                 GetDbParams()
                 ReadBaseParams()
                 LoadParams()
@@ -695,7 +699,7 @@ Partial Class dev_readBaseParams
     End Sub
 
     ''' <summary>
-    ''' Codec keeps the sign from the stored value; Enabled is true only for positive numbers.
+    ''' Codec keeps the sign from the stored value; Enabled is false only for a number written with "-".
     ''' </summary>
     Private Class tempCodec
         Public Property Enabled As Boolean
