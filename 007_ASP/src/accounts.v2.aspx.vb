@@ -24,6 +24,8 @@ Partial Public Class editor_phone_params_accounts_v2
 #Region "Properties"
 
     Private _rightEditAccounts As Boolean = True
+    Private pGridAccounts As New gGridAccounts
+    Private pGridAccountCredentials As New gGridAccountCredentials
 
 #End Region
 
@@ -181,8 +183,8 @@ Partial Public Class editor_phone_params_accounts_v2
         relationFields.DetailKeyField = gGridAccountCredentials.ColNames.AccountGUID
         detailTableView.ParentTableRelation.Add(relationFields)
         '
-        gGridAccounts.GridCols.Clear()
-        With gGridAccounts.GridCols
+        pGridAccounts.GridCols.Clear()
+        With pGridAccounts.GridCols
             .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(gGridAccounts.ColNames.Active, True, gGridAccounts.ColHeaders.Active, 38))
             .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(gGridAccounts.ColNames.description, True, gGridAccounts.ColHeaders.description, 0, HorizontalAlign.NotSet, HorizontalAlign.NotSet))
             .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(gGridAccounts.ColNames.PollIndex, True, gGridAccounts.ColHeaders.PollIndex, 80, New rGridTemplateColumn(gGridAccounts.ColNames.PollIndex), New rGridTemplateEditColumn(gGridAccounts.ColNames.PollIndex, Nothing)))
@@ -198,8 +200,8 @@ Partial Public Class editor_phone_params_accounts_v2
             '
         End With
         '
-        gGridAccountCredentials.GridCols.Clear()
-        With gGridAccountCredentials.GridCols
+        pGridAccountCredentials.GridCols.Clear()
+        With pGridAccountCredentials.GridCols
             .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(gGridAccountCredentials.ColNames.CredentialsIndex, True, "", 0, HorizontalAlign.NotSet, HorizontalAlign.NotSet))
             .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(gGridAccountCredentials.ColNames.DisplayName, True, gGridAccountCredentials.ColHeaders.DisplayName, 0, HorizontalAlign.NotSet, HorizontalAlign.NotSet))
             .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(gGridAccountCredentials.ColNames.Username, True, gGridAccountCredentials.ColHeaders.Username, 0, HorizontalAlign.NotSet, HorizontalAlign.NotSet))
@@ -207,8 +209,8 @@ Partial Public Class editor_phone_params_accounts_v2
             .Add(New HelpersObnorelTelerik.RadGrid.GridColumn(gGridAccountCredentials.ColNames.Password, True, gGridAccountCredentials.ColHeaders.Password, 0, HorizontalAlign.NotSet, HorizontalAlign.NotSet))
         End With
         '
-        HelpersObnorelTelerik.RadGrid.RenderTableView(rGrid.MasterTableView, gGridAccounts.GridCols)
-        HelpersObnorelTelerik.RadGrid.RenderTableView(detailTableView, gGridAccountCredentials.GridCols)
+        HelpersObnorelTelerik.RadGrid.RenderTableView(rGrid.MasterTableView, pGridAccounts.GridCols)
+        HelpersObnorelTelerik.RadGrid.RenderTableView(detailTableView, pGridAccountCredentials.GridCols)
         '
     End Sub
 
@@ -228,9 +230,9 @@ Partial Public Class editor_phone_params_accounts_v2
 
     Private Sub rGrid_ColumnCreated(sender As Object, e As GridColumnCreatedEventArgs) Handles rGrid.ColumnCreated
         If e.OwnerTableView.DataMember = gGridAccounts.DataMember Then
-            HelpersObnorelTelerik.RadGrid.RenderColumnCreated(gGridAccounts.GridCols, e.OwnerTableView.Columns, True)
+            HelpersObnorelTelerik.RadGrid.RenderColumnCreated(pGridAccounts.GridCols, e.OwnerTableView.Columns, True)
         ElseIf e.OwnerTableView.DataMember = gGridAccountCredentials.DataMember Then
-            HelpersObnorelTelerik.RadGrid.RenderColumnCreated(gGridAccountCredentials.GridCols, e.OwnerTableView.Columns, True)
+            HelpersObnorelTelerik.RadGrid.RenderColumnCreated(pGridAccountCredentials.GridCols, e.OwnerTableView.Columns, True)
         End If
     End Sub
 
@@ -574,7 +576,7 @@ Partial Public Class editor_phone_params_accounts_v2
 
 
         'columns
-        Friend Shared GridCols As New List(Of HelpersObnorelTelerik.RadGrid.GridColumn)
+        Friend GridCols As New List(Of HelpersObnorelTelerik.RadGrid.GridColumn)
 
     End Class
 
@@ -601,7 +603,7 @@ Partial Public Class editor_phone_params_accounts_v2
 
 
         'columns
-        Friend Shared GridCols As New List(Of HelpersObnorelTelerik.RadGrid.GridColumn)
+        Friend GridCols As New List(Of HelpersObnorelTelerik.RadGrid.GridColumn)
 
     End Class
 

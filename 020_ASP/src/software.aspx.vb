@@ -415,7 +415,7 @@ Partial Public Class editor_system_software
         Dim js As New Text.StringBuilder
         Dim LF As String = Environment.NewLine
 
-        js.AppendFormat("$(function(){{ showMessage({0}, '{1}', {2}) }});", index, message, trueFalse.ToString.ToLower)
+        js.AppendFormat("$(function(){{ showMessage({0}, '{1}', {2}) }});", index, HttpUtility.JavaScriptStringEncode(message), trueFalse.ToString.ToLower)
         Scripts.RegisterClientScriptBlock(js.ToString, "js_editor_system_software_message")
 
         System.Web.UI.ScriptManager.RegisterClientScriptBlock(Page, Page.GetType, "js_editor_system_software_message", js.ToString, True)
@@ -569,7 +569,7 @@ Partial Public Class editor_system_software
         Select Case commandName
             Case _c_delete  'elimina file selezionato
                 Dim fi As New IO.FileInfo(nodeText)
-                If fi.Exists Then
+                If _rightEdit AndAlso fi.Exists Then
                     InOut.DeleteFile(nodeText)
                     If index = 0 Then
                         rGrid_brand0.Rebind()
