@@ -1,15 +1,10 @@
-' The application's helper library (HelpersAutoprov): the phone book of a scheme — its predefined groups and its
-' XML export (the phone client's format: Group > ContactItem > BuddyInfo, as contacts.aspx imports it back).
+' The application's helper library (HelpersAutoprov): the phone book of a scheme — its XML export
+' (the phone client's format: Group > ContactItem > BuddyInfo, as contacts.aspx imports it back).
 Imports System.Xml
 
 Namespace HelpersAutoprov
 
     Public Class Contacts
-
-        ''' <summary>The ExternGUIDs of the six groups every scheme has: User, Friends, Family, Business, Private, Leisure time.</summary>
-        Public Shared ReadOnly PredefGroups As String() = {"{00000000-0000-0000-0001-000000000001}", "{00000000-0000-0000-0001-000000000002}",
-            "{00000000-0000-0000-0001-000000000003}", "{00000000-0000-0000-0001-000000000004}", "{00000000-0000-0000-0001-000000000005}",
-            "{00000000-0000-0000-0001-000000000006}"}
 
         Public Class Export
 
